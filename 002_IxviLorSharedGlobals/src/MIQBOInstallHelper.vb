@@ -1,0 +1,17 @@
+<CLSCompliant(True)>
+Public Class MIQBOInstallHelper
+  ''' <summary>
+  ''' Members take implicit values from 0 in declaration order, matching the trailing comments, so
+  ''' inserting or reordering members changes the numeric codes callers receive.
+  ''' </summary>
+  Public Enum ReturnCode As Integer
+    Failure                    ' 0
+    Success                    ' 1
+    Windows7ServicePack1Needed         ' 2
+    RegistryKeyAdded                ' 3
+    RegistryKeyUpdated               ' 4
+    RegistryKeyUnchanged               ' 5
+    InstallSuccessRegistryKeysAdded       ' 6
+    InstallSuccessRegistryKeysUpdated      ' 7
+  End Enum
+End Class

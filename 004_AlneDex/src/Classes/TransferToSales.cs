@@ -1,0 +1,78 @@
+using System;
+using System.Collections.Generic;
+using System.Dynamic;
+using System.Net;
+using AlneDex.Models;
+using DordeDex;
+using System.Messaging;
+
+namespace AlneDex.Classes
+{
+    public static class TransferToSales
+    {
+        public static void SendRequestThroughEXTAppConnector(APISession api, SalesTransferTransactionDefinitionMSMQ requestData, out HttpStatusCode code, out string message, out List<ExpandoObject> res)
+        {
+            try
+            {
+                //We need to logoff the api session as soon as the payload is ready
+                api.Logoff(false);
+
+                string queueLabelTemplate = "IxviLor {0} Queue for integration between desktop accounting and IxviLor Manufacturing EXT";
+                MessageQueue requestQueue = getMessageQueue(@".\Private$\IxviLorRequest" ,string.Format(queueLabelTemplate, "Request"));
+                requestQueue.Formatter = new XmlMessageFormatter(new Type[] { typeof(SalesTransferTransactionDefinitionMSMQ) });
+
+                MessageQueue responseQueue = getMessageQueue(@".\Private$\IxviLorResponse" ,string.Format(queueLabelTemplate, "Response"));
+                responseQueue.Formatter = new XmlMessageFormatter(new Type[] { typeof(MMResponse) });
+
+                TimeSpan waitTime = new TimeSpan(0, 0, 90);
+
+                System.Messaging.Message msg = new System.Messaging.Message();
+                msg.Label = "Sales Transfer Request";
+                requestData.CompanyName = api.CompanyName;
+                requestData.UserID = api.userID;
+                requestData.EncryptedPassword = api.EncryptedPassword;
+                msg.Body = requestData;
+                msg.TimeToBeReceived = waitTime;
+
+                requestQueue.Send(msg);
+
+                System.Messaging.Message response = responseQueue.Receive(waitTime);
+                MMResponse response_MMResponse = (MMResponse)response.Body;
+
+                code = response_MMResponse.Code;
+                message = response_MMResponse.Message;
+                res = response_MMResponse.Data.ConvertAll(sExpandoObject => sExpandoObject.ToExpando());
+                
+            }
+            catch(Exception)
+            {
+                message = "There was an error while processing the sales transfer through the app connector.";
+                code = HttpStatusCode.BadRequest;
+                res = new List<ExpandoObject>();
+            }
+            finally
+            {
+                api.LogBackOn(true);
+            }
+
+        }
+
+        private static MessageQueue getMessageQueue(string messagePath, string queueLabel)
+        {
+            MessageQueue queue;
+            if (MessageQueue.Exists(messagePath))
+            {
+                queue = new MessageQueue(messagePath);
+                queue.Purge();
+            }
+            else
+            {
+                queue = MessageQueue.Create(messagePath);
+                queue.SetPermissions("Everyone", MessageQueueAccessRights.FullControl, AccessControlEntryType.Set);
+                queue.Label = queueLabel;
+            }
+
+            return queue;
+        }
+    }
+}

@@ -1,0 +1,9 @@
+using System.Dynamic;
+
+namespace AlneDex
+{
+    public interface IResultsSerializer
+    {
+        string Serialize(ExpandoObject expando);
+    }
+}

@@ -1,0 +1,8 @@
+using Newtonsoft.Json;
+
+namespace AlneDex.Models
+{
+    public class PICreateDefintion
+    {
+    }
+}

@@ -1,0 +1,84 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class MISPTNewSOConfig
+    Inherits MIAccountingNewSOConfig
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.soNumber = New System.Windows.Forms.TextBox()
+        Me.soNumberOk = New System.Windows.Forms.Label()
+        Me.soNumberNotOk = New System.Windows.Forms.Label()
+        Me.SuspendLayout()
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(42, 22)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(127, 13)
+        Me.Label1.TabIndex = 0
+        Me.Label1.Text = "New Sales Order Number"
+        '
+        'soNumber
+        '
+        Me.soNumber.Location = New System.Drawing.Point(175, 19)
+        Me.soNumber.Name = "soNumber"
+        Me.soNumber.Size = New System.Drawing.Size(218, 20)
+        Me.soNumber.TabIndex = 1
+        '
+        'soNumberOk
+        '
+        Me.soNumberOk.AutoSize = True
+        Me.soNumberOk.Font = New System.Drawing.Font("Wingdings", 20.25!, System.Drawing.FontStyle.Italic, System.Drawing.GraphicsUnit.Point, CType(2, Byte))
+        Me.soNumberOk.ForeColor = System.Drawing.Color.Green
+        Me.soNumberOk.Location = New System.Drawing.Point(3, 9)
+        Me.soNumberOk.Name = "soNumberOk"
+        Me.soNumberOk.Size = New System.Drawing.Size(34, 30)
+        Me.soNumberOk.TabIndex = 8
+        Me.soNumberOk.Text = "ü"
+        '
+        'soNumberNotOk
+        '
+        Me.soNumberNotOk.AutoSize = True
+        Me.soNumberNotOk.Font = New System.Drawing.Font("Wingdings", 20.25!, System.Drawing.FontStyle.Italic, System.Drawing.GraphicsUnit.Point, CType(2, Byte))
+        Me.soNumberNotOk.ForeColor = System.Drawing.Color.Red
+        Me.soNumberNotOk.Location = New System.Drawing.Point(7, 9)
+        Me.soNumberNotOk.Name = "soNumberNotOk"
+        Me.soNumberNotOk.Size = New System.Drawing.Size(30, 30)
+        Me.soNumberNotOk.TabIndex = 12
+        Me.soNumberNotOk.Text = "û"
+        '
+        'MISPTNewSOConfig
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.Controls.Add(Me.soNumberNotOk)
+        Me.Controls.Add(Me.soNumberOk)
+        Me.Controls.Add(Me.soNumber)
+        Me.Controls.Add(Me.Label1)
+        Me.Name = "MISPTNewSOConfig"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents soNumber As System.Windows.Forms.TextBox
+    Friend WithEvents soNumberOk As System.Windows.Forms.Label
+    Friend WithEvents soNumberNotOk As System.Windows.Forms.Label
+
+End Class

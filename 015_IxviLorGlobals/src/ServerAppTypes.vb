@@ -1,0 +1,68 @@
+Imports System.ComponentModel
+
+#Region "App-Server ENUMS"
+
+#Region "APPLICATION ENUMERATORS"
+
+''' <summary>
+''' Gives codes to the server-side lists: calculated field kinds, which records a number change
+''' applies to, error severity, where database files are kept, migration outcome, server kind
+''' and default info page. The lists based on Byte fit in one byte. gErrLevels runs from
+''' gCritical 0 to gInformational 3, so ordering by number follows the listed sequence.
+''' </summary>
+Public Enum gCalcFldTypes
+    'calculated fields types (server side)
+    gNone
+    gCOUNT
+    gSUM
+    gAVG
+    gMAX
+    gMIN
+    gConstant
+End Enum
+
+<DescriptionAttribute("TABLE FILTER FIELDS")> _
+Public Enum gChangeNumbersTypes As Byte
+    Items
+    Suppliers
+    Locations
+End Enum
+<DescriptionAttribute("ERROR LEVELS ENUMERATION")> _
+Public Enum gErrLevels
+    gCritical
+    gSevere
+    gWarning
+    gInformational
+End Enum
+
+Public Enum gDatabaseFileStorageLocation As Byte
+    Local = 0
+    Azure = 1
+End Enum
+
+Public Enum gDatabaseMigrationResult As Byte
+    ''' <summary>
+    ''' Error is bracketed because it is a Visual Basic keyword. It is also the 0 value, so a
+    ''' new variable of this type starts as Error.
+    ''' </summary>
+    [Error] = 0
+    Success = 1
+    NotNeeded = 2
+End Enum
+
+Public Enum gDatabaseServerType As Byte
+    Undefined = 0
+    Local = 1
+    RemoteSQL = 2
+    Azure = 3
+End Enum
+
+Public Enum gDefaultInfoCenterEXTPage As Byte
+    Dashboard = 0
+    Charts = 1
+End Enum
+
+
+#End Region
+
+#End Region

@@ -1,0 +1,67 @@
+''' <summary>
+''' CREDIT, declared first, is value 0 and so is the default for an unset field of this type.
+''' </summary>
+Public Enum NormalBalanceType
+    CREDIT
+    DEBIT
+End Enum
+Public Enum ClosingType
+    NON_CLOSING 'Normal
+    CLOSING 'Closing Entry
+End Enum
+Public Enum StatusType
+    ACTIVE
+    INACTIVE
+End Enum
+''' <summary>
+''' UNKNOWN is value 0, so it is the default for an unset field of this type.
+''' </summary>
+Public Enum AccountType
+    UNKNOWN
+    BALANCE_SHEET
+    INCOME_STATEMENT
+    INVENTORY_ASSET
+    CASH
+    OTHER_EXPENSE
+    OTHER_INCOME
+    EXPENSE
+    COGS
+    INCOME
+    EQUITY
+    LONGTERM_LIABILITY
+    OTHER_CURRENT_LIABILITY
+    CREDIT_CARD
+    ACCOUNTS_PAYABLE
+    OTHER_ASSETT
+    FIXED_ASSET
+    OTHER_CURRENT_ASSETS
+    ACCOUNT_RECEIVABLE
+    BANK
+    RETAINED_EARNINGS
+End Enum
+Public Enum TransactionType
+    CREDIT
+    DEBIT
+End Enum
+''' <summary>
+''' Each member carries a string through its attribute, apart from its member name.
+''' </summary>
+Public Enum ICTransactionType
+    <Toolkit.stringvalue("undefined")> UNDEFINED
+    <Toolkit.stringvalue("IxviLor Inventory Transfer In")> IXVILOR_INV_TRANSFER_IN
+    <Toolkit.stringvalue("IxviLor Inventory Transfer Out")> IXVILOR_INV_TRANSFER_OUT
+End Enum
+
+Public Enum DTDVersion
+    <Toolkit.StringValue("2.1")> TwoOne
+    <Toolkit.StringValue("3.0")> ThreeZero
+End Enum
+ 
+''' <summary>
+''' Backed by a Byte; only 0, 1 and 2 are named here.
+''' </summary>
+Public Enum WarnDuplicate As Byte
+    DoNothing = 0
+    Warn = 1
+    DontAllow = 2
+End Enum
