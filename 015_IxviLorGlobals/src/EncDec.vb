@@ -30,7 +30,7 @@ Public Class EncDec
     End Function
 
     Public Shared Function PWEncrypt(clearText As String, Optional password As String = Nothing) As String
-        Dim keySaltIV = ZenveNor.Client.ZenveNorClient.GetValue(ZenveNor.Client.ZenveNorClient.ReqKey.ConStr, Nothing).Split(";"c)
+        Dim keySaltIV = ZenveNor.Client.ZenveNorClient.GetValue(ZenveNor.Client.ZenveNorClient.ReqKey.EnDe_P, Nothing).Split(";"c)
         If keySaltIV.Length <> 2 Then Return Nothing
         If password Is Nothing Then
             Dim passB64 = Convert.FromBase64String(keySaltIV(0))
@@ -48,7 +48,7 @@ Public Class EncDec
         Catch ex As FormatException
             Return cipherText
         End Try
-        Dim keySaltIV = ZenveNor.Client.ZenveNorClient.GetValue(ZenveNor.Client.ZenveNorClient.ReqKey.ConStr, Nothing).Split(";"c)
+        Dim keySaltIV = ZenveNor.Client.ZenveNorClient.GetValue(ZenveNor.Client.ZenveNorClient.ReqKey.EnDe_P, Nothing).Split(";"c)
         If keySaltIV.Length <> 2 Then Return Nothing
         If password Is Nothing Then
             Dim pwdB64 = Convert.FromBase64String(keySaltIV(0))

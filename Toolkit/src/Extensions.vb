@@ -34,4 +34,15 @@ Public Module Extensions
     Public Function Contains(text As String, value As String, comparison As StringComparison) As Boolean
         Return text.IndexOf(value, comparison) >= 0
     End Function
+
+    ''' <summary>
+    ''' The text with the entities of the five reserved characters (&amp;lt; &amp;gt; &amp;quot;
+    ''' &amp;apos; &amp;amp;) turned back into the characters; &amp;amp; goes last, so "&amp;amp;lt;"
+    ''' gives "&amp;lt;".
+    ''' </summary>
+    <Extension>
+    Public Function RemoveReservedHTMLCharacterEntities(text As String) As String
+        If text Is Nothing Then Return text
+        Return text.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&quot;", """").Replace("&apos;", "'").Replace("&amp;", "&")
+    End Function
 End Module

@@ -1,0 +1,70 @@
+Imports System.IO
+Imports System.Xml.Linq
+Imports IxviLor.Globals
+Imports Xunit
+
+Public Class GlobalsTests
+
+    <Fact>
+    Public Sub MISettingsWritesASettingToItsConfigFileAndReadsItBack()
+        ' The versioned read reloads MIConfig_6.4.xml: on a first run under Mono the Users rule
+        ' that the created file gets is not supported, and the first load is skipped.
+        MISettings.GetValue(MISettings.SettingName.Value98, "6.4")
+        Dim configPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "MIConfig", "MIConfig_6.4.xml")
+        Try
+            MISettings.SetValue(MISettings.SettingName.Value98, "first")
+            MISettings.SetValue(MISettings.SettingName.Value98, "second")
+            Assert.Equal("second", MISettings.GetValue(MISettings.SettingName.Value98))
+            Dim saved = XDocument.Load(configPath).Descendants("Setting").Single(Function(s) s.Element("name").Value = "Value98")
+            Assert.Equal("second", saved.Element("value").Value)
+            Assert.EndsWith("previous value: first", saved.Element("lastUpdated").Value)
+        Finally
+            MISettings.RemoveSetting(MISettings.SettingName.Value98)
+        End Try
+        Assert.Null(MISettings.GetValue(MISettings.SettingName.Value98))
+    End Sub
+
+    <Fact>
+    Public Sub MIProcessManagerTracksAJobUntilItIsCanceled()
+        Assert.True(MIProcessManager.AddName("Test|Job1"))
+        Assert.False(MIProcessManager.AddName("Test|Job1"))
+        Threading.Thread.Sleep(1)
+        Assert.True(MIProcessManager.UpdateStatus("Test|Job1", 40, "Loading"))
+        Assert.Equal({"Loading", "40"}, MIProcessManager.GetInfoAndPercents("Test|Job1"))
+        Assert.True(MIProcessManager.SetProcessCanceled("Test|Job1"))
+        Threading.Thread.Sleep(1)
+        Assert.False(MIProcessManager.UpdateStatus("Test|Job1", 50, "Still loading"))
+        Assert.Null(MIProcessManager.GetInfoAndPercents("Test|Job1"))
+    End Sub
+
+    <Fact>
+    Public Sub MIProcessManagerGetNextIdCarriesIntoANewDigit()
+        Dim id = "AB09"
+        Assert.True(MIProcessManager.GetNextId(id, 6))
+        Assert.Equal("AB10", id)
+        id = "99"
+        Assert.True(MIProcessManager.GetNextId(id, 3))
+        Assert.Equal("100", id)
+    End Sub
+
+    <Fact>
+    Public Sub SqlServerVersionsNamesTheServerFromItsProductVersion()
+        Assert.Equal("SQL Server 2019", SqlServerVersions.GetVersion("15.0.2000.5").Name)
+        Assert.Equal("SQL Server 2008 R2", SqlServerVersions.GetVersion("10.50.1600.1").Name)
+        Assert.Same(SqlServerVersions.UndefinedVersion, SqlServerVersions.GetVersion("unknown"))
+        Assert.Equal("SQL Server 2016", SqlServerVersions.GetVersion(852).Name)
+    End Sub
+
+    <Fact>
+    Public Sub MISessionIsKeptPerThread()
+        Dim session As New MISession("ORG1", "U1", "", "ENG", "MILANG")
+        MISession.setCurrentSession(session)
+        Dim other As Object = session
+        Dim t As New Threading.Thread(Sub() other = MISession.getCurrentSession())
+        t.Start()
+        t.Join()
+        Assert.Same(session, MISession.getCurrentSession())
+        Assert.Null(other)
+        MISession.setCurrentSession(Nothing)
+    End Sub
+End Class
