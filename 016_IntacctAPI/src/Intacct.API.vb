@@ -455,7 +455,7 @@ Public Class LocationListResponse
             Order By l.Elements("name").Value _
             Select New Location With {.Id = l.Elements("warehouseid").Value, .Name = l.Elements("name").Value, .Active = (l.Elements("status").Value = "active")}
 
-        For Each loc In locations
+        For Each loc As Location In locations
             _locations.Add(loc)
         Next
     End Sub
