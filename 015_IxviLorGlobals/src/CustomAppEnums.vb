@@ -298,6 +298,23 @@ Public Enum gLicenseTypes
 
     MobileDevices = 25
 
+    ' Names 009 MIServerLicenseProvider (ConstructTypeList) reads, by the feature each check guards.
+    FacilityCode = PurchaseOrders
+    serverlicense = Server
+    ProcessingUser = Users
+    ConsumptionReports = BinTracking
+    XEBase = AcctManual
+    WVBase = AcctSimply
+    QBBase = AcctQuickBooks
+    PTBase = AcctPeachTree
+    ABBase = AcctMicrosoft
+    AXBase = AcctAccpac
+    MEBase = AcctAdagio
+    SAPBase = AcctSAP
+    MSSBFBase = AcctMSSBF
+    IntacctBase = AcctIntacct
+    QBOBase = AcctQBO
+
 End Enum
 
 <DescriptionAttribute("ERRORCODES")> _

@@ -587,5 +587,11 @@ Public Class MISettings
         MemCheck
         CollectAppViews
         DevReports
+        gProviderIndex ' 009 IxviLorDBConfig: database provider (0 = SQL Server)
+        gAutoConnectString ' 009 IxviLorDBConfig: server login, plain or encrypted
+        BPDllPath ' 009 IxviLorDBConfig.dllPath
+        BackupDir ' 009 IxviLorDBConfig.backupDir, 011 RestoreBackup
+        DBLoginTimeout ' 009 IxviLorDBConfig.loginTimeout
+        ConstSecretKey ' 009 MIServerLicenseProvider: the MAC address a licence is bound to
     End Enum
 End Class

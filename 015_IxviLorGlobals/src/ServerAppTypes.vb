@@ -55,6 +55,10 @@ Public Enum gDatabaseServerType As Byte
     Local = 1
     RemoteSQL = 2
     Azure = 3
+    ' Names 009 IxviLorDBConfig.GetServerTypeFromConnectionString reads.
+    None = Undefined
+    Remote = RemoteSQL
+    AzureSQL = Azure
 End Enum
 
 Public Enum gDefaultInfoCenterEXTPage As Byte

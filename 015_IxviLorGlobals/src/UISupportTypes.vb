@@ -17,6 +17,15 @@ Public Enum gReturnType
     DataReaderType = 2
     XmlDocumentType = 3
     ScalarType = 4
+    ' Names 009 (DBBaseClass, IxviLorDBConfig, MIServerLicenseProvider) reads.
+    adod = DataSetType
+    adodt = DataTableType
+    adodr = DataReaderType
+    adoxml = XmlDocumentType
+    scalar = ScalarType
+    Table = DataTableType
+    DataSet = DataSetType
+    [Variant] = ScalarType
 End Enum
 
 Public Enum gDataTypes

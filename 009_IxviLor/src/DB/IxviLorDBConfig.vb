@@ -13,6 +13,16 @@ Namespace DB
     Public Class IxviLorDBConfig
 
         ''' <summary>
+        ''' Values of the provider setting (gProviderIndex); 0, SQL Server, is the one the
+        ''' connection code handles.
+        ''' </summary>
+        Public Enum IxviLorDBProvider
+            ADO_MSSQL = 0
+            ADO_MYSQL = 1
+            ADO_AS400 = 2
+        End Enum
+
+        ''' <summary>
         ''' Builds the login for one database: for any name other than MISBMM64, a non-blank
         ''' alternate connection string (passed in or looked up) replaces the default auto-connect
         ''' setting. Either way, the chosen string is decrypted into mLogin.
