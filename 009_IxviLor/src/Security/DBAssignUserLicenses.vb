@@ -353,11 +353,11 @@ Namespace Security
     End Sub
   End Class
   <System.ComponentModel.LicenseProviderAttribute(GetType(MIServerLicenseProvider))> _
-  Public Class APIuseValidate
+  Public Class APIUseValidate
     Private license As License
     Public Sub New()
       ' Validates under whatever licensing context is current when New runs.
-      license = LicenseManager.Validate(GetType(APIuseValidate), Me)
+      license = LicenseManager.Validate(GetType(APIUseValidate), Me)
     End Sub
     Protected Sub dispose(ByVal disposing As Boolean)
       If disposing AndAlso license IsNot Nothing Then
