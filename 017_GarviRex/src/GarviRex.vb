@@ -1092,8 +1092,10 @@ Optional ByRef fileList As List(Of String) = Nothing, Optional updateConfigFiles
                                     Dim serviceModelSectionGroup As ServiceModelSectionGroup = ServiceModelSectionGroup.GetSectionGroup(oldConfig)
                                     Dim bindings As WSDualHttpBindingCollectionElement = serviceModelSectionGroup.Bindings.WSDualHttpBinding
                                     Dim bindingName As String = "WSDualHttpBinding_IService"
-                                    Dim newBinding As New WSDualHttpBindingElement(bindingName) With
-                                        {
+                                    ' Name and address are set through properties, as the constructors that take them
+                                    ' do, because Mono's System.ServiceModel lacks those constructors.
+                                    Dim newBinding As New WSDualHttpBindingElement() With
+                                        {.Name = bindingName,
                                          .MaxReceivedMessageSize = 2147483647}
                                     bindings.Bindings.RemoveAt(bindingName)
                                     bindings.Bindings.Add(newBinding)
@@ -1107,10 +1109,10 @@ Optional ByRef fileList As List(Of String) = Nothing, Optional updateConfigFiles
 
                                     If Not existingMemberNames.Contains(bindingName) Then
                                         Dim xpBinding As ChannelEndpointElement =
-                                            New ChannelEndpointElement(
-                                                New System.ServiceModel.EndpointAddress(
-                                                    "http://localhost:8000/QBOService/service"),
-                                                "CalvoVan.IService") With {.Name = bindingName, .Binding = "wsDualHttpBinding", .BindingConfiguration = bindingName}
+                                            New ChannelEndpointElement() With {
+                                                .Address = New System.ServiceModel.EndpointAddress(
+                                                    "http://localhost:8000/QBOService/service").Uri,
+                                                .Contract = "CalvoVan.IService", .Name = bindingName, .Binding = "wsDualHttpBinding", .BindingConfiguration = bindingName}
                                         endpoints.Add(xpBinding)
                                     End If
 
