@@ -314,6 +314,9 @@ Public Enum gLicenseTypes
     MSSBFBase = AcctMSSBF
     IntacctBase = AcctIntacct
     QBOBase = AcctQBO
+    ' Names 011 MISrcDbManager (SetLicenses, RenewLicenses) reads for the assignable user licences.
+    License_System_User = Users
+    giLicensedUser = Users
 
 End Enum
 

@@ -200,6 +200,7 @@ Public Enum gTableProtocol
     Detail = 2
     Super = 3
     Batch = 4
+    ts_Detail = Detail ' 011 Source
 End Enum
 
 ''' <summary>

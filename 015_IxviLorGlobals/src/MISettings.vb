@@ -593,5 +593,8 @@ Public Class MISettings
         BackupDir ' 009 IxviLorDBConfig.backupDir, 011 RestoreBackup
         DBLoginTimeout ' 009 IxviLorDBConfig.loginTimeout
         ConstSecretKey ' 009 MIServerLicenseProvider: the MAC address a licence is bound to
+        sbmhostwsroot ' 003 UpdaterUtility: root URL of the host that serves updates
+        DataDir ' 011 MISrcDbManager.GetDBInstanceDir: data folder beside which an Azure server's backups go
+        mi_hwkey ' 011 MISrcDbManager.GetHardwareKey: the hardware key the server was activated with
     End Enum
 End Class

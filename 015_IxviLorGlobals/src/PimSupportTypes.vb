@@ -215,6 +215,7 @@ Public Enum gPODefaultDetailLocation As Byte
     POHeader = 0
     <StringValue("Item Preferred")> _
     ItemPreferred = 1
+    Details = ItemPreferred ' 003 MIConfigManager's default: each detail takes its item's location
 End Enum
 #End Region
 

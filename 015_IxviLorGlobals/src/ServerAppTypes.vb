@@ -33,6 +33,25 @@ Public Enum gErrLevels
     gSevere
     gWarning
     gInformational
+    [Error] = gSevere ' 011 MI.Sys.MIDBMgr.vb
+End Enum
+
+''' <summary>
+''' Error row priorities of the server's database admin operations (011 MISrcDbManager): 0 stops
+''' the operation as invalid, 2 reports a failed step.
+''' </summary>
+Public Enum ErrorTypes
+    VALIDATION_ERR = 0
+    MISC_GENERIC_ERR = 2
+End Enum
+
+''' <summary>
+''' Error row priorities of the sample data load (011 MISrcDbManager): 0 a system error that ends
+''' the load, 1 a failed table.
+''' </summary>
+Public Enum gErrLevel
+    glSystemERR = 0
+    glUSERERR = 1
 End Enum
 
 Public Enum gDatabaseFileStorageLocation As Byte
@@ -59,6 +78,7 @@ Public Enum gDatabaseServerType As Byte
     None = Undefined
     Remote = RemoteSQL
     AzureSQL = Azure
+    AzureCloudServerDatabase = Azure ' 011 MI.Sys.MIDBMgr.vb
 End Enum
 
 Public Enum gDefaultInfoCenterEXTPage As Byte

@@ -26,6 +26,16 @@ Public Enum gReturnType
     Table = DataTableType
     DataSet = DataSetType
     [Variant] = ScalarType
+    ' Names 011 (MISrcDbManager, MI.Sys.MIDBMgr) reads.
+    DataTable = DataTableType
+    tDataTable = DataTableType
+    DS = DataSetType
+    tDataSet = DataSetType
+    DR = DataReaderType
+    cval = ScalarType
+    tScalar = ScalarType
+    SingleValue = ScalarType
+    [String] = ScalarType
 End Enum
 
 Public Enum gDataTypes

@@ -46,6 +46,19 @@ Namespace DB
             Return mConnections.Values.FirstOrDefault(Function(c) String.Equals(c.mConfig.dbName, companyDBName, StringComparison.OrdinalIgnoreCase))
         End Function
 
+        ''' <summary>
+        ''' Forgets the kept connections to dbName (closing those outside a transaction), so the
+        ''' next getDbConn for it connects anew; 011 calls it when it drops or recreates a database.
+        ''' </summary>
+        Public Shared Sub ClearConnection(ByVal dbName As String)
+            For Each kv In mConnections.ToArray()
+                If String.Equals(kv.Value.mConfig.dbName, dbName, StringComparison.OrdinalIgnoreCase) Then
+                    Dim removed As IxviLorDBConn = Nothing
+                    If mConnections.TryRemove(kv.Key, removed) Then removed.closeCn()
+                End If
+            Next
+        End Sub
+
         Public ReadOnly Property InTransaction As Boolean
             Get
                 Return txn IsNot Nothing

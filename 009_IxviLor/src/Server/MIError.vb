@@ -36,6 +36,21 @@ Namespace Server
         End Sub
 
         ''' <summary>
+        ''' Makes err the error object of the current thread (011's Source and MISrcDbManager start
+        ''' each call with a fresh one).
+        ''' </summary>
+        Public Shared Sub setmError(ByVal err As MIError)
+            mError = err
+        End Sub
+
+        ''' <summary>The number of error rows (011 MISrcDbManager.ReadNames).</summary>
+        Public ReadOnly Property errCount As Integer
+            Get
+                Return errTable.Rows.Count
+            End Get
+        End Property
+
+        ''' <summary>
         ''' Adds one row: priority (0 most severe), the table or class, its friendly name, the key
         ''' of the row or the source, the message, the error code and the exception text.
         ''' </summary>

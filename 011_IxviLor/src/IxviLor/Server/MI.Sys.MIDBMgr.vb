@@ -64,7 +64,7 @@ Partial Public Class MISrcDbManager
         ' AndAlso binds tighter than OrElse: true when no alternate string is given and the
         ' configured server is Azure, or when the alternate string's server type is Azure; a null
         ' mDbConn makes the first part False.
-        Return If(mDbConn?.mConfig.IsAzureServer, False) AndAlso String.IsNullOrWhiteSpace(alternateServerConnectionString) OrElse DB.IxviLorDBConfig.GetServerTypeFromConnectionString(alternateServerConnectionString) = gDatabaseServerType.AzureCloudServerDatabase
+        Return If(mDbConn?.mConfig.IsAzureServer, False) AndAlso String.IsNullOrWhiteSpace(alternateServerConnectionString) OrElse IxviLor.DB.IxviLorDBConfig.GetServerTypeFromConnectionString(alternateServerConnectionString) = gDatabaseServerType.AzureCloudServerDatabase
     End Function
     ''' <summary>
     ''' Deletes the target database, recreates it, imports the bacpac, then updates org IDs; each
@@ -118,7 +118,7 @@ Partial Public Class MISrcDbManager
     ''' Returns UndefinedVersion for an empty path, but Nothing with a logged error when the header
     ''' cannot be read, so callers must handle both results.
     ''' </summary>
-    Private Function GetSQLVersionFromBackupFile(dbBackupFilepath As String, Optional alternateConnectionString As String = Nothing) As IxviLor.Globals.SqlServerVersion
+    Private Function GetSQLVersionFromBackupFile(dbBackupFilepath As String, Optional alternateConnectionString As String = Nothing) As SqlServerVersion
         Const metaDataDB As String = "master"
 
         If String.IsNullOrEmpty(dbBackupFilepath) Then Return SqlServerVersions.UndefinedVersion

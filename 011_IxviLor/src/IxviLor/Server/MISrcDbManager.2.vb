@@ -135,7 +135,7 @@ Partial Public Class MISrcDbManager
         ' Azure SQL Database is switched to RESTRICTED_USER rather than SINGLE_USER; in either
         ' mode ROLLBACK IMMEDIATE rolls back and disconnects other sessions, so their connections
         ' do not block the DROP.
-        If DB.IxviLorDBConn.getDbConn("master", True, Nothing, "").mConfig.IsAzureServer Then singleUserMode = "RESTRICTED_USER"
+        If IxviLor.DB.IxviLorDBConn.getDbConn("master", True, Nothing, "").mConfig.IsAzureServer Then singleUserMode = "RESTRICTED_USER"
         Try
             Dim alternateConnectionString As String = If(param.Length > 1,
                         param(1),
@@ -184,7 +184,7 @@ Partial Public Class MISrcDbManager
                 ' When no connection string was supplied or configured, the decrypted main
                 ' connection string setting is used only to name the server in the error message.
                 If String.IsNullOrEmpty(cn) Then
-                    cn = IxviLor.Globals.MIGlobalUtils.GetDecryptedConnectionString(IxviLor.Globals.MISettings.GetValue(IxviLor.Globals.MISettings.SettingName.CNString, Nothing))
+                    cn = IxviLor.Globals.MIGlobalUtils.GetDecryptedConnectionString(IxviLor.Globals.MISettings.GetValue(IxviLor.Globals.MISettings.SettingName.gAutoConnectString, Nothing))
                 End If
                 Dim server As String = IxviLorDBConfig.GetServerNameFromConnectionString(cn)
                 'Database does not exist
@@ -365,8 +365,8 @@ Partial Public Class MISrcDbManager
                 Case ".dat"
                     ' Lazy defers both version lookups, so they run only if the Azure and
                     ' remote-server checks below pass.
-                    Dim backupVersion As New Lazy(Of SqlServerVersion)(Function() GetBackupSqlServerVersion(backupPath, alternateConnectionString))
-                    Dim serverVersion As New Lazy(Of SqlServerVersion)(Function() GetSqlServerVersion(conn))
+                    Dim backupVersion As New Lazy(Of SqlServerVersion)(Function() GetSQLVersionFromBackupFile(backupPath, alternateConnectionString))
+                    Dim serverVersion As New Lazy(Of SqlServerVersion)(Function() GetCurrentSQLServerVersion(alternateConnectionString))
                     If conn.mConfig.IsAzureServer Then
                         Dim cParam = String.Format("db: {0}", dbMaster)
                         mErr.InsertErrRow(1, "MISrcDbManager", "RestoreBackup", cParam, "Restoring DAT files is not supported while connected to Azure!", 0, Nothing)
@@ -466,7 +466,7 @@ Partial Public Class MISrcDbManager
                         ' The flag is set before the thread starts, so status polls and repeated
                         ' requests see the restore as running straight away.
                         _backupRestore.InProgress.AddOrUpdate(dbName, True, Function(oldKey, oldValue) True)
-                        Dim restoreThread As New Thread(Sub() RestoreBacpac(dbName, backupPath, alternateConnectionString, fromAzure, editionSettings))
+                        Dim restoreThread As New Thread(Sub() RestoreFromBacpac(backupPath, dbName, alternateConnectionString, conn.mConfig.connStr, editionSettings, fromAzure))
                         restoreThread.Start()
                         ' Returns while the thread is still running; the Finally block resumes
                         ' push alerts and closes the connection at this point, not when the

@@ -246,7 +246,7 @@ Partial Public Class MISrcDbManager
             updCmd &= ", poIdInc = 1, woIdInc = 1, moIdInc = 1, lotIdInc = 1, srlIdInc = 1"
             updCmd &= " WHERE orgId = 'MISAMPCO'"
             Try
-                Me(targetDb, useSuper).ExecuteNonQuery(updCmd)
+                Me(targetDb, useSuper).ExecuteNonQuery(updCmd, CommandType.Text)
             Catch exIns As Exception
                 Dim DescITem As String = "db: " & targetDb
                 mErr.InsertErrRow(gErrLevel.glUSERERR, "MISrcDbManager", "LoadSampleData", DescITem, "", 0, exIns.Message)
@@ -423,7 +423,7 @@ Partial Public Class MISrcDbManager
         ds.Tables.Add(dt)
         Try
             ' An empty or whitespace setting falls back to the database instance directory.
-            Dim path As String = MISettings.GetValue(MISettings.SettingName.BackupFilePath)
+            Dim path As String = MISettings.GetValue(MISettings.SettingName.BackupDir)
             If String.IsNullOrWhiteSpace(path) Then path = GetDBInstanceDir(True, Nothing)
             ' Every file in the folder is listed, whatever its extension; the Azure list keeps
             ' only .bacpac files.

@@ -413,7 +413,7 @@ Partial Public Class MISrcDbManager
     ' Modified from http://en.wikipedia.org/wiki/RijndaelManaged
     Dim Key (0 To 31) As Byte
     Dim Vector (0 To 15) As Byte
-    Dim key2 As Object = ZenveNorClient.GetValue(ZenveNorClient.ReqKey.bi, Nothing)
+    Dim key2 As Object = ZenveNorClient.GetValue(ZenveNorClient.ReqKey.EnDe_SBM, Nothing)
     key2 = Text.Encoding.UTF8.GetString(Convert.FromBase64String(CStr(key2)))
 
     ' Create Key/Vector

@@ -9,6 +9,9 @@ Imports IxviLor.Globals
 Namespace IxviLor.Server
 Partial Public Class MISrcDbManager
 
+    ' Another version of CheckForceExpireResult, with reversed values: MISrcDbManager.8.vb holds
+    ' the one its CheckForceExpire returns and RenewLicenses reads, so this one stays out of the build.
+#If False Then
     ''' <summary>
     ''' Private, so only this class uses it; with no values given, expired is 0, aboutToExpire 1 and
     ''' notExpired 2.
@@ -18,6 +21,7 @@ Partial Public Class MISrcDbManager
         aboutToExpire
         notExpired
     End Enum
+#End If
 
     ''' <summary>
     ''' Any Sub taking a message and a completion percentage can serve as this callback.

@@ -14,7 +14,7 @@ Namespace IxviLor.Server
 Partial Public Class MISrcDbManager
     Private SBMRegServiceUrl As String
     Private mSession As IxviLor.Globals.MISession = Globals.MISession.getCurrentSession
-    Private mDbConn As IxviLor.DB.IxviLorDBConn = DB.IxviLorDBConn.getDbConn
+    Private mDbConn As IxviLor.DB.IxviLorDBConn = IxviLor.DB.IxviLorDBConn.getDbConn
     Private mErr As MIError = MIError.getmError
     Private mLangDll As String
     Private ReadOnly _backupRestore As BackupRestore = BackupRestore.Instance
@@ -51,7 +51,7 @@ Partial Public Class MISrcDbManager
         End If
     End Sub
 
-    Default Private ReadOnly Property GetDBClass(ByVal dbName As String, Optional alternateConnectionString As String = Nothing,
+    Default Friend ReadOnly Property GetDBClass(ByVal dbName As String, Optional alternateConnectionString As String = Nothing,
                              Optional processName As String = "") As DBBaseClass
         Get
             If mSession Is Nothing OrElse mSession.ClientMAC Is Nothing OrElse mSession.ID Is Nothing OrElse IxviLorDBConfig.IsConnectionStringValid(alternateConnectionString) Then
@@ -62,7 +62,7 @@ Partial Public Class MISrcDbManager
             Dim conId As String = IxviLorDBConfig.GetConnectionID(dbName, mSession.sUserId, mSession.ClientMAC, mSession.IDWithoutHyphens, processName, Nothing)
             Dim i As Integer = 1
             Dim connectionId As String
-            Dim onAzure1 As Boolean = IxviLorDBConfig.ConnectionIsToAzureServer(MIGlobalUtils.GetDecryptedConnectionString(MISettings.GetValue(MISettings.SettingName.IDS_SRC_CONN)), mSession)
+            Dim onAzure1 As Boolean = IxviLorDBConfig.ConnectionIsToAzureServer(MIGlobalUtils.GetDecryptedConnectionString(MISettings.GetValue(MISettings.SettingName.gAutoConnectString)), mSession)
             Dim isWebServices As Boolean = mSession IsNot Nothing AndAlso mSession.UseWS
             Do
                 connectionId = $"{conId}{i}"
@@ -327,7 +327,7 @@ Partial Public Class MISrcDbManager
 
             q.Append(String.Format("CREATE DATABASE [{0}]", dbName.Replace("]", "]]")))
 
-            Dim onAzure As Boolean = IxviLorDBConfig.ConnectionIsToAzureServer(If(IxviLorDBConfig.IsConnectionStringValid(ba), ba, MIGlobalUtils.GetDecryptedConnectionString(MISettings.GetValue(MISettings.SettingName.IDS_SRC_CONN))), mSession)
+            Dim onAzure As Boolean = IxviLorDBConfig.ConnectionIsToAzureServer(If(IxviLorDBConfig.IsConnectionStringValid(ba), ba, MIGlobalUtils.GetDecryptedConnectionString(MISettings.GetValue(MISettings.SettingName.gAutoConnectString))), mSession)
             If onAzure Then
                 If azureEditionSettings Is Nothing Then
                     azureEditionSettings = AzureDefaultDatabaseEditionSettings.Basic

@@ -1310,6 +1310,133 @@ Namespace IxviLor.Server
         End Sub
 
 
+        '---------------------------------------------------------------------
+        'Reads of the client component in local mode (the web service's
+        'read operations call them too). Each goes to the listed table's
+        'class, then to its explicit detail tables joined to the rows read.
+        '---------------------------------------------------------------------
+        Public Function SrcRead(Optional ByVal initializing As Boolean = False) As DataSet
+            Return ReadListed(Nothing, Function(tbl, info) tbl.xxxRead(initializing))
+        End Function
+
+        Public Function SrcGetFirst(ByVal tblName As String, ByVal pageSize As Integer, ByVal filter As String) As DataSet
+            Return ReadListed(tblName, Function(tbl, info) tbl.xxxGetFirst(pageSize, filter))
+        End Function
+
+        Public Function SrcGetLast(ByVal tblName As String, ByVal pageSize As Integer, ByVal filter As String) As DataSet
+            Return ReadListed(tblName, Function(tbl, info) tbl.xxxGetLast(pageSize, filter))
+        End Function
+
+        Public Function SrcGetNext(ByVal tblName As String, ByVal keyVals() As Object, ByVal pageSize As Integer, ByVal filter As String, Optional ByVal repLastLine As Boolean = True) As DataSet
+            Return ReadListed(tblName, Function(tbl, info) tbl.xxxGetNext(keyVals, pageSize, filter, repLastLine))
+        End Function
+
+        Public Function SrcGetPrev(ByVal tblName As String, ByVal keyVals() As Object, ByVal pageSize As Integer, ByVal filter As String, Optional ByVal repLastLine As Boolean = True) As DataSet
+            Return ReadListed(tblName, Function(tbl, info) tbl.xxxGetPrev(keyVals, pageSize, filter, repLastLine))
+        End Function
+
+        Public Function SrcRefresh(ByVal tblName As String, ByVal keyVals() As Object, ByVal pageSize As Integer, ByVal filter As String) As DataSet
+            Return ReadListed(tblName, Function(tbl, info) tbl.xxxRefresh(keyVals, pageSize, filter))
+        End Function
+
+        Public Function SrcReadOne(ByVal tblName As String, ByVal fldValues() As Object, Optional ByVal useCache As Boolean = False, Optional ByVal cacheSlidingExpirationSeconds As Double = 5) As DataSet
+            Return ReadListed(tblName, Function(tbl, info) tbl.xxxReadOne(info.KeyIndex, fldValues, useCache, cacheSlidingExpirationSeconds))
+        End Function
+
+        'DetailFilter holds "TABLE|filter" entries for the explicit details
+        Public Function SrcGetRecSearch(ByVal tblName As String, ByVal search As String, ByVal detailFilter() As String,
+                                        Optional ByVal groupByFields As String = Nothing, Optional ByVal useCache As Boolean = False,
+                                        Optional ByVal cacheSlidingExpirationSeconds As Double = 5, Optional ByVal addWhereToFilter As Boolean = True,
+                                        Optional ByVal removeDuplicateRecords As Boolean = False) As DataSet
+            SetDetailFilters(detailFilter)
+            Return ReadListed(tblName, Function(tbl, info) tbl.TblGetData(info.KeyIndex, info.KeyOrder, search, False, groupByFields, useCache,
+                                                                          cacheSlidingExpirationSeconds, addWhereToFilter, removeDuplicateRecords))
+        End Function
+
+        'One row (tblName, recCount) for the table, then one for each explicit detail
+        Public Function SrcGetCountSearch(ByVal tblName As String, ByVal search As String, ByVal detailFilter() As String,
+                                          Optional ByVal useCache As Boolean = False, Optional ByVal cacheSlidingExpirationSeconds As Double = 5) As DataSet
+            Return SearchSummary(tblName, detailFilter, "recCount", GetType(Integer),
+                                 Function(tbl, info) tbl.TblGetCountData(info.KeyIndex, info.KeyOrder, search, False, useCache, cacheSlidingExpirationSeconds),
+                                 AddressOf BuildCountExplicitList)
+        End Function
+
+        'One row (tblName, query) for the table, then one for each explicit detail
+        Public Function SrcGetSearchFullQuery(ByVal tblName As String, ByVal search As String, ByVal detailFilter() As String) As DataSet
+            Return SearchSummary(tblName, detailFilter, "query", GetType(String),
+                                 Function(tbl, info) tbl.TblGetDataFullQuery(info.KeyIndex, info.KeyOrder, search, False),
+                                 AddressOf BuildQueriesExplicitList)
+        End Function
+
+        Private Delegate Sub ExplicitListBuilder(ByVal i As Integer, ByVal tblClass As Object, ByRef ds As DataSet)
+
+        'Reads tblName (Nothing: every listed table) and its explicit details
+        Private Function ReadListed(ByVal tblName As String, ByVal read As Func(Of Object, IxviLor.Globals.gInfoTable, Object)) As DataSet
+            Dim ds As New DataSet, tblClass As Object, rds As DataSet
+
+            Me.mErr.ClearErrTable()
+            ds.EnforceConstraints = False
+            For i As Integer = 0 To mComposeInfo.Length - 1
+                If tblName IsNot Nothing AndAlso mComposeInfo(i).TableName <> tblName.ToUpper Then Continue For
+                tblClass = FetchClass(mComposeInfo(i).TableName, mComposeInfo(i).FKList, mComposeInfo(i).PermissionOverrides)
+                If tblClass Is Nothing Then
+                    ds.Tables.Clear()
+                    Exit For
+                End If
+                tblClass.mComposeInfo = mComposeInfo
+                CreateRelatedCalculatedFieldTables(tblClass)
+                rds = read(tblClass, mComposeInfo(i))
+                If rds IsNot Nothing Then
+                    ds.Merge(rds, False)
+                End If
+                If ds.Tables.Contains(mComposeInfo(i).TableName) Then
+                    BuildExplicitList(i, tblClass, ds)
+                End If
+            Next
+
+            ds.Merge(Me.mErr.errTable)
+            Return ds
+        End Function
+
+        Private Function SearchSummary(ByVal tblName As String, ByVal detailFilter() As String, ByVal valueColumn As String, ByVal valueType As Type,
+                                       ByVal getValue As Func(Of Object, IxviLor.Globals.gInfoTable, Object), ByVal buildDetails As ExplicitListBuilder) As DataSet
+            Dim ds As New DataSet, tblClass As Object
+            Dim summary As DataTable = ds.Tables.Add(valueColumn)
+            summary.Columns.Add("tblName", GetType(String))
+            summary.Columns.Add(valueColumn, valueType)
+
+            Me.mErr.ClearErrTable()
+            SetDetailFilters(detailFilter)
+            For i As Integer = 0 To mComposeInfo.Length - 1
+                If mComposeInfo(i).TableName = tblName.ToUpper Then
+                    tblClass = FetchClass(mComposeInfo(i).TableName, mComposeInfo(i).FKList, mComposeInfo(i).PermissionOverrides)
+                    If tblClass IsNot Nothing Then
+                        tblClass.mComposeInfo = mComposeInfo
+                        CreateRelatedCalculatedFieldTables(tblClass)
+                        summary.Rows.Add(tblName, getValue(tblClass, mComposeInfo(i)))
+                        If mErr.errTable.Rows.Count = 0 Then
+                            buildDetails(i, tblClass, ds)
+                        End If
+                    End If
+                    Exit For
+                End If
+            Next
+
+            ds.Merge(Me.mErr.errTable)
+            Return ds
+        End Function
+
+        Private Sub SetDetailFilters(ByVal detailFilter() As String)
+            DetailFiltersHash.Clear()
+            If detailFilter Is Nothing Then Return
+            For Each entry As String In detailFilter
+                Dim sep As Integer = entry.IndexOf("|"c)
+                If sep > 0 Then
+                    DetailFiltersHash(entry.Substring(0, sep).ToUpper) = entry.Substring(sep + 1)
+                End If
+            Next
+        End Sub
+
     End Class
 
 End Namespace

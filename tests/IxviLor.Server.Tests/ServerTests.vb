@@ -1,0 +1,85 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports IxviLor.Globals
+Imports IxviLor.Security
+Imports IxviLor.Server
+Imports Xunit
+
+''' <summary>
+''' Runs without SQL Server: the server login in the MIConfig file points at a port of this
+''' machine that nothing listens on. The caller is set up as the client component does in
+''' "[LOCAL]" mode, through MIPrincipal with its token. The settings touched are put back.
+''' </summary>
+Public Class ServerTests
+    Implements IDisposable
+
+    Private ReadOnly _saved As String = MISettings.GetValue(MISettings.SettingName.gAutoConnectString)
+    Private ReadOnly _server As String
+
+    Public Sub New()
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        _server = String.Format("127.0.0.1,{0}", CType(listener.LocalEndpoint, IPEndPoint).Port)
+        listener.Stop()
+        MISettings.SetValue(MISettings.SettingName.gAutoConnectString, String.Format("server={0};uid=sa;pwd=secret;Connect Timeout=1;", _server))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        MISession.setCurrentSession(Nothing)
+        If _saved Is Nothing Then MISettings.RemoveSetting(MISettings.SettingName.gAutoConnectString) Else MISettings.SetValue(MISettings.SettingName.gAutoConnectString, _saved)
+    End Sub
+
+    ''' <summary>The client's token: user|org|lang|dllPrefix|pwd|mac|capabilities|session start|session id.</summary>
+    Private Shared Function Token(orgId As String) As String
+        Return String.Format("ADMIN|{0}|ENG|MILANG|pw|AABBCCDDEEFF||2024,1,2,3,4,5|sid-1", orgId)
+    End Function
+
+    ''' <summary>A new caller on this thread, with no errors left from an earlier call.</summary>
+    Private Shared Sub LogIn(orgId As String)
+        MIError.setmError(New MIError)
+        Thread.CurrentPrincipal = New MIPrincipal(New MIIdentity("ADMIN"), "pw", Token(orgId), "[LOCAL]")
+    End Sub
+
+    Private Shared Function ErrorMessages(ds As DataSet) As String()
+        Return (From row As DataRow In ds.Tables("Errors").Rows Select CStr(row("ERRMSG")) & " " & If(TypeOf row("EXCEPTION_MSG") Is String, CStr(row("EXCEPTION_MSG")), "")).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub DBExistsAgainstAServerThatDoesNotAnswerReportsTheDatabaseMissing()
+        LogIn("CO1")
+        Dim ds As DataSet = New MISrcDbManager().SrcLocalDbAdminService("NEWCO", gAdminOps.CheckIfDBExists, Nothing, Token("CO1"))
+
+        Assert.Equal("CO1", CType(MISession.getCurrentSession(), MISession).sOrgId)
+        Assert.Contains(ErrorMessages(ds), Function(m) m.StartsWith(String.Format("The database NEWCO does not exist on server {0}.", _server)))
+    End Sub
+
+    <Fact>
+    Public Sub CreateDBIsRefusedToACompanyUserAndReportsTheServerErrorToTheSystemUser()
+        LogIn("CO1")
+        Dim refused As DataSet = New MISrcDbManager().SrcDbAdminService("NEWCO", gAdminOps.CreateDB, Nothing)
+        Assert.Contains("You do not have permission to run this database administration task. ", ErrorMessages(refused))
+        Assert.DoesNotContain(ErrorMessages(refused), Function(m) m.Contains("CREATE DATABASE"))
+
+        LogIn("MISBMM64")
+        Dim failed As DataSet = New MISrcDbManager().SrcDbAdminService("NEWCO", gAdminOps.CreateDB, Nothing)
+        Assert.Contains(ErrorMessages(failed), Function(m) m.StartsWith("The database reported an error.") AndAlso m.Contains("CREATE DATABASE [NEWCO]"))
+    End Sub
+
+    <Fact>
+    Public Sub SourceReadOfATableWhoseClassCannotBeLoadedReturnsTheLoadError()
+        LogIn("CO1")
+        Dim info As New gInfoTable With {.TableName = "miitem"}
+        Dim source As New Source(New Object() {info})
+
+        Dim ds As DataSet = source.SrcRead(False)
+        Dim row As DataRow = ds.Tables("Errors").Rows(0)
+        Assert.Equal("MIITEM", row("TABLE"))
+        Assert.Contains("IxviLor.TblSpecificClasses", CStr(row("ERRMSG")))
+        Assert.Equal(1, ds.Tables.Count)
+
+        Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Function() source.SrcGetRowCount("MIITEM", Nothing))
+        Assert.Equal("Problem accessing MIITEM", ex.Message)
+    End Sub
+
+End Class
