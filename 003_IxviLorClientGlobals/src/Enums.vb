@@ -1,5 +1,8 @@
 Imports System.Collections.Generic
 
+' The types from here down to gPermissions repeat 015's IxviLor.Globals ones, which are as full or
+' fuller and are the copies built; the gPermissions Structure (an Enum in 015) and FinderTypes stay.
+#If ClientGlobalsRepeats Then
 Public Enum ExportImportFileFormats
     Excel
     Single_CSV_File
@@ -563,6 +566,8 @@ Public Enum gAccessResource
     MIXCRU
 End Enum
 
+#End If
+
 ''' <summary>
 ''' Stores data obtained from user and program options
 ''' privileges related to a specific function.
@@ -610,3 +615,15 @@ Public Structure gPermissions
         End Set
     End Property
 End Structure
+
+''' <summary>
+''' Which finder asks MIUtils.FinderDispFields for its columns, where one table serves several.
+''' NONE is the plain finder of the table.
+''' </summary>
+Public Enum FinderTypes
+    NONE = 0
+    ''' <summary>MIBOMH finder for components and accessories ("0=MIBOMs" in FinderDispFields).</summary>
+    MIBOMH_COMPONENT = 0
+    ''' <summary>MISLNH finder from a serial/lot detail: the item column comes first, as type 1 gives for MIQSUP and MIQMFG.</summary>
+    MISLND = 1
+End Enum

@@ -395,9 +395,9 @@ Public Class MIAppSettings
             If MIGlobalUtils.RunningInDebugConfiguration() Then
                 ' A debug configuration selects the development client id. The serial number is
                 ' passed through unchanged to the key manager.
-                Return ZenveNorClient.GetValue(ZenveNorClient.ReqKey.QBO_DEV_CLIENTID, serNum)
+                Return ZenveNorClient.GetValue(ZenveNorClient.ReqKey.Dev_QBOClientId, serNum)
             Else
-                Return ZenveNorClient.GetValue(ZenveNorClient.ReqKey.QBO_CLIENTID, serNum)
+                Return ZenveNorClient.GetValue(ZenveNorClient.ReqKey.SRN_QBOClientId, serNum)
             End If
         End Get
     End Property
@@ -411,9 +411,9 @@ Public Class MIAppSettings
             If MIGlobalUtils.RunningInDebugConfiguration() Then
                 ' This uses the same debug or release pairing as QBOClientId, so the id and the
                 ' secret always come from the same configuration.
-                Return ZenveNorClient.GetValue(ZenveNorClient.ReqKey.QBO_DEV_CLIENTSECRET, serNum)
+                Return ZenveNorClient.GetValue(ZenveNorClient.ReqKey.Dev_QBOClientSecret, serNum)
             Else
-                Return ZenveNorClient.GetValue(ZenveNorClient.ReqKey.QBO_CLIENTSECRET, serNum)
+                Return ZenveNorClient.GetValue(ZenveNorClient.ReqKey.SRN_QBOClientSecret, serNum)
             End If
         End Get
     End Property
@@ -439,7 +439,7 @@ Public Class MIAppSettings
     Public Shared ReadOnly Property QBOSecurityKey(Optional serNum As String = vbNullString) As String
         Get
             ' need to decyrpt the value stored in ZenveNor
-            Return ZenveNorClient.GetValue(ZenveNorClient.ReqKey.QBO_SECURITYKEY, serNum)
+            Return ZenveNorClient.GetValue(ZenveNorClient.ReqKey.SRN_QBOSecurityKey, serNum)
         End Get
     End Property
 

@@ -377,7 +377,7 @@ Public Class MIConfigManager
             End If
             ' An empty stored value skips decryption and reads back as String.Empty.
             If String.IsNullOrEmpty(encryptedValue) = False Then
-                Return Security.EncDec.PWDecrypt(encryptedValue, Nothing)
+                Return EncDec.PWDecrypt(encryptedValue, Nothing)
             Else
                 Return String.Empty
             End If
@@ -387,7 +387,7 @@ Public Class MIConfigManager
             ' An empty key is stored as an empty string without encryption, which pairs with
             ' the getter's empty check.
             If String.IsNullOrEmpty(value) = False Then
-                valueToSave = Security.EncDec.PWEncrypt(value, Nothing)
+                valueToSave = EncDec.PWEncrypt(value, Nothing)
             Else
                 valueToSave = String.Empty
             End If

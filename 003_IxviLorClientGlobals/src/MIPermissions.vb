@@ -29,6 +29,21 @@ Public Class MIPermissions
     Public rmlocal As System.Resources.ResourceManager = New ResourceManager("IxviLor.ClientGlobals.Res" & sLang, assem)
 
     ''' <summary>
+    ''' The licences (for CheckLicense) and permissions (for the session's PermList) that the
+    ''' client checks by name, at the numbers of gLicenseTypes and of the gPermissions enum.
+    ''' </summary>
+    Public Enum Permissions
+        EXTLicense = gLicenseTypes.EXT
+        WebServiceCalls = gLicenseTypes.APIuse
+        LotTracking = gLicenseTypes.SLT
+        VideoTraining = gLicenseTypes.VideoTraining
+        StandardHelp = gLicenseTypes.StandardSupport
+        PriorityHelp = gLicenseTypes.PrioritySupport
+        PeerHelp = gLicenseTypes.PeerSupport
+        AccessCosts = IxviLor.Globals.gPermissions.ShowCosts
+    End Enum
+
+    ''' <summary>
     ''' Checks user permissions for sub-procedures.
     ''' </summary>
     ''' <param name="columnName">Required, the column name</param>

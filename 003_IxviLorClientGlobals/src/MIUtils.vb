@@ -20,8 +20,8 @@ Imports Newtonsoft.Json.Linq
 
 Public Class MIUtils
 
-    Private Shared _apiHeartbeatTimer As Timer
-    Private Shared _accountingIntegrationInactivityTimer As Timer
+    Private Shared _apiHeartbeatTimer As System.Windows.Forms.Timer
+    Private Shared _accountingIntegrationInactivityTimer As System.Windows.Forms.Timer
 
     Public Enum CheckForUpdateResult
         serverNotFound
@@ -165,7 +165,7 @@ Public Class MIUtils
     ''' </summary>
     ''' <remarks></remarks>
     <ThreadStatic()> _
-    Public Shared TimeoutTimer As Timer = Nothing
+    Public Shared TimeoutTimer As System.Windows.Forms.Timer = Nothing
     ''' <summary>
     ''' This method expects a session, to automate it's detection please review other 
     ''' functions that use getCurrentSession and attempt to adopt. 
@@ -177,7 +177,7 @@ Public Class MIUtils
             TimeoutTimer.Stop()
             TimeoutTimer.Dispose()
         End If
-        TimeoutTimer = New Timer
+        TimeoutTimer = New System.Windows.Forms.Timer
         Dim actualSession As MISession = session
         If (actualSession Is Nothing) Then
             actualSession = MISession.getCurrentSession
@@ -206,7 +206,7 @@ Public Class MIUtils
             _apiHeartbeatTimer.Dispose()
         End If
 
-        _apiHeartbeatTimer = New Timer With {
+        _apiHeartbeatTimer = New System.Windows.Forms.Timer With {
             .Interval = TimeSpan.FromSeconds(intervalSeconds).TotalMilliseconds
         }
 
@@ -236,7 +236,7 @@ Public Class MIUtils
             RemoveHandler _accountingIntegrationInactivityTimer.Tick, AddressOf AccountingIntegrationInactivityHandler
         End If
 
-        _accountingIntegrationInactivityTimer = New Timer With {
+        _accountingIntegrationInactivityTimer = New System.Windows.Forms.Timer With {
             .Interval = TimeSpan.FromSeconds(intervalSeconds).TotalMilliseconds
         }
 
@@ -421,7 +421,7 @@ Public Class MIUtils
         End Try
 
         Dim serverBaseUrl As String
-        Dim session As IxviLor.ClientGlobals.MISession = IxviLor.ClientGlobals.MISession.getCurrentSession
+        Dim session As IxviLor.Globals.MISession = IxviLor.Globals.MISession.getCurrentSession
 
         If session.serverURL = "[LOCAL]" OrElse session.IsAzureServer Then
 
@@ -439,7 +439,7 @@ Public Class MIUtils
     End Function
 
     Public Shared Function GetEXTChartURL(ByVal dashboardAlertID As String) As String
-        Dim session As IxviLor.ClientGlobals.MISession = IxviLor.ClientGlobals.MISession.getCurrentSession
+        Dim session As IxviLor.Globals.MISession = IxviLor.Globals.MISession.getCurrentSession
 
         Return String.Format("{0}?dashboardAlertID={1}&company={2}&userID={3}", GetEXTBaseUrl("index.html"),
                              dashboardAlertID, session.sOrgId, session.sUserId)
@@ -2496,7 +2496,7 @@ Public Class MIUtils
     ''' </summary>
     ''' <returns></returns>
     Public Shared Function SessionIsConnectedToAzure() As Boolean
-        Dim session As MISession = IxviLor.ClientGlobals.MISession.getCurrentSession
+        Dim session As MISession = IxviLor.Globals.MISession.getCurrentSession
         If Not session Is Nothing Then
             If session.IsAzureServer Then
                 Return True

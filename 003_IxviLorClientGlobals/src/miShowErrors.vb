@@ -6,7 +6,7 @@ Public Class MIShowErrors
     Private errorTable As DataTable
     Private assem As Reflection.Assembly
     Private sLang As String
-    Private rmlocal As Resources.ResourceManager
+    Private rmlocal As System.Resources.ResourceManager
 
     Private helpIndex As String
     Private showingDetails As Object
@@ -18,7 +18,7 @@ Public Class MIShowErrors
 
         assem = Me.GetType().Assembly
         sLang = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper()
-        rmlocal = New Resources.ResourceManager("IxviLor.ClientGlobals.Res" & sLang, assem)
+        rmlocal = New System.Resources.ResourceManager("IxviLor.ClientGlobals.Res" & sLang, assem)
 
         helpIndex = IxviLor.ClientGlobals.HelpIndex.MIShowErrors_base
         showingDetails = False
@@ -148,7 +148,7 @@ Public Class MIShowErrors
 
         assem = Me.GetType().Assembly
         sLang = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper()
-        rmlocal = New Resources.ResourceManager("IxviLor.ClientGlobals.Res" & sLang, assem)
+        rmlocal = New System.Resources.ResourceManager("IxviLor.ClientGlobals.Res" & sLang, assem)
 
         helpIndex = IxviLor.ClientGlobals.HelpIndex.MIShowErrors_base
         showingDetails = False

@@ -202,5 +202,17 @@ Public Module miconst
     Public IDS_REDFLAG_MAIL As Integer = 105
     Public IDS_YELLOWFLAG_MAIL As Integer = 106
 
+    ''' <summary>
+    ''' Mark of a money field: as the first character of a decimal-precision name ("$mdec") it
+    ''' keeps the amount shown to users without cost permission, and in an input mask it stands
+    ''' for the currency symbol. MIUtils.GetNumericFormats reads both.
+    ''' </summary>
+    Public Const gMoney As Char = "$"c
+    ''' <summary>
+    ''' Opens the part of an input mask whose separators and currency symbol follow the user's
+    ''' locale, as in "{LOC}mm/dd/yyyy".
+    ''' </summary>
+    Public Const gLangStartMarker As String = "{LOC}"
+
 End Module
 #End If
