@@ -42,6 +42,8 @@ namespace Infragistics.Win.UltraWinGrid
 
         public UltraGridBase()
         {
+            // Tab goes straight to the view inside; Focus() on the grid hands the focus on to it.
+            SetStyle(ControlStyles.Selectable, false);
             _layout = new UltraGridLayout(this);
             _selected = new SelectedItems(this);
             _colScrollRegion = new ColScrollRegion(this);
@@ -121,7 +123,7 @@ namespace Infragistics.Win.UltraWinGrid
             set
             {
                 if (value == _activeCell) return;
-                if (value != null && value.Row != _activeRow && !SetActiveRow(value.Row, false)) return;
+                if (value != null && value.Row != _activeRow && !SetActiveRow(value.Row, true)) return;
                 CommitEdit();
                 _activeCell = value;
                 SyncCurrentCell();
@@ -163,7 +165,8 @@ namespace Infragistics.Win.UltraWinGrid
 
         private static bool IsList(PropertyDescriptor pd)
         {
-            return typeof(IList).IsAssignableFrom(pd.PropertyType) || typeof(IListSource).IsAssignableFrom(pd.PropertyType);
+            var type = pd.PropertyType;
+            return !type.IsArray && (typeof(IList).IsAssignableFrom(type) || typeof(IListSource).IsAssignableFrom(type));
         }
 
         /// <summary>
@@ -809,20 +812,6 @@ namespace Infragistics.Win.UltraWinGrid
         {
             base.OnGotFocus(e);
             if (!MainView.Focused) MainView.Focus();
-        }
-
-        protected override void OnEnabledChanged(EventArgs e)
-        {
-            base.OnEnabledChanged(e);
-            MainView.Enabled = Enabled;
-            if (DetailView != null) DetailView.Enabled = Enabled;
-        }
-
-        protected override void OnFontChanged(EventArgs e)
-        {
-            base.OnFontChanged(e);
-            MainView.Font = Font;
-            if (DetailView != null) DetailView.Font = Font;
         }
 
         protected override void OnResize(EventArgs e)

@@ -539,6 +539,7 @@ namespace Infragistics.Win.UltraWinGrid
         public bool Exists(string key) { return _columns.Any(x => string.Equals(x.Key, key, StringComparison.OrdinalIgnoreCase)); }
         public bool Contains(UltraGridColumn column) { return _columns.Contains(column); }
 
+        public int Add(string key, bool descending) { return Add(Band.Columns[key], descending, false); }
         public int Add(string key, bool descending, bool groupBy) { return Add(Band.Columns[key], descending, groupBy); }
         /// <summary>Sorts by column too (after the columns already there) and re-sorts the rows.</summary>
         public int Add(UltraGridColumn column, bool descending, bool groupBy)
@@ -573,6 +574,9 @@ namespace Infragistics.Win.UltraWinGrid
             _groupBy.Clear();
             Band.Grid?.OnSortChanged(Band);
         }
+
+        /// <summary>Sorts the rows again by these columns.</summary>
+        public void RefreshSort(bool regroup) { Band.Grid?.OnSortChanged(Band); }
 
         internal bool IsGroupBy(UltraGridColumn column) { return _groupBy.Contains(column); }
         internal bool IsDescending(UltraGridColumn column) { return _descending.TryGetValue(column, out var d) && d; }

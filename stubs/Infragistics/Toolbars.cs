@@ -262,10 +262,10 @@ namespace Infragistics.Win.UltraWinToolbars
 
         private bool Vertical { get { return _dockedPosition == DockedPosition.Left || _dockedPosition == DockedPosition.Right; } }
 
-        /// <summary>The toolbar's length along its tools.</summary>
-        public int Width { get { return Strip == null ? 0 : Vertical ? Strip.Height : Strip.Width; } }
+        /// <summary>The length its tools need along the toolbar.</summary>
+        public int Width { get { return Strip == null ? 0 : Vertical ? Strip.PreferredSize.Height : Strip.PreferredSize.Width; } }
         /// <summary>The toolbar's thickness across its tools.</summary>
-        public int Height { get { return Strip == null ? 0 : Vertical ? Strip.Width : Strip.Height; } }
+        public int Height { get { return Strip == null ? 0 : Vertical ? Strip.PreferredSize.Width : Strip.PreferredSize.Height; } }
     }
 
     public class ToolbarsCollection : IEnumerable<UltraToolbar>
@@ -451,7 +451,7 @@ namespace Infragistics.Win.UltraWinToolbars
             if (tool == null) return false;
             var e = new BeforeShortcutKeyProcessedEventArgs(tool);
             BeforeShortcutKeyProcessed?.Invoke(this, e);
-            if (e.Cancel || !tool.SharedProps.Enabled) return e.Cancel;
+            if (e.Cancel || !tool.SharedProps.Enabled) return false;
             RaiseToolClick(new ToolClickEventArgs(tool));
             return true;
         }
