@@ -152,6 +152,23 @@ Public Class MIProcessManager
         End SyncLock
     End Function
 
+    ''' <summary>
+    ''' The DataSet a finished job left in its entry (010 GetProcessResults), or Nothing for an
+    ''' unknown name or a job that left none.
+    ''' </summary>
+    Public Shared Function GetProcessResult(ByVal strName As String) As System.Data.DataSet
+        If String.IsNullOrEmpty(strName) OrElse ProcessList Is Nothing Then
+            Return Nothing
+        End If
+
+        SyncLock ProcessList
+            If ProcessList.ContainsKey(strName) = False Then
+                Return Nothing
+            End If
+            Return CType(ProcessList(strName), AsynHolder).Result
+        End SyncLock
+    End Function
+
     Public Shared Function GetInfoMsg(ByVal strName As String) As String
         If String.IsNullOrEmpty(strName) Then
             Return ""
@@ -332,4 +349,6 @@ Public Class AsynHolder
     ''' </summary>
     Public ProcessCanceled As Boolean
     Public InfoMsg As String
+    ''' <summary>The DataSet the job leaves when it ends, for GetProcessResult.</summary>
+    Public Result As System.Data.DataSet
 End Class

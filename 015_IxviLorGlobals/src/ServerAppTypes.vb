@@ -34,6 +34,7 @@ Public Enum gErrLevels
     gWarning
     gInformational
     [Error] = gSevere ' 011 MI.Sys.MIDBMgr.vb
+    Success = gInformational ' 010 MISourceComponent.CreateDataSet: a first error row at this level lets the read go on
 End Enum
 
 ''' <summary>

@@ -36,6 +36,8 @@ Public Enum gReturnType
     tScalar = ScalarType
     SingleValue = ScalarType
     [String] = ScalarType
+    ' Name 010 (MISourceComponent.ClientGetPermission) reads.
+    ReaderPrivate = DataReaderType
 End Enum
 
 Public Enum gDataTypes

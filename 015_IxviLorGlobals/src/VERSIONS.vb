@@ -33,6 +33,14 @@ Public Class VERSIONS
     End Function
 
     ''' <summary>
+    ''' Whether the system database (MISBMM64), whose MIOPTN holds its version as text, is at the
+    ''' version this release works with (010 ClientGetPermission).
+    ''' </summary>
+    Public Shared Function SameAsCurrentReleaseDBVersion(version As String) As Boolean
+        Return SameAsCurrentMigrationDBVersion(New Version(version))
+    End Function
+
+    ''' <summary>
     ''' A version brought to its four-part level, the level a migration or downgrade step starts
     ''' from; it converts to and from Version.
     ''' </summary>

@@ -59,6 +59,22 @@ Namespace DB
             Next
         End Sub
 
+        ''' <summary>
+        ''' Forgets the kept connections of the current session's user, whatever the database
+        ''' (closing those outside a transaction); 010 calls it when the user logs out.
+        ''' </summary>
+        Public Shared Sub ClearUserConnections()
+            Dim session As MISession = MISession.getCurrentSession()
+            If session Is Nothing Then Return
+            Dim userPart As String = IxviLorDBConfig.GetConnectionID("", session.sUserId, session.ClientMAC, session.IDWithoutHyphens)
+            For Each kv In mConnections.ToArray()
+                If kv.Key.Contains(userPart) Then
+                    Dim removed As IxviLorDBConn = Nothing
+                    If mConnections.TryRemove(kv.Key, removed) Then removed.closeCn()
+                End If
+            Next
+        End Sub
+
         Public ReadOnly Property InTransaction As Boolean
             Get
                 Return txn IsNot Nothing

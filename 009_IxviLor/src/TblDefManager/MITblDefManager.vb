@@ -38,6 +38,75 @@ Namespace TblDefManager
         End Function
 
         ''' <summary>
+        ''' Loads the definitions from a DataSet XML file with its schema, one table a table
+        ''' definition; a table's own lists are its extended properties INDEXES (its index strings,
+        ''' each a comma-separated column list, separated by "|"), HEADER_LIST and EXPLICIT_LIST
+        ''' (comma-separated tables) and FK_LIST (";"-separated implicit fields). Without a path
+        ''' the file is TableDefs.xml beside the program; when that file is not there the client
+        ''' has no definitions.
+        ''' </summary>
+        Public Shared Sub LoadFromXML(Optional ByVal path As String = Nothing)
+            If path Is Nothing Then
+                path = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, mTableDefs.DataSetName & ".xml")
+                If Not IO.File.Exists(path) Then Return
+            End If
+            SyncLock mTableDefs
+                mTableDefs.Clear()
+                mTableDefs.Tables.Clear()
+                mTableDefs.ReadXml(path, XmlReadMode.ReadSchema)
+            End SyncLock
+        End Sub
+
+        ''' <summary>The definition of a table (a row a field), or Nothing; asCopy gives a copy to change.</summary>
+        Public Shared Function GetTableDef(ByVal tableName As String, Optional ByVal asCopy As Boolean = False) As DataTable
+            If tableName Is Nothing OrElse Not mTableDefs.Tables.Contains(tableName) Then Return Nothing
+            Return If(asCopy, mTableDefs.Tables(tableName).Copy(), mTableDefs.Tables(tableName))
+        End Function
+
+        ''' <summary>
+        ''' The fields of a table, in definition order, leaving out those whose ATTRIBUTES hold one
+        ''' of excludeAttributes and, when includeAttributes is given, those holding none of it
+        ''' (e.g. "K" for the key fields); Nothing when the table has no definition.
+        ''' </summary>
+        Public Shared Function GetTableColumnNames(ByVal tableName As String, Optional ByVal excludeAttributes As String = Nothing, Optional ByVal includeAttributes As String = Nothing) As String()
+            Dim def As DataTable = GetTableDef(tableName)
+            If def Is Nothing Then Return Nothing
+            Dim names As New List(Of String)
+            For Each row As DataRow In def.Rows
+                Dim attributes As String = If(row.Table.Columns.Contains("ATTRIBUTES") AndAlso Not row.IsNull("ATTRIBUTES"), CStr(row("ATTRIBUTES")), "")
+                If excludeAttributes IsNot Nothing AndAlso attributes.IndexOfAny(excludeAttributes.ToCharArray()) >= 0 Then Continue For
+                If includeAttributes IsNot Nothing AndAlso attributes.IndexOfAny(includeAttributes.ToCharArray()) < 0 Then Continue For
+                names.Add(CStr(row("COLUMN_NAME")))
+            Next
+            Return names.ToArray()
+        End Function
+
+        ''' <summary>The table's index strings (e.g. "CODE" and "CODE,DATE"), or Nothing.</summary>
+        Public Shared Function GetTableIndexes(ByVal tableName As String) As String()
+            Dim indexes As String = GetTableList(tableName, "INDEXES")
+            Return If(indexes Is Nothing, Nothing, indexes.Split("|"c))
+        End Function
+
+        Public Shared Function GetTableHeaderList(ByVal tableName As String) As String
+            Return GetTableList(tableName, "HEADER_LIST")
+        End Function
+
+        Public Shared Function GetTableExplicitList(ByVal tableName As String) As String
+            Return GetTableList(tableName, "EXPLICIT_LIST")
+        End Function
+
+        Public Shared Function GetTableFKList(ByVal tableName As String) As String
+            Return GetTableList(tableName, "FK_LIST")
+        End Function
+
+        ''' <summary>A list of the table's definition (an extended property), "" when it has none.</summary>
+        Private Shared Function GetTableList(ByVal tableName As String, ByVal listName As String) As String
+            Dim def As DataTable = GetTableDef(tableName)
+            If def Is Nothing Then Return Nothing
+            Return If(CStr(def.ExtendedProperties(listName)), "")
+        End Function
+
+        ''' <summary>
         ''' The label of a stored value in a field's pick list, e.g. "Lot" for 1 when PRESENTS_LIST is
         ''' "None,Lot,Serial" and PRESENTS_VALUES "0,1,2"; the value itself, as text, when the field
         ''' has no definition or list, or the list lacks the value.

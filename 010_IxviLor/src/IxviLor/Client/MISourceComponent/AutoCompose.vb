@@ -124,7 +124,7 @@ Public Class AutoCompose
         Dim Key As String
         ' Available tables are the names of the gTables enum. lbxList is sorted, so they appear
         ' alphabetically whatever the enum order.
-        For Each Key In System.Enum.GetNames(GetType(IxviLor.ClientGlobals.gTables))
+        For Each Key In System.Enum.GetNames(GetType(IxviLor.Globals.gTables))
             lbxList.Items.Add(Key)
         Next Key
     End Sub

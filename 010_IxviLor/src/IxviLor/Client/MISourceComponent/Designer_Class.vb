@@ -4,7 +4,6 @@ Imports System.Drawing.Design
 Imports System.Windows.Forms.Design
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
-Imports System.Drawing.Design.PropertyValueUIHandler
 Imports System.ComponentModel.TypeConverter
 Imports System.ComponentModel.Design.Serialization
 Imports IxviLor.Client.MISourceComponent

@@ -1,6 +1,6 @@
 #Region " Imports "
 
-Imports IxviLor.ClientGlobals.MIGlobalUtils
+Imports IxviLor.Globals.MIGlobalUtils
 Imports IxviLor.ClientGlobals.MIUtils
 Imports IxviLor.TblDefManager.MITblDefManager
 
@@ -284,7 +284,7 @@ Namespace IxviLor.Client.MISourceComponent
             ErrorTable.Columns.Add(FriendlyKey)
         End Sub
 
-        Private Sub InsertErrRow(ByVal Priority As Integer, ByVal tbl As String, ByVal errMsg As String, ByVal errCode As Integer, ByVal ExMsg As String)
+        Private Sub InsertErrRow(ByVal Priority As Integer, ByVal tbl As String, ByVal errMsg As String, Optional ByVal errCode As Integer = 0, Optional ByVal ExMsg As String = "")
             If Me.ErrorTable Is Nothing Then
                 Exit Sub
             End If

@@ -693,11 +693,11 @@ Namespace IxviLor.Client.MISourceComponent
           ' Parameters are converted with ToMISqlParameterArrayList only when given; otherwise
           ' Nothing is sent. The result goes back to the caller and is never merged into the
           ' component's dataset.
-          DS = SProxy.GetCustomRecordSet(ser, fullSQLQuery, mainTableName, commandType, If(commandParams IsNot Nothing, commandParams.ToMISqlParameterArrayList, Nothing), useCache, cacheSlidingExpirationSeconds)
+          DS = SProxy.GetCustomRecordSet(ser, fullSQLQuery, mainTableName, commandType, If(commandParams IsNot Nothing, ToMISqlParameterArrayList(commandParams), Nothing), useCache, cacheSlidingExpirationSeconds)
         Else
 
           If CheckActiveUser() <> "" Then Return DS
-          DS = (New Server.Source(GetArray())).SrcGetCustomRecordSet(fullSQLQuery, mainTableName, commandType, If(commandParams IsNot Nothing, commandParams.ToMISqlParameterArrayList, Nothing), useCache, cacheSlidingExpirationSeconds)
+          DS = (New Server.Source(GetArray())).SrcGetCustomRecordSet(fullSQLQuery, mainTableName, commandType, If(commandParams IsNot Nothing, ToMISqlParameterArrayList(commandParams), Nothing), useCache, cacheSlidingExpirationSeconds)
         End If
 
         ' Only the Errors table is taken out, and the rest of the response is returned as the

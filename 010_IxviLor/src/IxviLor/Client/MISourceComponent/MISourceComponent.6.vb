@@ -170,10 +170,10 @@ Partial Public Class MISourceComponent
 					End If
 					Dim mySource As New IxviLor.Server.Source(Me.GetArray)
 					Dim holdAcc As Integer
-					holdAcc = MISession.SysAccess
-					MISession.SysAccess = IxviLor.Globals.MISession.mcCompSysLevel.msPrivileged
+					holdAcc = MISession.getCurrentSession().SysAccess
+					MISession.getCurrentSession().SysAccess = IxviLor.Globals.gSysAccess.SPECIAL ' msPrivileged
 					retDs = mySource.SrcUpdate(DS.Copy, True)
-					MISession.SysAccess = holdAcc
+					MISession.getCurrentSession().SysAccess = holdAcc
 				End If
 
 				ErrorTable.Clear()
@@ -380,7 +380,7 @@ Partial Public Class MISourceComponent
 							' here waits for them or reads their return value. Completion has to
 							' be learned from GetPercentStatus and GetProcessResults.
 							Task.Run(Sub()
-										 SProxy.ProcessTableFire(sParams, DS, Tname, op)
+										 SProxy.ProcessTable(sParams, DS, Tname, op)
 									 End Sub)
 						Else
 							Task.Run(Sub()
@@ -519,8 +519,8 @@ Partial Public Class MISourceComponent
 	''' Returns Nothing when the active-user check fails or the call throws. On failure the error is
 	''' added to ErrorTable instead of being thrown.
 	''' </summary>
-	Public Function GetLicenseInfo() As IxviLor.ClientGlobals.LicenseInfo()
-		Dim retLinfo() As IxviLor.ClientGlobals.LicenseInfo = Nothing
+	Public Function GetLicenseInfo() As IxviLor.Globals.LicenseInfo()
+		Dim retLinfo() As IxviLor.Globals.LicenseInfo = Nothing
 		Try
 			If mUseWS Then
 				Dim retBin() As Byte = SProxy.GetLicenseInfo()
@@ -538,6 +538,7 @@ Partial Public Class MISourceComponent
 				' expired, expireDate and type. An empty server array gives an empty result.
 				ReDim retLinfo(TmpArray.Length - 1)
 				For intCtr As Integer = 0 To TmpArray.Length - 1
+					retLinfo(intCtr) = New IxviLor.Globals.LicenseInfo
 					retLinfo(intCtr).count = TmpArray(intCtr).count
 					retLinfo(intCtr).expired = TmpArray(intCtr).expired
 					retLinfo(intCtr).expireDate = TmpArray(intCtr).expireDate
@@ -666,7 +667,7 @@ Partial Public Class MISourceComponent
 						retDS = SProxy.GetProcessResults(strProcName)
 					End If
 				Else
-					Dim token As String = MISession.sOrgId.Trim & "|" & MISession.sUserId.Trim
+					Dim token As String = MISession.getCurrentSession().sOrgId.Trim & "|" & MISession.getCurrentSession().sUserId.Trim
 					Dim remoteProcName As String
 
 					' Comparing a string with Nothing in VB treats it as empty, so an empty
@@ -705,7 +706,7 @@ Partial Public Class MISourceComponent
 			Else
 				Dim token As String
 
-				token = ((MISession.sOrgId.Trim) & "|" & (MISession.sUserId.Trim))
+				token = ((MISession.getCurrentSession().sOrgId.Trim) & "|" & (MISession.getCurrentSession().sUserId.Trim))
 
 				If strProcName = "" Then
 					retPcents = MIProcessManager.GetPercents(token & "|" & (RemoteProcessname.Trim))

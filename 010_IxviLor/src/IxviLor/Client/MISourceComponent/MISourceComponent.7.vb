@@ -297,7 +297,7 @@ Namespace IxviLor.Client.MISourceComponent
         ''' </summary>
         Public Function DeleteServerAdminName() As Boolean
             Dim bResult As Boolean
-            If IxviLor.ClientGlobals.MISession.getCurrentSession() IsNot Nothing Then
+            If IxviLor.Globals.MISession.getCurrentSession() IsNot Nothing Then
                 Try
                     Dim sessionToken As UsernameToken
                     If mUseWS = True Then
@@ -305,16 +305,16 @@ Namespace IxviLor.Client.MISourceComponent
                         ' default policy are set on the proxy before calling, and calling first
                         ' would go out without them.
                         sessionToken = New UsernameToken(Me.ConstructUserNameForToken(False, False, Nothing),
-                                                         IxviLor.ClientGlobals.MISession.getCurrentSession.sUserPwd, PasswordOption.SendPlainText)
+                                                         IxviLor.Globals.MISession.getCurrentSession.sUserPwd, PasswordOption.SendPlainText)
                         SProxy.SetClientCredential(sessionToken)
                         SProxy.SetPolicy(DefaultPolicy)
-                        bResult = SProxy.DeleteServerAdminName(IxviLor.ClientGlobals.MISession.getCurrentSession.sUserId)
+                        bResult = SProxy.DeleteServerAdminName(IxviLor.Globals.MISession.getCurrentSession.sUserId)
                     Else
                         ' directly invoke Server DLL here
-                        Dim strOrgId As String = CType(IxviLor.ClientGlobals.MISession.getCurrentSession(), IxviLor.ClientGlobals.MISession).sOrgId.Trim
+                        Dim strOrgId As String = CType(IxviLor.Globals.MISession.getCurrentSession(), IxviLor.Globals.MISession).sOrgId.Trim
                         ' Org and user are trimmed, so the cleanup key below matches the
                         ' "org|user" prefix used by the process status methods.
-                        Dim strUserId As String = CType(IxviLor.ClientGlobals.MISession.getCurrentSession(), IxviLor.ClientGlobals.MISession).sUserId.Trim
+                        Dim strUserId As String = CType(IxviLor.Globals.MISession.getCurrentSession(), IxviLor.Globals.MISession).sUserId.Trim
                         ' This prefix-only key lets ClearByKeyName remove every job entry of this
                         ' user, not just one.
                         Dim strPSorgUserId As String = strOrgId & "|" & strUserId ' for the process status management
@@ -591,14 +591,14 @@ Namespace IxviLor.Client.MISourceComponent
             End Using
         End Function
         'Deserialize the Object from XML
-        Private Function DeserializeLicenseInfo(ByVal ListInfo() As Byte) As IxviLor.ClientGlobals.LicenseInfo()
+        Private Function DeserializeLicenseInfo(ByVal ListInfo() As Byte) As IxviLor.Globals.LicenseInfo()
             ' Stays Nothing when the bytes are missing or are not a valid LicenseInfo array, since
             ' any exception is swallowed.
-            Dim localInfo() As IxviLor.ClientGlobals.LicenseInfo = Nothing
+            Dim localInfo() As IxviLor.Globals.LicenseInfo = Nothing
             Try
                 Using ms As New MemoryStream(ListInfo)
                     ms.Position = 0
-                    Dim xs As New XmlSerializer(GetType(IxviLor.ClientGlobals.LicenseInfo()))
+                    Dim xs As New XmlSerializer(GetType(IxviLor.Globals.LicenseInfo()))
                     ' The stream is deserialized twice, first to size the array and then for real,
                     ' so the position must go back to 0 between the two reads.
                     ReDim localInfo(xs.Deserialize(ms).Length - 1)

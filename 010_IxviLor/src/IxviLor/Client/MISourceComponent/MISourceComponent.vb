@@ -74,7 +74,7 @@ Public Partial Class MISourceComponent
     ''' </summary>
     Public Sub New(ByVal UserName As String, ByVal UserPwd As String, ByVal OrgId As String, ByVal serverUrl As String, Optional UseWS As Boolean = True, Optional sessionID As String = Nothing)
         MyBase.New()
-        MISession.setCurrentSession(New ClientGlobals.MISession(OrgId, UserName, UserPwd, "ENG", "MILANG", , serverUrl, , UseWS, sessionID:=sessionID))
+        MISession.setCurrentSession(New IxviLor.Globals.MISession(OrgId, UserName, UserPwd, "ENG", "MILANG", , serverUrl, , UseWS, id:=sessionID))
         mSession = MISession.getCurrentSession
         mSession.GetMAddress()
         ' Web service use is decided by the server URL alone: it is True unless the URL is
@@ -106,7 +106,7 @@ Public Partial Class MISourceComponent
         MyBase.New()
         'This call is required by the Windows.Forms Component Designer.
         InitializeComponent()
-        mSession = IxviLor.ClientGlobals.MISession.getCurrentSession()
+        mSession = IxviLor.Globals.MISession.getCurrentSession()
         If mSession Is Nothing Then
             buildErrTable()
             Exit Sub
@@ -495,7 +495,7 @@ Public Partial Class MISourceComponent
     ''' </summary>
     Private Function ConstructUserNameForToken(Optional includeRequestDt As Boolean = True, Optional includeUserPwd As Boolean = False, Optional session As MISession = Nothing) As String
         If session Is Nothing Then
-            session = IxviLor.ClientGlobals.MISession.getCurrentSession()
+            session = IxviLor.Globals.MISession.getCurrentSession()
         End If
         Dim tokenUserName As String = session.sUserId
         tokenUserName &= String.Format("|{0}", session.sOrgId)

@@ -20,7 +20,7 @@ Imports IxviLor.LicenseOnWinForm
 Imports IxviLor.TblDefManager.MITblDefManager
 Imports IxviLor.Security
 Imports IxviLor.ClientGlobals
-Imports IxviLor.ClientGlobals.MISession
+Imports IxviLor.Globals.MISession
 Imports IxviLor.Client.Drawing
 Imports IxviLor.Client.MISourceComponent
 Imports IxviLor.Globals
@@ -231,7 +231,7 @@ get_permission:
             
             Try
                 If mUseWS Then
-                    Dim token1 As New UsernameToken(ConstructUserNameForToken(False), CStr(IxviLor.ClientGlobals.MISession.getCurrentSession.sUserPwd), PasswordOption.SendPlainText)
+                    Dim token1 As New UsernameToken(ConstructUserNameForToken(False), CStr(IxviLor.Globals.MISession.getCurrentSession.sUserPwd), PasswordOption.SendPlainText)
                     SProxy.SetClientCredential(Of UsernameToken)(token1)
                     SProxy.SetPolicy(Me.DefaultPolicy)
                     permissions = SProxy.GetPermissions(mSession.sUserId, mSession.sUserPwd, isWebApp)
@@ -321,7 +321,7 @@ get_permission:
                 End Select
             Finally
                 mSession = Nothing
-                IxviLor.ClientGlobals.MISession.setCurrentSession(mSession)
+                IxviLor.Globals.MISession.setCurrentSession(mSession)
             End Try
 
             GetPermissions = permissions
@@ -335,17 +335,17 @@ get_permission:
             Dim Id As String
             Dim UserId As String
 
-            If Not IxviLor.ClientGlobals.MISession.getCurrentSession Is Nothing Then
+            If Not IxviLor.Globals.MISession.getCurrentSession Is Nothing Then
                 Try
                     If mUseWS Then
-                        Dim token1 As New UsernameToken(ConstructUserNameForToken(True), CStr(IxviLor.ClientGlobals.MISession.getCurrentSession.sUserPwd), PasswordOption.SendPlainText)
+                        Dim token1 As New UsernameToken(ConstructUserNameForToken(True), CStr(IxviLor.Globals.MISession.getCurrentSession.sUserPwd), PasswordOption.SendPlainText)
                         SProxy.SetClientCredential(Of UsernameToken)(token1)
                         SProxy.SetPolicy(Me.DefaultPolicy)
                         Dim sId As String
                         If bClientMac Then
                             sId = "NoClientMac"
                         Else
-                            sId = CStr(IxviLor.ClientGlobals.MISession.getCurrentSession.sUserId)
+                            sId = CStr(IxviLor.Globals.MISession.getCurrentSession.sUserId)
                         End If
                         bRes = SProxy.LogOut(sId)
                     Else
@@ -381,7 +381,7 @@ get_permission:
             If Not String.IsNullOrWhiteSpace(mServerUrl) AndAlso mUseWS Then
                 Try
                     Dim tmp As String = MIUtils.EncryptDataAES(userPwd, userId & company)
-                    Dim oSessionNew As IxviLor.ClientGlobals.MISession = New IxviLor.ClientGlobals.MISession(company, userId, tmp, "ENG", "MILANG", Nothing, mServerUrl, Nothing, mUseWS, Nothing, Nothing, False, False, 35000, Nothing)
+                    Dim oSessionNew As IxviLor.Globals.MISession = New IxviLor.Globals.MISession(company, userId, tmp, "ENG", "MILANG", Nothing, mServerUrl, Nothing, mUseWS, Nothing, Nothing, False, False, 35000, Nothing)
                     oSessionNew.GetMAddress() 'has to come first to define client mac address
                     InitializeSProxy(oSessionNew.serverURL)
 
@@ -399,10 +399,10 @@ get_permission:
         End Sub
         Public Sub ClearUserDatabaseConnections()
             Try
-                If mUseWS AndAlso Not IxviLor.ClientGlobals.MISession.getCurrentSession Is Nothing Then
+                If mUseWS AndAlso Not IxviLor.Globals.MISession.getCurrentSession Is Nothing Then
                     If SProxy Is Nothing Then InitializeSProxy(MIUtils.GetDefaultWebServiceURL)
 
-                    Dim token1 As New UsernameToken(ConstructUserNameForToken(True), CStr(IxviLor.ClientGlobals.MISession.getCurrentSession.sUserPwd), PasswordOption.SendPlainText)
+                    Dim token1 As New UsernameToken(ConstructUserNameForToken(True), CStr(IxviLor.Globals.MISession.getCurrentSession.sUserPwd), PasswordOption.SendPlainText)
                     SProxy.SetClientCredential(Of UsernameToken)(token1)
                     SProxy.SetPolicy(Me.DefaultPolicy)
                     SProxy.ClearUserDatabaseConnections()
@@ -419,7 +419,7 @@ get_permission:
                 If mUseWS Then
                     If SProxy Is Nothing Then InitializeSProxy(MIUtils.GetDefaultWebServiceURL)
 
-                    Dim token1 As New UsernameToken(ConstructUserNameForToken(True), CStr(IxviLor.ClientGlobals.MISession.getCurrentSession.sUserPwd), PasswordOption.SendPlainText)
+                    Dim token1 As New UsernameToken(ConstructUserNameForToken(True), CStr(IxviLor.Globals.MISession.getCurrentSession.sUserPwd), PasswordOption.SendPlainText)
                     SProxy.SetClientCredential(Of UsernameToken)(token1)
                     SProxy.SetPolicy(Me.DefaultPolicy)
                     SProxy.ClearDatabaseConnection(dbName)
