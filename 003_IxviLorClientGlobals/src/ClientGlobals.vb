@@ -101,6 +101,16 @@ Public Class DataGridCtl
         Me.HiddenByDefault = hiddenByDefault
         Me.UpdatedFromXML = updatedFromXML
     End Sub
+
+    ''' <summary>
+    ''' Short form used by the standard table definitions: a read-only column with no finder, its
+    ''' format in decSpec and its header in caption (blank keeps the column's own caption).
+    ''' </summary>
+    Public Sub New(ByVal Table As String, ByVal Column As String, _
+                   Optional ByVal decSpec As String = "", _
+                   Optional ByVal caption As String = "")
+        Me.New(Table, Column, decSpec, False, Nothing, Nothing, Nothing, Nothing, Nothing, "", True, -1, False, caption)
+    End Sub
 End Class
 #End Region
 

@@ -101,7 +101,7 @@ Public Class ProcessCheck
             ' null-conditional makes info Nothing.
             Dim info() As String = _miSourceComponent1?.GetInfoAndPercents(_uiSource.RemoteProcessname)
 
-            If ClientGlobals.MIShowErrors.CheckForErrors(_miSourceComponent1?.ErrorTable, showErrorDialog:=True) Then
+            If ClientGlobals.MIShowErrors.CheckForErrors(_miSourceComponent1?.ErrorTable, "", showDialog:=True) Then
                 FinishProcess(ProcessResultType.Aborted)
             Else
                 If info IsNot Nothing Then
@@ -129,7 +129,7 @@ Public Class ProcessCheck
                     ' and calls it at most once per poll even though Value is read twice.
                     Dim processResultsDS As New Lazy(Of DataSet)(AddressOf getProcessResults_func)
 
-                    If ClientGlobals.MIShowErrors.CheckForErrors(_miSourceComponent1?.ErrorTable, showErrorDialog:=True) Then
+                    If ClientGlobals.MIShowErrors.CheckForErrors(_miSourceComponent1?.ErrorTable, "", showDialog:=True) Then
                         FinishProcess(ProcessResultType.Aborted)
                     ElseIf (processResultsDS.Value IsNot Nothing) OrElse _
                             (_dateTimeProcessResultsLastChecked - _dateTimeProcessInfoNotFound).TotalSeconds > _maxSecondsToWaitForProcessResults Then

@@ -42,5 +42,18 @@ Public Enum gCustomFieldTypes
     gUrl = 7
     gEmailAddress = 8
     gFileRef = 9
+    ' Other spellings: 008 MIUltraDataGrid.2 (TYPE_*) and MICustomFieldsPanel (the rest).
+    TYPE_MEMO_UNLIMITED = gMultiLineText
+    TYPE_JOBDOCS = gFileRef
+    text = gText
+    Logical = gBool
+    [Integer] = gInt
+    [Decimal] = gNumeric
+    [DateTime] = gDateTime
+    [Select] = gList
+    Memo = gMultiLineText
+    WebAddress = gUrl
+    URI = gEmailAddress
+    File = gFileRef
 End Enum
 #End Region

@@ -189,6 +189,7 @@ Public Enum gMIPODStatus
     INACTIVE = 0
     OPEN = 1
     CLOSED = 2
+    ReceivedCosted = 3 ' 008 MIUltraDataGrid.5: a received line whose cost is entered
 End Enum
 ''' <summary>
 ''' Shares 0 to 5 with gMIMOHPrintStatus and adds the sending states 6 to 8, so values above 5

@@ -85,6 +85,7 @@ End Enum
 Public Enum gDefaultInfoCenterEXTPage As Byte
     Dashboard = 0
     Charts = 1
+    Home = Dashboard ' 008 WebBrowserCtl: the dashboard page showing all alerts
 End Enum
 
 

@@ -10,7 +10,9 @@ Partial Public Class MIQueryBuilder
     ''' ValidateQuery reads neighbouring criteria from this list while it indexes the engine's list,
     ''' so the two are expected to hold the same items in the same order.
     ''' </summary>
+#If False Then ' Other version: .2's criteriaList property (kept in step with queryEngine) is the one built.
     Private WithEvents criteriaList As ArrayList
+#End If
 
     'notice that to support localization, we're hard coding everything 
     'here in English.  This is required for subsequent evaluation of queries

@@ -58,7 +58,7 @@ Public Class Finder
     ''' <summary>
     ''' Used only for the "select a row first" message in btnSelect_Click.
     ''' </summary>
-    Protected rmLocal As System.Resources.ResourceManager = New Resources.ResourceManager(resName & sLang, asm)
+    Protected rmLocal As System.Resources.ResourceManager = New System.Resources.ResourceManager(resName & sLang, asm)
 #End Region
 
 #Region "Fill Form"

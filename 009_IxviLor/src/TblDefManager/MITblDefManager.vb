@@ -121,6 +121,99 @@ Namespace TblDefManager
             Return value.ToString()
         End Function
 
+        ''' <summary>
+        ''' The table's description (its extended property DESCRIPTION, e.g. "Items"); sansS asks for
+        ''' the singular one (DESCRIPTION_SANSS, e.g. "Item") and falls back to the plural. Nothing
+        ''' when the table has none.
+        ''' </summary>
+        Public Shared Function GetTableDesc(ByVal tableName As String, Optional ByVal sansS As Boolean = False) As String
+            Dim desc As String = If(sansS, GetTableList(tableName, "DESCRIPTION_SANSS"), Nothing)
+            If String.IsNullOrEmpty(desc) Then desc = GetTableList(tableName, "DESCRIPTION")
+            Return If(String.IsNullOrEmpty(desc), Nothing, desc)
+        End Function
+
+        ''' <summary>The field's display name (IXVILOR_NAME), or the field name when it has none.</summary>
+        Public Shared Function GetFieldFriendlyName(ByVal tableName As String, ByVal fieldName As String) As String
+            Dim def As DataRow = GetFieldDef(tableName, fieldName, True)
+            If def Is Nothing OrElse def.IsNull("IXVILOR_NAME") Then Return fieldName
+            Return CStr(def("IXVILOR_NAME"))
+        End Function
+
+        ''' <summary>The field's MASK, or Nothing.</summary>
+        Public Shared Function GetFieldMask(ByVal tableName As String, ByVal fieldName As String, Optional ByVal ignoreCase As Boolean = False) As String
+            Dim def As DataRow = GetFieldDef(tableName, fieldName, ignoreCase)
+            If def Is Nothing OrElse Not def.Table.Columns.Contains("MASK") OrElse def.IsNull("MASK") Then Return Nothing
+            Return CStr(def("MASK"))
+        End Function
+
+        ''' <summary>True when the field's ATTRIBUTES hold attribute (e.g. "D" for a date kept as text).</summary>
+        Public Shared Function HasAttribute(ByVal tableName As String, ByVal fieldName As String, ByVal attribute As String) As Boolean
+            Dim def As DataRow = GetFieldDef(tableName, fieldName, True)
+            If def Is Nothing OrElse def.IsNull("ATTRIBUTES") Then Return False
+            Return CStr(def("ATTRIBUTES")).Contains(attribute)
+        End Function
+
+        ''' <summary>
+        ''' A column typed by the field's TYPE_NAME. A related field "keys@TABLE&gt;FIELD" is looked up in
+        ''' TABLE and keeps its whole name; Nothing when the field has no definition.
+        ''' </summary>
+        Public Shared Function GetDataColumn(ByVal tableName As String, ByVal fieldName As String) As DataColumn
+            Dim table As String = tableName, field As String = fieldName
+            Dim at As Integer = fieldName.IndexOf("@"c), gt As Integer = fieldName.IndexOf(">"c)
+            If at >= 0 AndAlso gt > at Then
+                table = fieldName.Substring(at + 1, gt - at - 1)
+                field = fieldName.Substring(gt + 1)
+            End If
+            Dim def As DataRow = GetFieldDef(table, field, True)
+            If def Is Nothing Then Return Nothing
+            Dim type As Type
+            Select Case CStr(def("TYPE_NAME")).ToLowerInvariant()
+                Case "int" : type = GetType(Integer)
+                Case "smallint" : type = GetType(Short)
+                Case "tinyint" : type = GetType(Byte)
+                Case "bigint" : type = GetType(Long)
+                Case "bit" : type = GetType(Boolean)
+                Case "numeric", "decimal", "money" : type = GetType(Decimal)
+                Case "float", "real" : type = GetType(Double)
+                Case "datetime", "date", "smalldatetime", "datetime2" : type = GetType(Date)
+                Case Else : type = GetType(String)
+            End Select
+            Return New DataColumn(fieldName, type)
+        End Function
+
+        ''' <summary>The custom field definitions (the MIFLDS table), as set by SetCustomFieldDefs.</summary>
+        Private Shared mCustomFieldDefs As DataTable
+
+        Public Shared Sub SetCustomFieldDefs(ByVal fieldDefs As DataTable)
+            mCustomFieldDefs = fieldDefs
+        End Sub
+
+        ''' <summary>
+        ''' The custom field definitions of a table: the MIFLDS rows whose tblLoc is the table's
+        ''' number in gCustFldTables, in display order (dispOrd) when sorted is set; Nothing when no
+        ''' definitions were set.
+        ''' </summary>
+        Public Shared Function GetFLDSRowsForTable(ByVal tableName As String, Optional ByVal sorted As Boolean = False) As DataRow()
+            If mCustomFieldDefs Is Nothing Then Return Nothing
+            Dim tableNumber As IxviLor.Globals.gCustFldTables
+            If Not [Enum].TryParse(tableName, True, tableNumber) Then Return New DataRow() {}
+            Return mCustomFieldDefs.Select("tblLoc = " & CInt(tableNumber).ToString(Globalization.CultureInfo.InvariantCulture), If(sorted AndAlso mCustomFieldDefs.Columns.Contains("dispOrd"), "dispOrd", ""))
+        End Function
+
+        ''' <summary>One custom field of a table, by id ("7") or column key ("custFld7"); Nothing when none.</summary>
+        Public Shared Function GetFLDSRow(ByVal tableName As String, ByVal fieldKey As String) As DataRow
+            Dim rows As DataRow() = GetFLDSRowsForTable(tableName)
+            If rows Is Nothing Then Return Nothing
+            Dim id As String = If(fieldKey.StartsWith("custFld", StringComparison.OrdinalIgnoreCase), fieldKey.Substring(7), fieldKey)
+            Return rows.FirstOrDefault(Function(r) CStr(r("fldId")) = id)
+        End Function
+
+        ''' <summary>The decimal precision of a numeric custom field (its "decimal" column), "" when it has none.</summary>
+        Public Shared Function CustomFieldNumFormat(ByVal tableName As String, ByVal fieldKey As String, ByVal fieldDef As DataRow) As String
+            If fieldDef Is Nothing OrElse Not fieldDef.Table.Columns.Contains("decimal") OrElse fieldDef.IsNull("decimal") Then Return ""
+            Return CStr(fieldDef("decimal"))
+        End Function
+
     End Class
 
 End Namespace

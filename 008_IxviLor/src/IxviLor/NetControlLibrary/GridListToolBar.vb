@@ -124,7 +124,7 @@ Public Class GridListToolbar
     ''' <summary>
     ''' Protected so that subclasses can look up the same localized messages.
     ''' </summary>
-    Protected rmLocal As New Resources.ResourceManager(resName & sLang, asm)
+    Protected rmLocal As New System.Resources.ResourceManager(resName & sLang, asm)
 
     Public Sub New()
 

@@ -37,7 +37,7 @@ Public Class MenuTreeCtl
 		' A tag starting with any of these four prefixes needs both the sell capability and the
 		' icFeedSw option; a Nothing sTag throws here.
 		If ctl.sTag.StartsWith("StockTransferSales") Or ctl.sTag.StartsWith("CheckStockSales") Or ctl.sTag.StartsWith("ProcessSales") Or ctl.sTag.StartsWith("FlushMfg") Then
-			If IxviLor.ClientGlobals.MISession.AcctXfcCanDo(ClientGlobals.gAcctXfcCapability.acctXfcSell) Then
+			If IxviLor.Globals.MISession.AcctXfcCanDo(IxviLor.Globals.gAcctXfcCapability.transferToSales) Then
 				Return IxviLor.ClientGlobals.MIConfigManager.Options("icFeedSw")
 			Else
 				Return False

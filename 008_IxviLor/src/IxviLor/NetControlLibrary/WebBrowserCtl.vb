@@ -64,7 +64,7 @@ Public Class WebBrowserCtl
         _errorLabel.Text = ResENG.IxviLorWebBrowserKeyCannotBeWritten
 
         Try
-            Dim key As RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Internet Explorer\Main\FeatureControl\FEATURE_BROWSER_EMULATION", False)
+            Dim key As RegistryKey = Global.My.Computer.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Internet Explorer\Main\FeatureControl\FEATURE_BROWSER_EMULATION", False)
             If Not IsNothing(key) Then
                 Dim Value As Object = key.GetValue("IxviLor.SBM.exe")
                 If Not IsNothing(Value) AndAlso Value.ToString() = "11000" Then

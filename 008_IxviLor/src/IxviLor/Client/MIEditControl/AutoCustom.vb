@@ -137,7 +137,7 @@ Public Class AutoCustom
 
         ' The view tables offered are the names of the gTables enum, not tables read from a data
         ' source.
-        Dim gTableStrings() As String = System.Enum.GetNames(GetType(IxviLor.ClientGlobals.gTables))
+        Dim gTableStrings() As String = System.Enum.GetNames(GetType(IxviLor.Globals.gTables))
         For Each TmpStr In gTableStrings
             cmbVTable.Items.Add(TmpStr)
         Next TmpStr

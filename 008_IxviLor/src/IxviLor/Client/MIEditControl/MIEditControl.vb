@@ -14,7 +14,7 @@ Namespace IxviLor.Client.MIEditControl
 ''' property to CurSource through a Binding keyed "Table.Field", and the editor change handlers keep
 ''' mValueData in step with what the user types.
 ''' </summary>
-<System.ComponentModel.Designer(GetType(IxviLor.Client.ControlDesigner))> _
+<System.ComponentModel.Designer(GetType(IxviLor.Client.MIEditControl.ControlDesigner))> _
 Public Class MIEditControl
     Implements System.ComponentModel.ISupportInitialize
 
@@ -1369,14 +1369,14 @@ Public Class MIEditControl
                     ' session only when one exists; otherwise showMoneyFields stays False.
                     If MISession.getCurrentSession IsNot Nothing Then
                         mSymbol = MISession.getCurrentSession.homeCurrencySymbol
-                        showMoneyFields = CType(MISession.getCurrentSession, IxviLor.ClientGlobals.MISession).PermList(IxviLor.ClientGlobals.MISession.ModuleSecurityConsts.ci_ShowMoneyFields)
+                        showMoneyFields = CType(MISession.getCurrentSession, IxviLor.Globals.MISession).PermList(IxviLor.Globals.gPermissions.ShowCosts)
                     End If
                 Case 9
                     mPrecision = CInt(drMC("tdec"))
                     sPrecision = "tdec"
                     If MISession.getCurrentSession IsNot Nothing Then
                         mSymbol = MISession.getCurrentSession.homeCurrencySymbol
-                        showMoneyFields = CType(MISession.getCurrentSession, IxviLor.ClientGlobals.MISession).PermList(IxviLor.ClientGlobals.MISession.ModuleSecurityConsts.ci_ShowMoneyFields)
+                        showMoneyFields = CType(MISession.getCurrentSession, IxviLor.Globals.MISession).PermList(IxviLor.Globals.gPermissions.ShowCosts)
                     End If
             End Select
         Else

@@ -96,11 +96,11 @@ Public Class MIItemValGrid
         Me.DisplayLayout.Override.AllowMultiCellOperations = AllowMultiCellOperation.All
 
         'set formats
-        Call MIUtils.GetNumericFormats("qdec", qFormat)
+        Call MIUtils.GetNumericFormats("qdec", qFormat, Nothing, False)
         ' The format named mdec is used for unit costs and tdec for the extended totals, while
         ' qdec above formats the quantities.
-        Call MIUtils.GetNumericFormats("mdec", ucFormat)
-        Call MIUtils.GetNumericFormats("tdec", tcFormat)
+        Call MIUtils.GetNumericFormats("mdec", ucFormat, Nothing, False)
+        Call MIUtils.GetNumericFormats("tdec", tcFormat, Nothing, False)
 
 
     End Sub
@@ -111,7 +111,7 @@ Public Class MIItemValGrid
     ''' </summary>
     Private Sub AddCopyContextMenu()
 
-        Me.mnuItemCopy.Text = IxviLor.ClientGlobals.ResENG.contextMenuItem_copy
+        Me.mnuItemCopy.Text = ResENG.contextMenuItem_copy
 
         'if the contextMenu is already in the datagrid's contextMenu then exit.
         If Me.ContextMenu IsNot Nothing Then

@@ -168,9 +168,9 @@ Partial Public Class MIUltraDataGrid
                                     ' prompt character becomes an underscore for masked input.
                                     col.Style = ColumnStyle.Default
                                     col.MaskInput = mask
-                                    col.MaskDataMode = MaskMode.Raw
-                                    col.MaskClipMode = MaskMode.IncludeLiterals
-                                    col.MaskDisplayMode = MaskMode.IncludeLiterals
+                                    col.MaskDataMode = Infragistics.Win.UltraWinMaskedEdit.MaskMode.Raw
+                                    col.MaskClipMode = Infragistics.Win.UltraWinMaskedEdit.MaskMode.IncludeLiterals
+                                    col.MaskDisplayMode = Infragistics.Win.UltraWinMaskedEdit.MaskMode.IncludeLiterals
                                     col.PromptChar = "_"c
                                 End If
                                 ' Long masked or password text is cut with an ellipsis.

@@ -161,19 +161,19 @@ Partial Public Class MIUltraDataGrid
                     pkCell.Activation = pkCell.Column.CellActivation
                     ' New rows get the edit button style back, since an earlier saved-row pass may
                     ' have replaced it on this cell.
-                    If pkCell.Column.Style = ColumnStyle.EditButton Then
+                    If pkCell.Column.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.EditButton Then
                         pkCell.Style = pkCell.Column.Style
                     End If
                 Else
                     pkCell.Activation = Activation.NoEdit
-                    If pkCell.Column.Style = ColumnStyle.EditButton Then
+                    If pkCell.Column.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.EditButton Then
                         ' On saved rows, edit-button keys become plain Edit unless the first
                         ' matching definition for this table and column has DrillDownSw set, in
                         ' which case the button stays for drill-down.
                         For Each dg As DataGridCtl In table_col
                             If dg.TableName.Equals(MyBase.DataMember) And dg.ColumnName.Equals(pkCell.Column.Key) Then
                                 If Not dg.DrillDownSw Then
-                                    pkCell.Style = ColumnStyle.Edit
+                                    pkCell.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.Edit
                                 End If
                                 Exit For
                             End If
@@ -290,7 +290,7 @@ Partial Public Class MIUltraDataGrid
                 End If
                 prefCol.Header.VisiblePosition = preferredColIndex
                 prefCol.Header.Caption = rmLocal.GetString("preferredCaption")
-                prefCol.Style = ColumnStyle.CheckBox
+                prefCol.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.CheckBox
                 prefCol.DataType = GetType(Boolean)
                 ' Width is the caption width plus 6, plus 16 in total with fixed headers, with no
                 ' minimum; a 50-pixel caption gives 56, or 72 with fixed headers.
@@ -437,7 +437,7 @@ Partial Public Class MIUltraDataGrid
                 End If
                 MessageBox.Show(errorMessage, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
             ElseIf Not e.DataErrorInfo.Cell Is Nothing AndAlso _
-                    e.DataErrorInfo.Cell.Column.Style = ColumnStyle.DropDownCalendar Then
+                    e.DataErrorInfo.Cell.Column.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownCalendar Then
                 Dim args(0) As String
                 args(0) = e.DataErrorInfo.Cell.Column.Header.Caption
                 MessageBox.Show(IxviLor.ClientGlobals.MIUtils.MessageReplace(rmLocal, "MIUltraDataGrid.invalidDate", args), "", _

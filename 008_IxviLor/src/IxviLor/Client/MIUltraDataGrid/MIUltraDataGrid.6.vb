@@ -310,7 +310,7 @@ Namespace IxviLor.Client.MIUltraDataGrid
                         ' ConvertToISODateString turns the edited date into the string stored in
                         ' the bound column. That column is written only when it is DBNull or holds
                         ' a different string, so an unchanged date leaves the row alone.
-                        Dim newVal As String = IxviLor.ClientGlobals.MIGlobalUtils.ConvertToISODateString(CDate(Me.ActiveCell.Value), True)
+                        Dim newVal As String = IxviLor.Globals.MIGlobalUtils.ConvertToISODateString(CDate(Me.ActiveCell.Value), True)
 
                         If IsDBNull(dr(colName)) OrElse dr(colName) <> newVal Then
                             'store the underlying data as is if something changed

@@ -359,7 +359,7 @@ Namespace IxviLor.Client.MIUltraDataGrid
 
             ' Convert the column styles to fields
             Dim column As IxviLor.ClientGlobals.DataGridCtl = (From gridcolumn In table_col
-                                                             Where gridcolumn.mapping.ToUpper(Globalization.CultureInfo.InvariantCulture) = c.Key.ToUpper(Globalization.CultureInfo.InvariantCulture)).SingleOrDefault
+                                                             Where gridcolumn.ColumnName.ToUpper(System.Globalization.CultureInfo.InvariantCulture) = c.Key.ToUpper(System.Globalization.CultureInfo.InvariantCulture)).SingleOrDefault
 
 
             ' When no definition exists, one is built from the field's display format for this
