@@ -13,5 +13,13 @@ Public Class MIQBOInstallHelper
     RegistryKeyUnchanged               ' 5
     InstallSuccessRegistryKeysAdded       ' 6
     InstallSuccessRegistryKeysUpdated      ' 7
+    ' Names 006's QBO connector and options use, by meaning.
+    Windows7NotSPECompliantReturnCode = Windows7ServicePack1Needed
+    KeysAddedReturnCode = RegistryKeyAdded
+    UpdatedExistingKeyValueReturnCode = RegistryKeyUpdated
+    ErrorAddingKeysReturnCode = Failure
+    Windows7NotDetectedReturnCode = RegistryKeyUnchanged
+    Windows7TLSRegistryKeys_KeysAdded = InstallSuccessRegistryKeysAdded
+    Windows7TLSRegistryKeys_KeysUpdated = InstallSuccessRegistryKeysUpdated
   End Enum
 End Class

@@ -1039,6 +1039,12 @@ Public Class MIUtils
 
     End Function
     ''' <summary>
+    ''' The same, with the strings for %1 .. %n given one by one (as 006 calls it).
+    ''' </summary>
+    Public Shared Function MessageReplace(ByVal rm As System.Resources.ResourceManager, ByVal sMsg As String, ByVal sFld1 As String, ByVal ParamArray sFldRest() As String) As String
+        Return MessageReplace(rm, sMsg, New String() {sFld1}.Concat(sFldRest).ToArray())
+    End Function
+    ''' <summary>
     ''' Running Designer Mode within visual studio can cause some Enterprise Library
     '''  functions to fail (e.g. Configuration Manager). For this reason it is useful
     ''' to know when the client is running inside an IDE.

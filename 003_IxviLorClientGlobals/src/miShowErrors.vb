@@ -265,7 +265,7 @@ Public Class MIShowErrors
     ''' <param name="caption"></param>
     ''' <returns>True if it encountered errors above informational priority, false if informational only</returns>
     ''' <remarks></remarks>
-    Public Shared Function CheckForErrors(ByRef errorTable As DataTable, ByVal caption As String,
+    Public Shared Function CheckForErrors(ByRef errorTable As DataTable, Optional ByVal caption As String = "",
                                 Optional ByVal showDialog As Boolean = True, Optional ByVal alwaysShowList As Boolean = False,
                                 Optional ByVal errorMessagesPrefix As String = "") As Boolean
         ' Returns False, meaning nothing to report, for a missing or empty table. Returns True at

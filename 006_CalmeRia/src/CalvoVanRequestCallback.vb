@@ -470,7 +470,7 @@ Public Class CalvoVanRequestCallback
 
                 ' Errors from this call land in ErrorTable rather than being thrown, which is why
                 ' the next step checks that table.
-                Call MyMISourceComponent.AdminService("", IxviLor.ClientGlobals.MIAppOpenDBs.AdminDB_POS, True)
+                Call MyMISourceComponent.AdminService("", IxviLor.Globals.gAdminOps.GetSysInfo, True)
 
                 'Check for Errors
                 If MyMISourceComponent.ErrorTable.Rows.Count = 0 Then
@@ -496,7 +496,7 @@ Public Class CalvoVanRequestCallback
 
         ' In debug builds the token is also written to a file, whether or not configuration was
         ' updated above.
-        If ClientGlobals.MIGlobalUtils.RunningInDebugConfiguration() Then
+        If IxviLor.Globals.MIGlobalUtils.RunningInDebugConfiguration() Then
             SaveQBOTokenInfoToXMLFile(token)
         End If
 
@@ -539,7 +539,7 @@ Public Class CalvoVanRequestCallback
     ''' the method returns Nothing even when configuration holds a token.
     ''' </summary>
     Public Overridable Function GetAccessToken() As QBOAccessToken
-        If ClientGlobals.MIGlobalUtils.RunningInDebugConfiguration() AndAlso System.IO.File.Exists(ClientGlobals.MIAppSettings.QBOTokenDataFilepath) Then
+        If IxviLor.Globals.MIGlobalUtils.RunningInDebugConfiguration() AndAlso System.IO.File.Exists(ClientGlobals.MIAppSettings.QBOTokenDataFilepath) Then
             Return GetQBOTokenInfoFromXMLFile()
         ElseIf Me.isQBOConnected Then
             ' Repeats the orgID lookup from SetQBOTokenInfo so that the same key decrypts the
@@ -547,7 +547,7 @@ Public Class CalvoVanRequestCallback
             Dim orgID As String = String.Empty
             Using MyMISourceComponent As IxviLor.Client.MISourceComponent.MISourceComponent = New IxviLor.Client.MISourceComponent.MISourceComponent
 
-                Call MyMISourceComponent.AdminService("", IxviLor.ClientGlobals.MIAppOpenDBs.AdminDB_POS, True)
+                Call MyMISourceComponent.AdminService("", IxviLor.Globals.gAdminOps.GetSysInfo, True)
 
                 'Check for Errors
                 If MyMISourceComponent.ErrorTable.Rows.Count = 0 Then
@@ -565,7 +565,7 @@ Public Class CalvoVanRequestCallback
             accessToken.IssueDate = Convert.ToDateTime(MIConfigManager.GetOptionXML("AcctQBOTokenIssueDate"))
             accessToken.AccessToken = MIUtils.GetQBOToken("AcctQBOAccessToken", ClientGlobals.MIAppSettings.QBOSecurityKey(orgID)) '  sets the access token to the token stored in Admin
             accessToken.RefreshToken = MIUtils.GetQBOToken("AcctQBORefreshToken", ClientGlobals.MIAppSettings.QBOSecurityKey(orgID)) '  sets the refresh token to the token stored in Admin
-            accessToken.MMCompanyID = CType(ClientGlobals.MISession.getCurrentSession, ClientGlobals.MISession)?.sOrgId 'retrieve the sOrgid from the current session and store it in the token
+            accessToken.MMCompanyID = CType(IxviLor.Globals.MISession.getCurrentSession, IxviLor.Globals.MISession)?.sOrgId 'retrieve the sOrgid from the current session and store it in the token
             Return accessToken
         Else
             ' Returned when no token was ever saved or the stored flag is false. Callers must
@@ -602,7 +602,7 @@ Public Class CalvoVanRequestCallback
             accessToken.IssueDate = Convert.ToDateTime(rootTokenElem.Element("AcctQBOTokenIssueDate").Value)
             accessToken.AccessToken = rootTokenElem.Element("AcctQBOAccessToken").Value
             accessToken.RefreshToken = rootTokenElem.Element("AcctQBORefreshToken").Value
-            accessToken.MMCompanyID = CType(ClientGlobals.MISession.getCurrentSession, ClientGlobals.MISession)?.sOrgId 'retrieve the sOrgid from the current session and store it in the token
+            accessToken.MMCompanyID = CType(IxviLor.Globals.MISession.getCurrentSession, IxviLor.Globals.MISession)?.sOrgId 'retrieve the sOrgid from the current session and store it in the token
             Return accessToken
         End If
 

@@ -687,7 +687,7 @@ Partial Public Class LorsaNix
     ''' is not an integer or is out of range. The class numbers returned line up with those read
     ''' by GetAccountTypeDisplayName.
     ''' </summary>
-    Public Function GetSSAAccountingClass(ByVal sbmAcctId As String, ByVal sbmAcctType As IxviLor.ClientGlobals.gGLAcctTypes) As Integer
+    Public Function GetSSAAccountingClass(ByVal sbmAcctId As String, ByVal sbmAcctType As IxviLor.Globals.gGLAcctTypes) As Integer
         'supplied account: check name of account type and determine enumerated IxviLor account type
         'from sbmAcctType, and then to Simply type from first char of sbmAcctId which is actually value
         Dim iAcctNum As Integer

@@ -620,7 +620,7 @@ NextItem:
                 Try
                     ' A delta adds to the stored value. For example, 10 stored with a change of
                     ' 2.5 becomes 12.5. Any other change type overwrites the field.
-                    If change.changeType = ChangeType.delta Then
+                    If change.changeType = SimplyData.recordChangeType.addDeltaToDouble Then
                         Dim oldAmount As Double = CDbl(GetBufValue(tableName, change.field, rec))
                         SetBufValue(tableName, change.field, rec, oldAmount + change.value)
                     Else

@@ -195,7 +195,7 @@ Partial Public Class LorsaNix
 	''' transaction, and any failure rolls back and returns, leaving no partial account. An existing
 	''' account is left as it is.
 	''' </summary>
-	Protected Overrides Sub CreateAccount(ByVal acctNum As String, ByVal acctName As String, ByVal sbmAcctType As IxviLor.ClientGlobals.gGLAcctTypes)
+	Protected Overrides Sub CreateAccount(ByVal acctNum As String, ByVal acctName As String, ByVal sbmAcctType As IxviLor.Globals.gGLAcctTypes)
 		Dim allocate As System.Boolean = True
 		Dim tableName As String
 		Dim acctId As Integer
@@ -286,7 +286,7 @@ Partial Public Class LorsaNix
 					accountName(0) = acctName
 					MessageBox.Show(IxviLor.ClientGlobals.MIUtils.MessageReplace(rObj.rmLocal, "sbmAccountNameTooLong", accountName), "", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 				Else
-					CreateAccount(CStr(row.Cells("acctId").Value), acctName, CType(row.Cells("type").Value, IxviLor.ClientGlobals.gGLAcctTypes))
+					CreateAccount(CStr(row.Cells("acctId").Value), acctName, CType(row.Cells("type").Value, IxviLor.Globals.gGLAcctTypes))
 				End If
 			End If
 		Next

@@ -70,7 +70,7 @@ Partial Public Class LorsaNix
                 ' currency, id, discount terms and address for the rest of the posting.
                 selectCrit.Add("sName", vendorName)
 
-                aRec = Me.ReadRecord("tVendor", selectCrit)
+                aRec = Me.ReadRecord("tVendor", selectCrit, 1)
 
 
                 ' The latest revision of the vendor's tax code. It is passed to

@@ -225,7 +225,7 @@ Partial Public Class LorsaNix
     ''' </summary>
     Public Sub New()
         Dim errString As String = ""
-        If Not MIPermissions.CheckLicense(MIPermissions.eLicense.SageSimplyAccounting, False, errString) Then
+        If Not MIPermissions.CheckLicense(gLicenseTypes.AcctSimply, False, errString) Then
             Throw New Exception(errString)
         End If
         'set up intl resource manager

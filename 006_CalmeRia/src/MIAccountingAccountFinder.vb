@@ -162,7 +162,7 @@ Public Class MIAccountingAccountFinder
     Protected Overridable Sub ImportSelectedAccounts()
         ' Without the AddEditAccounting permission, nothing is read or written and no message
         ' is shown from here.
-        If Not IxviLor.ClientGlobals.MIPermissions.CheckPermission(SBMSystemSecurity.AddEditAccounting, True) Then
+        If Not IxviLor.ClientGlobals.MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.MaintainGLAccounts, True) Then
             Exit Sub
         End If
 

@@ -108,7 +108,7 @@ Public Class MIAccountingInvoiceOpts
       invoiceNum.Mask = acctxfc.InvoiceNoMask
       invoiceNum.SetMask()
       ' For QuickBooks or Sage 300, the vendor field is disabled and the finder button hidden.
-      If MIConfigManager.Options("acctModule") = IxviLor.ClientGlobals.gAcctModules.agQuickBooks OrElse MIConfigManager.Options("acctModule") = IxviLor.ClientGlobals.gAcctModules.agSage300 Then
+      If MIConfigManager.Options("acctModule") = IxviLor.Globals.gAcctModules.agQuickBooks OrElse MIConfigManager.Options("acctModule") = IxviLor.Globals.gAcctModules.agSage300 Then
         supplierName.Enabled = False
         supplierName.ResetControl()
         Me.btnFindInQB.Visible = False

@@ -53,7 +53,7 @@ Public Class MIAccountingOptions
         Dim thisAsm As Reflection.Assembly = Me.GetType().Assembly
         Dim langStr As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
         '############# is this really necessary ????
-        rmCommon = New Resources.ResourceManager(thisAsm.GetName().Name & ".Res" & langStr, thisAsm)
+        rmCommon = New System.Resources.ResourceManager(thisAsm.GetName().Name & ".Res" & langStr, thisAsm)
     End Sub
 
     ''' <summary>
@@ -74,7 +74,7 @@ Public Class MIAccountingOptions
         Dim thisAsm As Reflection.Assembly = Me.GetType().Assembly
         Dim langStr As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
         '############# is this really necessary ????
-        rmCommon = New Resources.ResourceManager(thisAsm.GetName().Name & ".Res" & langStr, thisAsm)
+        rmCommon = New System.Resources.ResourceManager(thisAsm.GetName().Name & ".Res" & langStr, thisAsm)
 
         Me.ey = cm
     End Sub
@@ -238,7 +238,7 @@ Public Class MIAccountingOptions
         Dim companyItems As ArrayList
         ' A separate interface is created for the row's acctModule and disposed as soon as its
         ' list has been read; the list itself outlives the Using block.
-        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.ClientGlobals.gAcctModules))
+        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.Globals.gAcctModules))
             If xfc Is Nothing Then Exit Sub
             companyItems = xfc.BrowseCompanies
         End Using
@@ -253,7 +253,7 @@ Public Class MIAccountingOptions
 
     End Sub
     Private Sub btnCompanyBrowse_Click(sender As Object, e As EventArgs) Handles btnCompanyBrowse.Click
-        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.ClientGlobals.gAcctModules))
+        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.Globals.gAcctModules))
             If xfc Is Nothing Then Exit Sub
 
             If xfc.CanSelectCompanyFromList Then
@@ -281,7 +281,7 @@ Public Class MIAccountingOptions
         End Using
     End Sub
     Private Sub cmbCompanyName_Validated(sender As Object, e As EventArgs) Handles cmbCompanyName.Validated
-        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.ClientGlobals.gAcctModules))
+        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.Globals.gAcctModules))
             If xfc Is Nothing Then Exit Sub
 
             If cmbCompanyName.Text <> xfc.companyFileName Then
@@ -303,7 +303,7 @@ Public Class MIAccountingOptions
     End Sub
 
     Private Sub QBCompanyFile_Validated(sender As Object, e As EventArgs) Handles companyFileName.Validated
-        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.ClientGlobals.gAcctModules))
+        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.Globals.gAcctModules))
             If xfc Is Nothing Then Exit Sub
 
             If companyFileName.Text <> xfc.companyFileName Then
@@ -315,7 +315,7 @@ Public Class MIAccountingOptions
 
 
     Private Sub acctPassword_Validated(sender As Object, e As EventArgs) Handles acctPassword.Validated
-        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.ClientGlobals.gAcctModules))
+        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.Globals.gAcctModules))
             If xfc Is Nothing Then Exit Sub
 
             If acctPassword.Text <> xfc.interfacePassword Then
@@ -326,7 +326,7 @@ Public Class MIAccountingOptions
     End Sub
 
     Private Sub acctUserName_Validated(sender As Object, e As EventArgs) Handles acctUserName.Validated
-        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.ClientGlobals.gAcctModules))
+        Using xfc As MIAccountingInterface = MIAccountingInterface.CreateAccountingInterface(CType(CType(ey.Current, DataRowView)("acctModule"), IxviLor.Globals.gAcctModules))
             If xfc Is Nothing Then Exit Sub
 
             If acctUserName.Text <> xfc.interfaceUserName Then

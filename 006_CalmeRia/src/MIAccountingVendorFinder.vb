@@ -249,15 +249,15 @@ Public Class MIAccountingVendorFinder
     Protected Overridable Sub DoImportSelected()
         Dim needToSyncCurs As Boolean = False
 
-        If MIPermissions.CheckPermission(eFeature.frmAccountingErrorLog, True) = True Then
+        If MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.MaintainSuppliers, True) = True Then
             If Me.vendorsGrid.Selected.Rows.Count = 0 Then
                 MessageBox.Show(rmLocal.GetString("selectVendorRowFirst"), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 Exit Sub
             End If
 
             ' Only a warning; the import goes on whether or not a phone or fax mask is defined.
-            If MITblDefManager.HasSpecialMask("MISUPL", "phone") = True OrElse _
-                MITblDefManager.HasSpecialMask("MISUPL", "fax") = True Then
+            If Not String.IsNullOrEmpty(MITblDefManager.GetFieldMask("MISUPL", "phone", True)) OrElse _
+                Not String.IsNullOrEmpty(MITblDefManager.GetFieldMask("MISUPL", "fax", True)) Then
                 MessageBox.Show(rmLocal.GetString("warnPhoneMask"), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             End If
 

@@ -108,7 +108,7 @@ Public Class MIAddSOtoForecast
         ' With location filtering available, each id is trimmed and joined into an IN clause, so
         ' "E1|W2" becomes "icLoc IN ('E1', 'W2')". In every other case all MIDLOC rows with a
         ' non-empty locId are passed.
-        If MIAccountingInterface.CanDo(ClientGlobals.gAcctXfcCapability.canFilterLocations, acctXfc) Then
+        If MIAccountingInterface.CanDo(IxviLor.Globals.gAcctXfcCapability.canFilterLocations, acctXfc) Then
             If Not String.IsNullOrWhiteSpace(locFilter) Then
                 Dim xfcCriteria As String = ""
                 Dim locIds As String() = locFilter.Split("|"c)

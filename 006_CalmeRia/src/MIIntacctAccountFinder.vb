@@ -22,7 +22,7 @@ Public Class MIIntacctAccountFinder
         Dim cultureString As String = Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
         ' The resource name is the assembly name plus ".IntacctRes" plus the upper-cased
         ' three-letter language code. For an English culture, "eng" becomes "ENG".
-        Me.rmLocal = New Resources.ResourceManager(currAssembly.GetName().Name + ".IntacctRes" + cultureString, currAssembly)
+        Me.rmLocal = New System.Resources.ResourceManager(currAssembly.GetName().Name + ".IntacctRes" + cultureString, currAssembly)
     End Sub
 
     Private Sub MIIntacctAccountFinder_HelpRequested(ByVal sender As Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles Me.HelpRequested

@@ -145,7 +145,7 @@ Partial Public Class MIIntacctInterface
             If classes.Length > 0 Then
                 ' find all visible transaction definitions that could be PO documents.  let's get the 'PO documents' for the specified classes
                 Dim tds = (From def In GetTransactionDefs(IA.TransactionDef.Types.PO)
-                           Where classes.Contains(def.RecordType)).ToList()
+                           Where classes.Any(Function(c) c.GetStringValue() = def.[Class])).ToList()
                 Dim filter As New IA.ListFilter
                 ' With two or more matching definitions, for example IDs A and B, the filter
                 ' becomes (transactiontype = A OR transactiontype = B). With one, it is a single
@@ -240,7 +240,7 @@ Partial Public Class MIIntacctInterface
                     ' Record. Every header gets a list here, which may be empty when no line
                     ' matches.
                     soDoc.Items = (From li In soDocLines
-                                   Where UCase(li.DocId) = soDoc.Record).ToList()
+                                   Where UCase(li.HeaderRecord) = soDoc.Record).ToList()
                 Next
 
                 ' For some reason, Intacct sometimes returns negative quantities on Sales Order documents.  I have
@@ -253,7 +253,7 @@ Partial Public Class MIIntacctInterface
                 Dim filteredSoTxns As New List(Of IA.SOTransaction)
                 ' Lazy defers building the SalesOrder type-string list until the first document
                 ' that keeps at least one positive line needs it.
-                Dim salesDocTypes = New Lazy(Of List(Of String))(Function() IA.SOTransaction.Classes.SalesOrder.GetStringValues())
+                Dim salesDocTypes = New Lazy(Of List(Of String))(Function() IA.IntacctExtensions.GetStringValues(IA.SOTransaction.Classes.SalesOrder))
                 For Each r In soDocs
                     ' The loop fills a new Items list on the clone, so the list held by r is not
                     ' reassigned. Lines with quantities 5, 0 and -2 leave only the line with 5.

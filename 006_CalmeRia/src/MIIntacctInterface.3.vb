@@ -111,7 +111,7 @@ Partial Public Class MIIntacctInterface
                     If hasItem Then
                         ' SingleOrDefault throws if the item has more than one record for
                         ' salesLoc; the general Catch then records an error row.
-                        iLocInfo = salesItemLocationsInfo.SingleOrDefault(Function(item) item.ItemId = sal AndAlso item.Warehouse = salesLoc)
+                        iLocInfo = salesItemLocationsInfo.SingleOrDefault(Function(item) item.ItemId = sal AndAlso item.WarehouseID = salesLoc)
                         hasItemsLoc = iLocInfo IsNot Nothing
 
                         If hasItemsLoc Then

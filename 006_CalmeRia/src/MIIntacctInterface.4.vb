@@ -132,7 +132,7 @@ Partial Public Class MIIntacctInterface
     ''' runs and True is returned. For example, a lot-tracked item that is serial-tracked in
     ''' Intacct gives False with the "not lot" message.
     ''' </summary>
-    Public Overrides Function CheckSalesItemSLTMode(sbmItemId As String, sbmItemTrack As ClientGlobals.gItemTrack, salesItem As String, Optional showErrors As Boolean = True) As Boolean
+    Public Overrides Function CheckSalesItemSLTMode(sbmItemId As String, sbmItemTrack As IxviLor.Globals.gItemTrack, salesItem As String, Optional showErrors As Boolean = True) As Boolean
         ' Starts True, so a missing sales item, or a tracking value other than the three
         ' handled below, passes the check.
         Dim exist As Object = True
@@ -148,17 +148,17 @@ Partial Public Class MIIntacctInterface
                     InsertErrRow(errTable, 0, "", "Sales items that are bin-tracked in Intacct are not supported.", 0, "", "", False)
                 Else
                     Select Case sbmItemTrack
-                        Case ClientGlobals.gItemTrack.Lot
+                        Case IxviLor.Globals.gItemTrack.Lot
                             exist = (itemTracking = MIIntacctInterface.Tracking.Lot)
                             If Not exist Then
                                 InsertErrRow(errTable, 0, "", ClientGlobals.MIUtils.MessageReplace(rmLocal, "errorItemTrackedStatus", {"not lot"}), 0, "", "", False)
                             End If
-                        Case ClientGlobals.gItemTrack.serial
+                        Case IxviLor.Globals.gItemTrack.serial
                             exist = (itemTracking = MIIntacctInterface.Tracking.Serial)
                             If Not exist Then
                                 InsertErrRow(errTable, 0, "", ClientGlobals.MIUtils.MessageReplace(rmLocal, "errorItemTrackedStatus", {"not serial"}), 0, "", "", False)
                             End If
-                        Case ClientGlobals.gItemTrack.none
+                        Case IxviLor.Globals.gItemTrack.none
                             exist = (itemTracking = MIIntacctInterface.Tracking.None)
                             If Not exist Then
                                 InsertErrRow(errTable, 0, "", ClientGlobals.MIUtils.MessageReplace(rmLocal, "errorItemTrackedStatus", {"serial or lot"}), 0, "", "", False)
@@ -202,7 +202,7 @@ Partial Public Class MIIntacctInterface
     ''' <summary>
     ''' The base override always checks for an existing account first.
     ''' </summary>
-    Protected Overrides Sub CreateAccount(ByVal acctNum As String, ByVal acctName As String, ByVal sbmAcctType As ClientGlobals.gGLAcctTypes)
+    Protected Overrides Sub CreateAccount(ByVal acctNum As String, ByVal acctName As String, ByVal sbmAcctType As IxviLor.Globals.gGLAcctTypes)
         CreateAccount(acctNum, acctName, sbmAcctType, True)
     End Sub
 
@@ -211,7 +211,7 @@ Partial Public Class MIIntacctInterface
     ''' no account with the same number and title exists. Every account is created with a debit
     ''' normal balance.
     ''' </summary>
-    Protected Sub CreateAccount(ByVal acctNum As String, ByVal acctName As String, ByVal sbmAcctType As ClientGlobals.gGLAcctTypes, checkExists As Boolean)
+    Protected Overloads Sub CreateAccount(ByVal acctNum As String, ByVal acctName As String, ByVal sbmAcctType As IxviLor.Globals.gGLAcctTypes, checkExists As Boolean)
         Dim exists As Object = False
         Try
             If checkExists Then exists = CheckAccountExists(acctNum, acctName)
@@ -267,7 +267,7 @@ Partial Public Class MIIntacctInterface
                 ' a WF account that needs to be added to the General Ledger
                 Dim acctName As String = parseAccountName(CType(selRow.Cells("name").Value, String))
                 Dim acctId As String = CType(selRow.Cells("acctId").Value, String)
-                Dim acctType As ClientGlobals.gGLAcctTypes = CType(selRow.Cells("type").Value, ClientGlobals.gGLAcctTypes)
+                Dim acctType As IxviLor.Globals.gGLAcctTypes = CType(selRow.Cells("type").Value, IxviLor.Globals.gGLAcctTypes)
                 CreateAccount(acctId, acctName, acctType, False)
                 If errTable.Rows.Count > 0 Then Exit For
             End If

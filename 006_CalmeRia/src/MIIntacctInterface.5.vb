@@ -8,7 +8,10 @@ Partial Public Class MIIntacctInterface
     ''' Sender identity passed with the decoded key from LogOn to build the control
     ''' authentication for every new service session.
     ''' </summary>
+    ' Repeats SENDER_ID in MIIntacctInterface.vb (a placeholder value); that one is built.
+#If False Then
     Private Const SENDER_ID As String = "YOUR_SENDER_ID"
+#End If
 
     ''' <summary>
     ''' Builds one cost bill with a single line for a purchase-order additional cost and sends
@@ -426,14 +429,14 @@ Partial Public Class MIIntacctInterface
     ''' " matches. Any unrecognised type falls back to balance sheet, and a Nothing argument
     ''' throws when ToLower is called.
     ''' </summary>
-    Public Overrides Function GetSBMAccountType(accountingAccountType As String) As IxviLor.ClientGlobals.gGLAcctTypes
+    Public Overrides Function GetSBMAccountType(accountingAccountType As String) As IxviLor.Globals.gGLAcctTypes
         Select Case accountingAccountType.ToLower().Trim()
             Case "balancesheet"
-                Return IxviLor.ClientGlobals.gGLAcctTypes.Balance_Sheet
+                Return IxviLor.Globals.gGLAcctTypes.Balance_Sheet
             Case "incomestatement"
-                Return IxviLor.ClientGlobals.gGLAcctTypes.income_statement
+                Return IxviLor.Globals.gGLAcctTypes.income_statement
             Case Else
-                Return IxviLor.ClientGlobals.gGLAcctTypes.Balance_Sheet
+                Return IxviLor.Globals.gGLAcctTypes.Balance_Sheet
         End Select
     End Function
 
@@ -495,13 +498,13 @@ Partial Public Class MIIntacctInterface
                     ' The license value is read through the system-maintenance admin service.
                     ' If that call records errors, the key stays empty and is still passed to
                     ' the key manager.
-                    Call MISourceComponent.AdminService("", IxviLor.SharedGlobals.SBMServices.SystemMaintenance, True)
+                    Call MISourceComponent.AdminService("", IxviLor.Globals.gAdminOps.GetSysInfo, True)
                     If MISourceComponent.ErrorTable.Rows.Count = 0 Then
                         key = CType(MISourceComponent.AdminDS.Tables(0).Rows(0)("baseLicense"), String)
                     End If
                 End Using
 
-                Dim encodedKey As String = ZenveNor.Client.ZenveNorClient.GetValue(ZenveNor.Client.ZenveNorClient.ReqKey.Accounting_System, key)
+                Dim encodedKey As String = ZenveNor.Client.ZenveNorClient.GetValue(ZenveNor.Client.ZenveNorClient.ReqKey.SRN_IntacctP, key)
                 ' The value from the key manager is Base64 text; it is decoded to a UTF-8
                 ' string before being used as the control key.
                 encodedKey = System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(encodedKey))

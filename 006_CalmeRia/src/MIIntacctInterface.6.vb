@@ -287,8 +287,8 @@ Partial Public Class MIIntacctInterface
             ' both ends are given, and each transaction is flattened into (Item, Transaction)
             ' pairs.
             Dim rt = From t In solist _
-                     Where If(qFromDate <> #12:00:00 AM# AndAlso qToDate <> #12:00:00 AM# AndAlso qFromDate <> Nothing AndAlso qToDate <> Nothing, t.RecordDate >= qFromDate AndAlso t.RecordDate <= qToDate, Date.Compare(t.RecordDate, Date.Today) <= 0) _
-                     Where If(qFromOrdRef IsNot Nothing AndAlso qFromOrdRef.Length > 0 AndAlso qToOrdRef IsNot Nothing AndAlso qToOrdRef.Length > 0, t.RecordId >= qFromOrdRef AndAlso t.RecordId <= qToOrdRef, True) _
+                     Where If(qFromDate <> #12:00:00 AM# AndAlso qToDate <> #12:00:00 AM# AndAlso qFromDate <> Nothing AndAlso qToDate <> Nothing, t.Created >= qFromDate AndAlso t.Created <= qToDate, Date.Compare(t.Created, Date.Today) <= 0) _
+                     Where If(qFromOrdRef IsNot Nothing AndAlso qFromOrdRef.Length > 0 AndAlso qToOrdRef IsNot Nothing AndAlso qToOrdRef.Length > 0, t.ID >= qFromOrdRef AndAlso t.ID <= qToOrdRef, True) _
                      From i In t.Items _
                      Where If(qLoc IsNot Nothing AndAlso qLoc.Length > 0, icLoc.Contains(i.Location), True) _
                      Select New With _

@@ -20,7 +20,7 @@ Partial Public Class MIIntacctInterface
     ''' Created lazily by the first status change and disposed and cleared on every
     ''' ConnectionClosed, so each later status message opens a fresh window.
     ''' </summary>
-    Private _statusForm As MIUIBase.MIConnectStatus
+    Private _statusForm As MIConnectStatus
 
     Private _locationId As String
     Private _clientId As String
@@ -229,68 +229,68 @@ Partial Public Class MIIntacctInterface
         Return Nothing
     End Function
 
-    Private Function ConvertToIntacctCategory(ByVal sbmAcctType As IxviLor.ClientGlobals.gGLAcctTypes) As IntacctAPI.AccountType
+    Private Function ConvertToIntacctCategory(ByVal sbmAcctType As IxviLor.Globals.gGLAcctTypes) As IntacctAPI.AccountType
         ' Any source type not listed below, such as a value added to the enum later, falls through
         ' and keeps this Liability default.
         Dim intacctAcctType As IntacctAPI.AccountType = IntacctAPI.AccountType.Liability
 
         Select Case sbmAcctType
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gLiability
+            Case IxviLor.Globals.gGLAcctTypes.gLiability
                 intacctAcctType = IntacctAPI.AccountType.Liability
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gExpense
+            Case IxviLor.Globals.gGLAcctTypes.gExpense
                 intacctAcctType = IntacctAPI.AccountType.Expense
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gOtherExpense
+            Case IxviLor.Globals.gGLAcctTypes.gOtherExpense
                 intacctAcctType = IntacctAPI.AccountType.OtherExpense
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gOtherIncome
+            Case IxviLor.Globals.gGLAcctTypes.gOtherIncome
                 intacctAcctType = IntacctAPI.AccountType.OtherIncome
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gFixedAsset
+            Case IxviLor.Globals.gGLAcctTypes.gFixedAsset
                 intacctAcctType = IntacctAPI.AccountType.FixedAsset
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gCashReceipts
+            Case IxviLor.Globals.gGLAcctTypes.gCashReceipts
                 intacctAcctType = IntacctAPI.AccountType.CashReceipts
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gCashDisbursments
+            Case IxviLor.Globals.gGLAcctTypes.gCashDisbursments
                 intacctAcctType = IntacctAPI.AccountType.CashDisbursements
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gAccountsReceivable
+            Case IxviLor.Globals.gGLAcctTypes.gAccountsReceivable
                 intacctAcctType = IntacctAPI.AccountType.AccountsReceivable
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gAccountsPayable
+            Case IxviLor.Globals.gGLAcctTypes.gAccountsPayable
                 intacctAcctType = IntacctAPI.AccountType.AccountsPayable
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gPrepaidExpenses
+            Case IxviLor.Globals.gGLAcctTypes.gPrepaidExpenses
                 intacctAcctType = IntacctAPI.AccountType.PrepaidExpenses
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gInventory
+            Case IxviLor.Globals.gGLAcctTypes.gInventory
                 intacctAcctType = IntacctAPI.AccountType.Inventory
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gIncome
+            Case IxviLor.Globals.gGLAcctTypes.gIncome
                 intacctAcctType = IntacctAPI.AccountType.Income
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gEmployeeLiability
+            Case IxviLor.Globals.gGLAcctTypes.gEmployeeLiability
                 intacctAcctType = IntacctAPI.AccountType.EmployeeLiability
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gEmployeeExpense
+            Case IxviLor.Globals.gGLAcctTypes.gEmployeeExpense
                 intacctAcctType = IntacctAPI.AccountType.EmployeeExpense
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gPayroll
+            Case IxviLor.Globals.gGLAcctTypes.gPayroll
                 intacctAcctType = IntacctAPI.AccountType.Payroll
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gPayrollTaxes
+            Case IxviLor.Globals.gGLAcctTypes.gPayrollTaxes
                 intacctAcctType = IntacctAPI.AccountType.PayrollTaxes
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gAccruedEmployeeExpense
+            Case IxviLor.Globals.gGLAcctTypes.gAccruedEmployeeExpense
                 intacctAcctType = IntacctAPI.AccountType.AccruedEmployeeExpense
 
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gContraIncome
+            Case IxviLor.Globals.gGLAcctTypes.gContraIncome
                 intacctAcctType = IntacctAPI.AccountType.ContraIncome
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gHeader
+            Case IxviLor.Globals.gGLAcctTypes.gHeader
                 intacctAcctType = IntacctAPI.AccountType.Header
-            Case IxviLor.ClientGlobals.gGLAcctTypes.gEquity
+            Case IxviLor.Globals.gGLAcctTypes.gEquity
                 intacctAcctType = IntacctAPI.AccountType.Equity
 
         End Select
@@ -358,7 +358,7 @@ Partial Public Class MIIntacctInterface
 
     Private Function getCreateJobFunction(ByVal id As String, ByVal name As String) As IntacctAPI.IIntacctFunction
         ' The job becomes an Intacct project whose id and name are taken from the ledger table.
-        Return New IntacctAPI.CreateProject(New IntacctAPI.Project(id, name))
+        Return New IntacctAPI.CreateProject(New IntacctAPI.Project(id, name, IntacctAPI.Project.ProjectCategories.Job))
     End Function
 
 #Region "Intacct Methods"
@@ -631,7 +631,7 @@ Partial Public Class MIIntacctInterface
     End Sub
 
     Public Shared Function BuildConfigSetting(ByVal value As String) As String
-        Dim currentOrgId As String = CType(IxviLor.ClientGlobals.MISession.getCurrentSession, IxviLor.ClientGlobals.MISession).sOrgId
+        Dim currentOrgId As String = CType(IxviLor.Globals.MISession.getCurrentSession, IxviLor.Globals.MISession).sOrgId
         ' Prefixes the current session's org id, so BuildConfigSetting("JOBS") for ORG1 returns
         ' "ORG1|JOBS", ready for SaveConfigSetting.
         Return String.Format("{0}|{1}", currentOrgId, value)
@@ -639,7 +639,7 @@ Partial Public Class MIIntacctInterface
 
     Public Shared Function ParseConfigSetting(ByVal setting As String) As String
         Dim configValue As String
-        Dim currentOrgId As String = CType(IxviLor.ClientGlobals.MISession.getCurrentSession, IxviLor.ClientGlobals.MISession).sOrgId
+        Dim currentOrgId As String = CType(IxviLor.Globals.MISession.getCurrentSession, IxviLor.Globals.MISession).sOrgId
         Dim orgSetting As String = IxviLor.ClientGlobals.MIConfigManager.AppSettings.GetAppSetting(setting, Nothing)
         If orgSetting IsNot Nothing AndAlso orgSetting.Contains(currentOrgId) Then
             ' Reads the element after the current org id. For "ORG1|JOBS|ORG2|ITEMS" and org ORG2,
@@ -672,7 +672,7 @@ Partial Public Class MIIntacctInterface
     Private Sub OnConnectionStatusChange(ByVal message As String, ByVal percentComplete As Integer) Handles Me.ConnectionStatusChange
         ' The window is titled with the interface's display name and opened only when not already
         ' visible, so repeated updates reuse one window.
-        If _statusForm Is Nothing Then _statusForm = New MIUIBase.MIConnectStatus(InterfaceDisplayName)
+        If _statusForm Is Nothing Then _statusForm = New MIConnectStatus(InterfaceDisplayName)
         If Not _statusForm.Visible Then _statusForm.Show()
         ' The message and percentage are applied on every call, including the first.
         _statusForm.UpdateStatus(message, percentComplete)

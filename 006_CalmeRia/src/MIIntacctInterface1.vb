@@ -51,7 +51,7 @@ Partial Public Class MIIntacctInterface
 					sc.CreateDataSet()
 				End If
 
-				ChangeConnectionStatus(rmLocal.GetString("gettingSalesOrders"))
+				ChangeConnectionStatus(rmLocal.GetString("gettingSalesOrders"), 0)
 				Dim custFields() As String = {"customerid", "name"}
 				Dim custList = GetCustomers(custFields)
 				' Customers are indexed by Id once, so each row's customer name comes from a
@@ -537,7 +537,7 @@ Partial Public Class MIIntacctInterface
 			effectiveCost = intacctItem.Cost
 		End If
 		Dim locUpdated As Boolean = False
-		For Each loc In intacctItem.Locations
+		For Each loc As Item.Location In intacctItem.Locations
 			If loc.ID = salesLoc Then
 				locUpdated = True
 				' The item's own Location objects are changed in place before they are added to

@@ -1,4 +1,15 @@
 Partial Public Class MIIntacctInvoiceOpts
+
+    ''' <summary>
+    ''' Tied to the Intacct interface, as MIIntacctInterface.CreateInvoiceOptionsUI builds it; the
+    ''' designer code runs after the base constructor, as in the other invoice option panels.
+    ''' </summary>
+    Public Sub New(ByRef xfc As MIAccountingInterface)
+        MyBase.New(xfc)
+        Me.InitializeComponent()
+        intacctInterface = TryCast(xfc, MIIntacctInterface)
+    End Sub
+
     ''' <summary>
     ''' Stays Nothing unless set elsewhere, and while it is Nothing the vendor status check is
     ''' skipped.

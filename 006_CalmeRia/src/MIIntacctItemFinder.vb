@@ -106,7 +106,7 @@ Public Class MIIntacctItemFinder
         ' The resource base name is the assembly name plus ".IntacctRes" plus the uppercased
         ' three-letter ISO language of the current culture. For an English culture that gives
         ' "<assembly>.IntacctResENG".
-        rmLocal = New Resources.ResourceManager(thisExec.GetName().Name & ".IntacctRes" & twoLetterLanguage, thisExec)
+        rmLocal = New System.Resources.ResourceManager(thisExec.GetName().Name & ".IntacctRes" & twoLetterLanguage, thisExec)
         If dialogTitle IsNot Nothing Then
             Me.Text = dialogTitle
         End If

@@ -33,7 +33,7 @@ Public Class MIIntacctLocFinder
         salesLocTable.Clear()
         Dim i As Integer = 0
 
-        For Each loc In _locations
+        For Each loc As IntacctAPI.Location In _locations
             ' For example, with a page of 50 and 120 locations, rows 0 to 49 are added and the
             ' button is shown; one click rebuilds rows 0 to 99.
             If i = _currentReturnable Then

@@ -447,7 +447,7 @@ Partial Public Class MIIntacctOptions
                     If misc.ErrorTable.Rows.Count = 0 Then licenseNumber = CStr(misc.AdminDS.Tables(0).Rows(0)("baseLicense"))
                 End Using
 
-                securityKey = ZenveNor.Client.ZenveNorClient.GetValue(ZenveNor.Client.ZenveNorClient.ReqKey.sdkSecKey, licenseNumber)
+                securityKey = ZenveNor.Client.ZenveNorClient.GetValue(ZenveNor.Client.ZenveNorClient.ReqKey.SRN_IntacctP, licenseNumber)
                 ' The stored key is Base64 text and is decoded to a UTF-8 string before being used
                 ' for control authentication.
                 securityKey = System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(securityKey))

@@ -61,7 +61,7 @@ Public Class MIIntacctSOFinder
 
         Dim thisAsm As System.Reflection.Assembly = Me.GetType.Assembly
         Dim sLang As String = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-        rmCommon = New Resources.ResourceManager(thisAsm.GetName.Name & ".IntacctRes" & sLang, thisAsm)
+        rmCommon = New System.Resources.ResourceManager(thisAsm.GetName.Name & ".IntacctRes" & sLang, thisAsm)
         _currentReturnable = MAX_RETURNED
         aggregateDetails = False
     End Sub

@@ -293,14 +293,14 @@ Partial Public Class MIIntacctVendorFinder
     ''' </summary>
     Protected Overrides Sub DoImportSelected()
         ' Without the permission nothing is imported and the form stays open.
-        If MIPermissions.CheckPermission(IxviLor.Permissions.VendorMaintenance, True) Then
+        If MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.MaintainSuppliers, True) Then
             If Me.vendorsGrid.Selected.Rows.Count = 0 Then
                 MessageBox.Show(rmLocal.GetString("selectVendorRowFirst"), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
             ' Only a warning; the import goes on.
-            If MITblDefManager.HasSpecialMask("MISUPL", "phone") OrElse MITblDefManager.HasSpecialMask("MISUPL", "fax") Then
+            If Not String.IsNullOrEmpty(MITblDefManager.GetFieldMask("MISUPL", "phone", True)) OrElse Not String.IsNullOrEmpty(MITblDefManager.GetFieldMask("MISUPL", "fax", True)) Then
                 MessageBox.Show(rmLocal.GetString("warnPhoneMask"), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 

@@ -388,7 +388,7 @@ Public Class MIProcessSalesOrders
             ' The MO button is hidden entirely without the module licence. Every button's
             ' enabled state comes from a permission, and AfterSelectChange recalculates these
             ' states whenever the selection changes.
-            btnCreateMO.Visible = MIPermissions.CheckLicense(gModules.stWO, False, Nothing)
+            btnCreateMO.Visible = MIPermissions.CheckLicense(gLicenseTypes.ManufacturingOrders, False, Nothing)
             btnCreateWOs.Enabled = MIPermissions.CheckPermission(gSecurityOptions.stExpandWo, False)
             btnCreateMO.Enabled = MIPermissions.CheckPermission(gSecurityOptions.stAssyMO, False)
             btnTransferOrder.Enabled = MIPermissions.CheckPermission(gSecurityOptions.stEnableTransfers, False)

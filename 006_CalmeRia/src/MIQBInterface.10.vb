@@ -14,7 +14,7 @@ Partial Class MIQBInterface
     ''' the inventory legs could be modified to contain detail of the 
     ''' actual items along with serial/lot number/qty etc
     ''' </summary>
-    Private Sub UpdateBillSLTInfo(ByRef ds As DataSet, ByRef stat As MIConnectStatus)
+    Private Overloads Sub UpdateBillSLTInfo(ByRef ds As DataSet, ByRef stat As MIConnectStatus)
         ' Process SLT items - collect a list of the qb bills that must be updated
         ' with slt information
         Dim strQBBill(0), strQBTxnId, strQBStatus As String
@@ -100,7 +100,7 @@ Partial Class MIQBInterface
                     ' descr starts empty and is filled in by the next loop once the text has been
                     ' formatted.
                     saleshash.Add(s, New sltHistInfo(CStr(sltRow("itemId")), _
-                      CStr(sltRow("lotId")), outItem, CType(sltRow("itemId@MIITEM>track"), IxviLor.ClientGlobals.gItemTrack), _
+                      CStr(sltRow("lotId")), outItem, CType(sltRow("itemId@MIITEM>track"), IxviLor.Globals.gItemTrack), _
                       "", CDec(sltRow("qty"))))
                 End If
             Next
@@ -119,7 +119,7 @@ Partial Class MIQBInterface
                 sline(0) = h.salesItem
                 ' Only lot-tracked entries get a quantity line. Every other tracking type is
                 ' formatted as a serial number with no quantity.
-                If h.track = IxviLor.ClientGlobals.gItemTrack.Lot Then
+                If h.track = IxviLor.Globals.gItemTrack.Lot Then
                     sline(1) = IxviLor.ClientGlobals.MIUtils.FormatString(IxviLor.ClientGlobals.MIConfigManager.Options("lotFmt"), h.lotId)
                     ' Add xacct row for lot tracked items
                     descr = rmLocal.GetString("LotTrackInfoPrefix") + _
@@ -479,7 +479,7 @@ Partial Class MIQBInterface
     ''' </summary>
     Protected Overrides Sub CreateAccount(ByVal acctNum As String, _
                                           ByVal acctName As String, _
-                                          ByVal sbmAcctType As IxviLor.ClientGlobals.gGLAcctTypes)
+                                          ByVal sbmAcctType As IxviLor.Globals.gGLAcctTypes)
         If CheckAccountExists(acctNum, acctName) Then Return
         ' The set is cleared first so only this account's request goes out.
         msgSetRq.ClearRequests()

@@ -41,7 +41,7 @@ Partial Public Class MIQBInterface
         End If
 
         ' first check that the GL accounts can be resolved
-        Dim matchAcctsData As matchAcctsData_t = CheckMatchingGLAccounts(procTable, Me)
+        Dim matchAcctsData As MICheckMatchingGLAccounts = CheckMatchingGLAccounts(procTable, Me)
         ' Any unresolved account stops the whole posting before a request is built, so neither the
         ' bill nor the credit is sent.
         If matchAcctsData.missingAccountsCount > 0 Then
@@ -305,7 +305,7 @@ Partial Public Class MIQBInterface
         ' find no missing account before anything is sent.
         Dim drPOAddCost As String = pocRow.Item("glAcct")
         Dim drAddCost As String = pocRow.Item("glAcct@MIGLACCT>name")
-        Dim matchAcctsData As matchAcctsData_t = CheckMatchingGLAccounts(drPOAddCost, drAddCost, Me)
+        Dim matchAcctsData As MICheckMatchingGLAccounts = CheckMatchingGLAccounts(drPOAddCost, drAddCost, Me)
         If matchAcctsData.missingAccountsCount > 0 Then
             MIAccountingInterface.InsertErrRow(errTable, 0, "", rmLocal.GetString("invoiceAcctsMissing"))
             Exit Sub

@@ -123,7 +123,7 @@ Partial Public Class MIQBInterface
                     Exit Function
                 End If
 
-                CreateAccount("1020", "Checking", IxviLor.ClientGlobals.gGLAcctTypes.gGLBank)
+                CreateAccount("1020", "Checking", IxviLor.Globals.gGLAcctTypes.gGLBank)
                 If errTable.Rows.Count > 0 Then
                     If bLeaveOpen Then LogOff(False)
                     TransferRangeToSales = errTable

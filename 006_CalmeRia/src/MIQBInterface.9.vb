@@ -19,7 +19,7 @@ Partial Public Class MIQBInterface
     ''' display number used in messages, the second (when present) is the QuickBooks TxnID, and a
     ''' third part that parses as a SalesTransactionType can switch the target to a sales receipt.
     ''' </summary>
-    Private Sub UpdateSOSLTInfo(ByRef slhistRows() As System.Data.DataRow, _
+    Private Overloads Sub UpdateSOSLTInfo(ByRef slhistRows() As System.Data.DataRow, _
                       ByVal soId As String, ByRef stat As MIConnectStatus)
 
         If IxviLor.ClientGlobals.MIConfigManager.GetOptionXML("sltSOSw") = "1" Then
@@ -74,7 +74,7 @@ Partial Public Class MIQBInterface
                 Dim qty As Decimal = CDec(row.Item("qty"))
                 ' Return rows subtract, so a shipment of 5 and a return of 2 of the same lot leave
                 ' 3.
-                If row.Item("type") = IxviLor.ClientGlobals.gSLTransTypes.gsItemLineRet Then
+                If row.Item("type") = IxviLor.Globals.gSLTransTypes.gsItemLineRet Then
                     qty = -qty
                 End If
                 If soSltHist.ContainsKey(sKey) Then
@@ -295,7 +295,7 @@ Partial Public Class MIQBInterface
     ''' Removes tracking description lines from the transaction and keeps every other line. The
     ''' option check and id parsing match UpdateSOSLTInfo.
     ''' </summary>
-    Private Sub CleanSOSLTInfo(ByVal soId As String, ByRef stat As MIConnectStatus)
+    Private Overloads Sub CleanSOSLTInfo(ByVal soId As String, ByRef stat As MIConnectStatus)
 
         If IxviLor.ClientGlobals.MIConfigManager.GetOptionXML("sltSOSw") = "1" Then
             Dim sId() As String = soId.Split("|")

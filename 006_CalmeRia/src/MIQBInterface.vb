@@ -84,7 +84,7 @@ Partial Public Class MIQBInterface
     ' language, e.g. "<assembly>.QBResENG" under an English culture.
     Dim asm As Assembly = Me.GetType.Assembly
     Dim LangName As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-    rmLocal = New Resources.ResourceManager(asm.GetName.Name & ".QBRes" & LangName, asm)
+    rmLocal = New System.Resources.ResourceManager(asm.GetName.Name & ".QBRes" & LangName, asm)
 
     ' The shared delay is seeded with the current elapsed seconds, so the wait loop in LogOn ends
     ' at once unless this value is later raised.
@@ -148,7 +148,7 @@ Partial Public Class MIQBInterface
     Catch ex As Exception
       Dim asm As Assembly = Assembly.GetExecutingAssembly
       Dim LangName As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-      rmLocal = New Resources.ResourceManager(asm.GetName.Name & ".QBRes" & LangName, asm)
+      rmLocal = New System.Resources.ResourceManager(asm.GetName.Name & ".QBRes" & LangName, asm)
       InsertErrRow(errTable, 0, "", rmLocal.GetString("qbNotInstalled") & ex.Message)
       Dim dummy As Boolean = True
       IxviLor.ClientGlobals.ContextManager.TempSettings.Add("QBnotInstalled", dummy)
@@ -190,8 +190,8 @@ Partial Public Class MIQBInterface
 
         Try
           'there does not seem to be a reliable way to check whether we logged in while QB was closed.
-          Dim qbWins = Process.GetProcessesByName("QBW32")
-          Dim qbWinW = Process.GetProcessesByName("QBW")
+          Dim qbWins = System.Diagnostics.Process.GetProcessesByName("QBW32")
+          Dim qbWinW = System.Diagnostics.Process.GetProcessesByName("QBW")
           loggedInWhileQBClosed = qbWins.Count + qbWinW.Count < 1
         Catch ex As Exception
           loggedInWhileQBClosed = False
@@ -515,7 +515,7 @@ Partial Public Class MIQBInterface
   ''' <summary>
   ''' Matching is exact and case-sensitive on QuickBooks type names; an unknown name returns 0.
   ''' </summary>
-  Public Overrides Function GetSBMAccountType(qbAccountType As String) As IxviLor.ClientGlobals.gGLAcctTypes
+  Public Overrides Function GetSBMAccountType(qbAccountType As String) As IxviLor.Globals.gGLAcctTypes
     'keep in sync with P_R_Setup_GL_Account_Detail lookups
     Select Case qbAccountType
       Case "Income"

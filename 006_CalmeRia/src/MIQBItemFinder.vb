@@ -866,7 +866,7 @@ Public Class MIQBItemFinder
                 For Each inactiveName As String In (From itemKV In partActivity Where Not itemKV.Value Select itemKV.Key)
                     namesOfInacties.Add(inactiveName)
                     Dim errText As String = IxviLor.ClientGlobals.MIUtils.MessageReplace(rmLocal, "err.inactiveItemOnBOMDFix", inactiveName, rootItemName, "0")
-                    InsertErrRow(acctXfc.errTable, IxviLor.ClientGlobals.gErrLevels.informational, errText, "", 0, "", "")
+                    InsertErrRow(acctXfc.errTable, IxviLor.Globals.gErrLevels.informational, errText, "", 0, "", "")
                 Next
                 ' Components that are active there are loaded from MIITEM in one batch, and any
                 ' whose local status is Inactive are reported as well. An item missing from MIITEM
@@ -878,10 +878,10 @@ Public Class MIQBItemFinder
                     Using sc = LoadItemsIntoSourceComponent(activeItemNames.ToList)
                         If Not sc Is Nothing Then
                             For Each itemRow As DataRow In sc.DS.Tables("MIITEM").Rows
-                                If itemRow("status") = IxviLor.ClientGlobals.gMIITEMStatus.Inactive Then
+                                If itemRow("status") = IxviLor.Globals.gMIITEMStatus.Inactive Then
                                     namesOfInacties.Add(itemRow("itemID"))
                                     Dim errText As String = IxviLor.ClientGlobals.MIUtils.MessageReplace(rmLocal, "err.inactiveItemOnBOMDFix", itemRow("itemID"), rootItemName, "0")
-                                    InsertErrRow(acctXfc.errTable, IxviLor.ClientGlobals.gErrLevels.informational, errText, "", 0, "", "")
+                                    InsertErrRow(acctXfc.errTable, IxviLor.Globals.gErrLevels.informational, errText, "", 0, "", "")
                                 End If
                             Next
                         End If
@@ -918,7 +918,7 @@ Public Class MIQBItemFinder
             ' nested calls rely on them being set here first.
             If parentName Is Nothing Then
                 Me.itemMask = IxviLor.TblDefManager.MITblDefManager.GetFieldMask("MIITEM", "itemId", True)
-                maxItemIdLen = IxviLor.ClientGlobals.MIGlobalUtils.MaxMaskChars(Me.itemMask)
+                maxItemIdLen = IxviLor.Globals.MIGlobalUtils.MaxMaskChars(Me.itemMask)
             End If
 
             Dim findKeys(0) As String
@@ -1003,14 +1003,14 @@ Public Class MIQBItemFinder
                                     imi = sourceComponent.DS.Tables("MIITEM").Rows(0)
                                 End Using
                             End If
-                            If imi("status") = IxviLor.ClientGlobals.gMIITEMStatus.Inactive Then
+                            If imi("status") = IxviLor.Globals.gMIITEMStatus.Inactive Then
                                 ' After the header is deleted, later components are still imported
                                 ' as items, but because bomOK stays False no more detail rows are
                                 ' added.
                                 bomHRow.Delete()
                                 bomOK = False
                                 Dim errText As String = IxviLor.ClientGlobals.MIUtils.MessageReplace(rmLocal, "err.inactiveItemOnBOMDFix", sbmItemName, findKeys(0), findKeys(1))
-                                InsertErrRow(bomErrorTable, IxviLor.ClientGlobals.gErrLevels.informational, errText, "", 0, "", "")
+                                InsertErrRow(bomErrorTable, IxviLor.Globals.gErrLevels.informational, errText, "", 0, "", "")
                             End If
                         End If
                         If bomOK Then
@@ -1076,11 +1076,11 @@ Public Class MIQBItemFinder
         If itemName.Contains("'") Then
             MessageBox.Show(IxviLor.ClientGlobals.MIUtils.MessageReplace(rmCommon, "invalidItemNameBadChar", New String() {itemName, "'"}), Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
             Return False
-        ElseIf Not IxviLor.ClientGlobals.MIGlobalUtils.FitsMask(itemName, Me.itemMask) Or Not IxviLor.ClientGlobals.MIGlobalUtils.FitsMask(fullname, Me.itemMask) Then
+        ElseIf Not IxviLor.Globals.MIGlobalUtils.FitsMask(itemName, Me.itemMask) Or Not IxviLor.Globals.MIGlobalUtils.FitsMask(fullname, Me.itemMask) Then
             ' Name is checked before FullName, so when both are too long the message quotes Name,
             ' together with maxItemIdLen as set by CreateBOM.
             Dim errMsgSub(1) As String
-            If Not IxviLor.ClientGlobals.MIGlobalUtils.FitsMask(itemName, Me.itemMask) Then
+            If Not IxviLor.Globals.MIGlobalUtils.FitsMask(itemName, Me.itemMask) Then
                 errMsgSub(0) = itemName
             Else
                 errMsgSub(0) = fullname
@@ -1117,9 +1117,9 @@ Public Class MIQBItemFinder
         ' Assemblies become AssemblyItem. Everything else becomes StockItem and takes the
         ' inventory purchase cost when it is non-zero, so a zero cost leaves itemCost unset.
         If asAssem Then
-            newrow("type") = IxviLor.ClientGlobals.gItemType.AssemblyItem
+            newrow("type") = IxviLor.Globals.gItemType.AssemblyItem
         Else
-            newrow("type") = IxviLor.ClientGlobals.gItemType.StockItem
+            newrow("type") = IxviLor.Globals.gItemType.StockItem
             If itemRet.Type.GetAsString() = "ItemInventoryRet" AndAlso Not itemRet.PurchaseCost Is Nothing AndAlso itemRet.PurchaseCost.GetValue <> 0 Then
                 newrow("itemCost") = itemRet.PurchaseCost.GetValue()
             End If
@@ -1127,7 +1127,7 @@ Public Class MIQBItemFinder
         End If
         ' Status mirrors the accounting IsActive flag, which CreateBOM reads when inactive items
         ' are restricted on BOMs.
-        newrow("status") = If(itemRet.IsActive.GetValue, IxviLor.ClientGlobals.gMIITEMStatus.Active, IxviLor.ClientGlobals.gMIITEMStatus.Inactive)
+        newrow("status") = If(itemRet.IsActive.GetValue, IxviLor.Globals.gMIITEMStatus.Active, IxviLor.Globals.gMIITEMStatus.Inactive)
         ' With Use Template checked and a template item loaded in MiSourceComponent1, its
         ' order-level and glId fields overwrite the values set above, including ordLvl. For
         ' non-assemblies type is copied too, so the template can replace StockItem, while

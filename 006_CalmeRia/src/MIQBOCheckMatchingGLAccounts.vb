@@ -113,7 +113,7 @@ Public Class MIQBOCheckMatchingGLAccounts
         Dim fiName As String = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper()
         ' Replaces the rmLocal set by the base, so lookups through rmLocal read the QuickBooks
         ' Online resource set.
-        Me.rmLocal = New Resources.ResourceManager(a.GetName().Name + ".QBORes" & fiName, a)
+        Me.rmLocal = New System.Resources.ResourceManager(a.GetName().Name + ".QBORes" & fiName, a)
 
     End Sub     ' initializeInterface
 

@@ -41,7 +41,7 @@ Public Class MIQBOCustomerFinder : Inherits MIAccountingCustomerFinder
             ' Set up a resource manager just for Quickbooks-specific responses
             Dim a As Assembly = Me.GetType().Assembly
             Dim fiName As String = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName().ToUpper()
-            Me.rmLocal = New Resources.ResourceManager(a.GetName().Name + ".QBORes" & fiName, a)
+            Me.rmLocal = New System.Resources.ResourceManager(a.GetName().Name + ".QBORes" & fiName, a)
             If Not dialogTitle Is Nothing Then
                 Me.Text = dialogTitle
             End If

@@ -115,7 +115,7 @@ Partial Public Class MIQBOInterface
 		If MIConfigManager.Options Is Nothing AndAlso token.MMCompanyID IsNot Nothing Then
 			Dim lic As String = String.Empty
 			Using cmp As New MISourceComponent
-				cmp.AdminService("", MIAPPS.RESOURCELIBRARY, True)
+				cmp.AdminService("", IxviLor.Globals.gAdminOps.GetSysInfo, True)
 				' The license is read only when the admin call reported no error rows. If
 				' there are rows, lic keeps its empty initial value when the encryption key is
 				' derived.
@@ -164,7 +164,7 @@ Partial Public Class MIQBOInterface
 	''' </summary>
 	''' <param name="session">MISession object.</param>
 	''' <remarks></remarks>
-	Public Sub SetIdentityIfNeeded(session As IxviLor.ClientGlobals.MISession)
+	Public Sub SetIdentityIfNeeded(session As IxviLor.Globals.MISession)
 
 		' No identity is built for a missing session or a session that uses web services.
 		If session Is Nothing OrElse session.UseWS Then
@@ -497,7 +497,7 @@ Partial Public Class MIQBOInterface
 		Return existsInAccounting
 	End Function
 
-	Public Overrides Function IsAccountTypeValid(ByVal acctType As IxviLor.ClientGlobals.gGLAcctTypes) As Boolean
+	Public Overrides Function IsAccountTypeValid(ByVal acctType As IxviLor.Globals.gGLAcctTypes) As Boolean
 		' The type must pass the base rules and also map to a service account type other than
 		' Undefined.
 		Return MyBase.IsAccountTypeValid(acctType) AndAlso getAccountingAccountType(acctType) <> AccountTypeEnum.Undefined
@@ -517,7 +517,7 @@ Partial Public Class MIQBOInterface
 				ChangeConnectionStatus(rmLocal.GetString("creatingAccounts"))
 				Dim name As String = CStr(activeRow.Cells("name").Value)
 				Dim acctId As String = CStr(activeRow.Cells("acctId").Value)
-				Dim sbmAcctType = CType(activeRow.Cells("type").Value, IxviLor.ClientGlobals.gGLAcctTypes)
+				Dim sbmAcctType = CType(activeRow.Cells("type").Value, IxviLor.Globals.gGLAcctTypes)
 				' The usage column is optional in the grid. When it is absent, an empty string
 				' goes to the detail-type mapping.
 				Dim usage As String = If(activeRow.Cells.Exists("usage"), CStr(activeRow.Cells("usage").Value), String.Empty)
@@ -546,14 +546,14 @@ Partial Public Class MIQBOInterface
 		Return errTable
 	End Function
 
-	Protected Overrides Sub CreateAccount(acctNum As String, acctName As String, sbmAcctType As IxviLor.ClientGlobals.gGLAcctTypes)
+	Protected Overrides Sub CreateAccount(acctNum As String, acctName As String, sbmAcctType As IxviLor.Globals.gGLAcctTypes)
 		' The single-account path checks existence first and then waits for the service to
 		' finish before returning.
 		CreateAccount(acctNum, acctName, sbmAcctType, String.Empty, True)
 		waitForServiceResults(Function() Not _accountCreationInProgress, True)
 	End Sub
 
-	Private Sub CreateAccount(acctNum As String, acctName As String, sbmAcctType As IxviLor.ClientGlobals.gGLAcctTypes, usage As String, checkExists As Boolean)
+	Private Overloads Sub CreateAccount(acctNum As String, acctName As String, sbmAcctType As IxviLor.Globals.gGLAcctTypes, usage As String, checkExists As Boolean)
 		Try
 			' Stays False when the check is skipped. Otherwise it holds CheckAccountExists'
 			' Boolean result, and Not applies to it below.

@@ -18,7 +18,10 @@ Partial Public Class MIQBOInterface
     ''' <summary>
     ''' Handed to RefreshService together with _service before each batch is posted.
     ''' </summary>
+    ' Repeats the WithEvents field _callback in MIQBOInterface.vb, which is the one built.
+#If False Then
     Private Property _callback As CalvoVanRequestCallback
+#End If
 
 #End Region
 

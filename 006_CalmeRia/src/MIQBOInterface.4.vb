@@ -418,7 +418,7 @@ Partial Public Class MIQBOInterface
             ' First check for the lot id, or serial no. value to be added into our info line
             Dim slikInfo As String
             ' Any track value other than lot is formatted as a serial number.
-            If histInfo.track = IxviLor.ClientGlobals.gItemTrack.lot Then
+            If histInfo.track = IxviLor.Globals.gItemTrack.lot Then
                 Dim lotFmt = MIUtils.FormatString(CStr(IxviLor.ClientGlobals.MIConfigManager.Options("lotFmt")), histInfo.lotId)
                 slikInfo = MIUtils.MessageReplace(rmLocal, "LotTrackInfoLine", histInfo.salesItem, lotFmt)
             Else
@@ -448,7 +448,7 @@ Partial Public Class MIQBOInterface
         ' Collect the transaction type. Starting with PR-1818, multiple transaction types
         ' from the same QBO record type can be linked, so we need to know exactly which
         ' sales transaction type this was linked to.
-        Dim transactionType As Enums.SalesTransactionTypeEnum = QBOMIONMap.getDefaultTransTypeFromQBORecType(Enums.RecTypeEnum.Estimate)
+        Dim transactionType As Enums.SalesTransactionTypeEnum = Enums.SalesTransactionTypeEnum.Estimate
         ' Without a valid third part the default type for estimates is kept.
         If soIdVals.Length > 2 Then
             Dim tTypeStr As String = soIdVals(2)

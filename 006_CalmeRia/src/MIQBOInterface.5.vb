@@ -67,7 +67,7 @@ Partial Public Class MIQBOInterface
                    ' block still shows the collected errors.
                    MIAccountingInterface.InsertErrRow(errTable, 0, "", ex.Message, 0)
                Finally
-                   ShowErrors(errTable, "", True)
+                   MIShowErrors.CheckForErrors(errTable, "", True)
                End Try
 		End If
 	End Sub

@@ -11,7 +11,10 @@ Partial Public Class MIQBOInterface
 
 #Region "Global Vars"
 
+    ' Repeats the WithEvents field _callback in MIQBOInterface.vb, which is the one built.
+#If False Then
     Private Property _callback As CalvoVanRequestCallback
+#End If
 
 #End Region
 

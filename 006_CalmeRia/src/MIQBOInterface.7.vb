@@ -13,7 +13,10 @@ Partial Public Class MIQBOInterface
     ''' _service and _callback are always handed to RefreshService together before a request is
     ''' sent, and every request in this class is skipped when RefreshService returns False.
     ''' </summary>
+    ' Repeats the WithEvents field _callback in MIQBOInterface.vb, which is the one built.
+#If False Then
     Private Property _callback As CalvoVanRequestCallback
+#End If
 
 #Region "Accounts"
 
@@ -513,7 +516,7 @@ Partial Public Class MIQBOInterface
 
                     End If
                     'Update the Cache
-                    IxviLor.SharedGlobals.MIMemoryCache.SetObject(Of List(Of QBOItem))(cacheKey, existingItems, Nothing, Nothing)
+                    IxviLor.SharedGlobals.MIMemoryCache.SetObject(Of List(Of QBOItem))(cacheKey, existingItems)
                 End If
                 Return allItems.Where(Function(i) itemNamesList.Contains(i.Name)).ToList 'Exclude those items that were just added in the cache when not enough where found.
             Else

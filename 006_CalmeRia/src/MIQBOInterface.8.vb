@@ -346,7 +346,7 @@ Partial Public Class MIQBOInterface
     Private Function getCustomer(customerName As String) As QBOCustomer
         Dim customer As QBOCustomer = Nothing
         If Me.CustomersList IsNot Nothing Then
-            customer = Me.CustomersList.SingleOrDefault(Function(t) t.Name = customerName)
+            customer = Me.CustomersList.SingleOrDefault(Function(t) t.DisplayName = customerName)
             If customer IsNot Nothing Then Return customer
         End If
         If Not Me._customersRetrievalInProgress AndAlso IsQBOConnected(True, False) Then
@@ -360,10 +360,10 @@ Partial Public Class MIQBOInterface
             End If
         End If
         If Me.CustomersList IsNot Nothing AndAlso Me.CustomersList.Exists(Function(t)
-                                                                              Return t.Name = customerName
+                                                                              Return t.DisplayName = customerName
                                                                           End Function) Then
             customer = Me.CustomersList.Single(Function(t)
-                                                   Return t.Name = customerName
+                                                   Return t.DisplayName = customerName
                                                End Function)
         End If
         Return customer

@@ -258,7 +258,7 @@ Partial Public Class MIQBOInterface
     ' language. For example, an English UI culture gives "eng", so the name becomes the assembly
     ' name followed by ".QBOResENG".
     Dim lang As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper()
-    rmLocal = New Resources.ResourceManager((a.GetName().Name & ".QBORes" & lang), a)
+    rmLocal = New System.Resources.ResourceManager((a.GetName().Name & ".QBORes" & lang), a)
 
     ' Runs after rmLocal is assigned, so any error text looked up from here on has a resource
     ' manager.
@@ -404,7 +404,7 @@ Partial Public Class MIQBOInterface
         End If
 
         callback.SetQBOTokenInfo(New CalmeRia.CalvoVan.QBOAccessToken() With
-                                                {.MMCompanyID = CType(IxviLor.ClientGlobals.MISession.getCurrentSession(), IxviLor.ClientGlobals.MISession)?.sOrgId}, False)
+                                                {.MMCompanyID = CType(IxviLor.Globals.MISession.getCurrentSession(), IxviLor.Globals.MISession)?.sOrgId}, False)
         Return False
       End If
       ' WCF duplex contracts need the callback wrapped in an InstanceContext so that the service
@@ -702,14 +702,14 @@ Partial Public Class MIQBOInterface
   ''' </summary>
   Private Sub saveOptionField(Optional ByVal columnName As String =
                                       "optXml", Optional ByVal data As Object = Nothing)
-    If QBOOptions IsNot Nothing AndAlso Not QBOOptions.IsDisposed AndAlso MIPermissions.CheckPermission(IxviLor.ClientGlobals.gPermissions.Write) Then
+    If QBOOptions IsNot Nothing AndAlso Not QBOOptions.IsDisposed AndAlso MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.Write) Then
       QBOOptions.SaveOptionField(columnName, data)
     Else
       If data IsNot Nothing Then
         MIConfigManager.Options(columnName) = data
       End If
 
-      SetIdentityIfNeeded(CType(IxviLor.ClientGlobals.MISession.getCurrentSession(), IxviLor.ClientGlobals.MISession))
+      SetIdentityIfNeeded(CType(IxviLor.Globals.MISession.getCurrentSession(), IxviLor.Globals.MISession))
       Using src As New IxviLor.Client.MISourceComponent.MISourceComponent
         Dim configOptionsStructure As New IxviLor.Client.MISourceComponent.MyStructureClass
         With configOptionsStructure
@@ -718,7 +718,7 @@ Partial Public Class MIQBOInterface
           .PageSize = 1
           ' Write permission is granted just for this update, so the save also works for users
           ' without it.
-          .PermissionOverrides = New gPermissions() {gPermissions.Write}
+          .PermissionOverrides = New IxviLor.Globals.gPermissions() {IxviLor.Globals.gPermissions.Write}
         End With
         src.ListCollection.Add(configOptionsStructure)
 

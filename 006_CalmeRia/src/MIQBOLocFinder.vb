@@ -99,7 +99,7 @@ Partial Public Class MIQBOLocFinder
         btnGetMore.Hide()
         salesLocTable.Clear()
         Dim currentCount = 0
-        For Each location In _locations
+        For Each location As QBODepartment In _locations
             Dim row As DataRow = salesLocTable.NewRow()
             row("Location") = location.Name
             salesLocTable.Rows.Add(row)

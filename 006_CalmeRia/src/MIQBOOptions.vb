@@ -314,7 +314,7 @@ Public Class MIQBOOptions
     ''' prompting is off. It returns True when nothing is pending.
     ''' </summary>
     Private Function changesHaveBeenSaved(Optional promptUserToSaveChanges As Boolean = True) As Boolean
-        If MIPermissions.CheckPermission(MIPermission.WRITE, True) = False Then
+        If MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.Write, True) = False Then
             Return False
         End If
 

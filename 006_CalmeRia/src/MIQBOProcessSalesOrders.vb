@@ -189,7 +189,7 @@ Public Class MIQBOProcessSalesOrders
                     ' With finished goods only, items of any other type are dropped, and their
                     ' lines add no rows.
                     If chkFGOnly.Checked Then
-                        itemRows = itemRows.Where(Function(dr) chkFGOnly.Checked AndAlso (dr("type") = IxviLor.ClientGlobals.gItemType.FinishedGood)).ToArray()
+                        itemRows = itemRows.Where(Function(dr) chkFGOnly.Checked AndAlso (dr("type") = IxviLor.Globals.gItemType.FinishedGood)).ToArray()
                     End If
 
                     For Each itemRow In itemRows

@@ -43,7 +43,7 @@ Public Class MIQBOSOFinder
         Dim culture As String = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper()
         ' The resource name is the assembly name, then ".QBORes", then the upper-case three-letter
         ' culture code, for example ".QBORes" followed by "ENG" for English.
-        rmLocal = New Resources.ResourceManager(asm.GetName.Name & ".QBORes" & culture, asm)
+        rmLocal = New System.Resources.ResourceManager(asm.GetName.Name & ".QBORes" & culture, asm)
 
         aggregateDetails = False
 

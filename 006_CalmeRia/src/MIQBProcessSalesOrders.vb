@@ -31,7 +31,7 @@ Public Class MIQBProcessSalesOrders
         ' The culture's three-letter language code is upper-cased to pick the resource set. For
         ' example, English gives "ENG", so the name becomes "<assembly name>.QBResENG".
         Dim lang As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-        rmLocal = New Resources.ResourceManager(asm.GetName().Name + ".QBRes" + lang, asm)
+        rmLocal = New System.Resources.ResourceManager(asm.GetName().Name + ".QBRes" + lang, asm)
     End Sub
 
     Public Overrides Sub GetFirst(Optional ByVal confirm As Boolean = False)
@@ -156,7 +156,7 @@ Public Class MIQBProcessSalesOrders
                 ' Progress is the position in the list, not a count of kept rows. For example,
                 ' index 3 of 8 gives 37.5, which CInt rounds to 38.
                 Dim progress As Double = lind / salesTransactions.Count * 100
-                Dim key As String = If(st.TxnType = SalesTransactionType.SalesOrder, "readingSOsstatus", "readingSRsstatus")
+                Dim key As String = If(st.TxnType = MIQBInterface.SalesTransaction.SalesTransactionType.SalesOrder, "readingSOsstatus", "readingSRsstatus")
                 statfrm.UpdateStatus(MIUtils.MessageReplace(rmLocal, key, {refNum}), CInt(progress))
 
                 ' if transaction is open
@@ -269,7 +269,7 @@ Public Class MIQBProcessSalesOrders
                             drSO("SBMMODescr") = drMO("descr")
                         Next
                         If MiSourceComponent1.DS.Tables("MIMOH").Rows.Count > 1 Then
-                            Dim key As String = If(salesTxn.TxnType = SalesTransactionType.SalesOrder, "SOFinder.multipleMOs", "SRFinder.multipleMOs")
+                            Dim key As String = If(salesTxn.TxnType = MIQBInterface.SalesTransaction.SalesTransactionType.SalesOrder, "SOFinder.multipleMOs", "SRFinder.multipleMOs")
                             drSO("SBMMODescr") = rmCommon.GetString(key)
                         End If
                     End If
@@ -282,7 +282,7 @@ Public Class MIQBProcessSalesOrders
                             drSO("SBMWODescr") = drWO("wohId@MIWOH>descr")
                         Next
                         If MiSourceComponent1.DS.Tables("MIWOD").Rows.Count > 1 Then
-                            Dim key As String = If(salesTxn.TxnType = SalesTransactionType.SalesOrder, "SOFinder.multipleWOs", "SRFinder.multipleWOs")
+                            Dim key As String = If(salesTxn.TxnType = MIQBInterface.SalesTransaction.SalesTransactionType.SalesOrder, "SOFinder.multipleWOs", "SRFinder.multipleWOs")
                             drSO("SBMWODescr") = rmCommon.GetString(key)
                         End If
                     End If
@@ -434,7 +434,7 @@ Public Class MIQBProcessSalesOrders
     Private Sub SalesOrdersGrid_ClickCellButton(sender As Object, e As Infragistics.Win.UltraWinGrid.CellEventArgs) Handles SalesOrdersGrid.ClickCellButton
         If e.Cell.Column.Key = "OrderRef" Then
             ' Clicking the OrderRef cell opens the transaction by its TxnId in view mode.
-            acctXfc.DisplaySalesOrder(CStr(e.Cell.Row.Cells("TxnId").Value), entryMode.VIEW)
+            acctXfc.DisplaySalesOrder(CStr(e.Cell.Row.Cells("TxnId").Value))
         End If
     End Sub
 

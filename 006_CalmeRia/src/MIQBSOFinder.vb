@@ -155,7 +155,7 @@ Public Class MIQBSOFinder
                 ' Progress is taken before the transaction is handled, so for 4 transactions it
                 ' reads 0, 25, 50 and 75 and never reaches 100.
                 percent_complete = (tx / salesTransactions.Count) * 100
-                Dim statusMsg = If(salesTxn.TxnType = MIQBInterface.SalesTransaction.SupportedTxnTypes.SalesOrder, "readingSOsstatus", "readingSRsstatus")
+                Dim statusMsg = If(salesTxn.TxnType = MIQBInterface.SalesTransaction.SalesTransactionType.SalesOrder, "readingSOsstatus", "readingSRsstatus")
                 sts.UpdateStatus(MIUtils.MessageReplace(rmLocal, statusMsg, New String() {orderRef}), CInt(percent_complete))
 
                 ' The header row is built here but added only by ProcessSalesTransactionLine with

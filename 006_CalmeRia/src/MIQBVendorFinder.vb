@@ -28,7 +28,7 @@ Public Class MIQBVendorFinder
         Dim cultureName As String = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
         ' The resource name is built from the assembly name, ".QBRes" and the upper-cased
         ' three-letter language code, for example "ENG" for an English culture.
-        rmLocal = New Resources.ResourceManager(appName.GetName.Name & ".QBRes" & cultureName, appName)
+        rmLocal = New System.Resources.ResourceManager(appName.GetName.Name & ".QBRes" & cultureName, appName)
         Me.acctXfc.LogOn(False, False)
         ' This is checked only once, so a company file that changes its multicurrency setting
         ' while the form is open is not picked up until a new form is made.

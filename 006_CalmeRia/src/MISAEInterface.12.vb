@@ -69,7 +69,7 @@ Partial Public Class MISAEInterface
                 Dim args(0) As String
                 args(0) = salesItem
                 Dim msg As String = IxviLor.ClientGlobals.MIUtils.MessageReplace(rmLocal, "ItemNotFound2", args)
-                InsertErrRow(errTable, 1, , msg)
+                InsertErrRow(errTable, 1, "", msg)
                 Exit Try
             End If
 
@@ -78,7 +78,7 @@ Partial Public Class MISAEInterface
                 ' Checked before the value reaches the location view, so a DBNull location is
                 ' reported instead of being set as a key.
                 Dim msg As String = rmLocal.GetString("NullSalesLoc")
-                InsertErrRow(errTable, 1, , msg)
+                InsertErrRow(errTable, 1, "", msg)
                 Exit Try
             End If
 
@@ -91,7 +91,7 @@ Partial Public Class MISAEInterface
                 Dim args(0) As String
                 args(0) = salesLoc
                 Dim msg As String = IxviLor.ClientGlobals.MIUtils.MessageReplace(rmLocal, "BadSalesLoc", args)
-                InsertErrRow(errTable, 1, , msg)
+                InsertErrRow(errTable, 1, "", msg)
                 Exit Try
             End If
 

@@ -194,7 +194,7 @@ Partial Public Class MISAEInterface
     ''' nothing is cached.
     ''' </summary>
     Friend Sub OpenView(ByRef tblvw As Object, ByVal viewId As String, _
-                        ByVal cmpLnkFlg As Boolean)
+                        Optional ByVal cmpLnkFlg As Boolean = True)
 
         '10/31/07  Accpac Version QCP
         '   Check for open view id in hash list containing open views

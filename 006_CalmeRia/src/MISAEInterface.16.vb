@@ -408,18 +408,18 @@ EndImportSAETables:
                     If ival Is Nothing OrElse CDate(ival).Date.ToString("yyyyMMdd") = "00000000" Then
                         CvtFieldData = DBNull.Value
                     ElseIf CvtFieldData < mMinDate OrElse CvtFieldData > Date.MaxValue Then
-                        CvtFieldData = IxviLor.ClientGlobals.MIGlobalUtils.ConvertToISODateString(mMinDate, True)
+                        CvtFieldData = IxviLor.Globals.MIGlobalUtils.ConvertToISODateString(mMinDate, True)
                     Else
-                        CvtFieldData = IxviLor.ClientGlobals.MIGlobalUtils.ConvertToISODateString(CDate(ival), True)
+                        CvtFieldData = IxviLor.Globals.MIGlobalUtils.ConvertToISODateString(CDate(ival), True)
                     End If
                 Case "CVT_DATE_NO_NULL"
                     ' Same as CVT_DATE, except an empty date becomes mMinDate instead of DBNull.
                     If ival Is Nothing OrElse CDate(ival).Date.ToString("yyyyMMdd") = "00000000" Then
-                        CvtFieldData = IxviLor.ClientGlobals.MIGlobalUtils.ConvertToISODateString(mMinDate, True)
+                        CvtFieldData = IxviLor.Globals.MIGlobalUtils.ConvertToISODateString(mMinDate, True)
                     ElseIf CvtFieldData < mMinDate OrElse CvtFieldData > Date.MaxValue Then
-                        CvtFieldData = IxviLor.ClientGlobals.MIGlobalUtils.ConvertToISODateString(mMinDate, True)
+                        CvtFieldData = IxviLor.Globals.MIGlobalUtils.ConvertToISODateString(mMinDate, True)
                     Else
-                        CvtFieldData = IxviLor.ClientGlobals.MIGlobalUtils.ConvertToISODateString(CDate(ival), True)
+                        CvtFieldData = IxviLor.Globals.MIGlobalUtils.ConvertToISODateString(CDate(ival), True)
                     End If
                 Case "CVT_DATETIME"
                     If ival Is Nothing OrElse CDate(ival).Date.ToString("yyyyMMdd") = "00000000" Then

@@ -6,6 +6,8 @@ Imports CorbuInterface.ClientLink
 Partial Public Class MISAEInterface
     Inherits MIAccountingInterface
 
+    ' These seven fields repeat the ones in MISAEInterface.vb, which are the ones built.
+#If False Then
     ''' <summary>
     ''' Cached multicurrency flag; it is only meaningful once checkedMulticurrency is True.
     ''' </summary>
@@ -28,6 +30,7 @@ Partial Public Class MISAEInterface
     ''' </summary>
     Private curCtrl() As cvtCtrl
     Private curCtrl56() As cvtCtrl
+#End If
 
     ''' <summary>
     ''' Runs in order: log on if needed, import tables, build a dataset of MICCD and MICRT, open the

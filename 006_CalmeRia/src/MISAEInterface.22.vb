@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports System.Data.Odbc
 Imports CalmeRia.CalmeRiaGlobals
 Imports IxviLor.Client.MIXMLFuncLib
-Imports IxviLor.ClientGlobals.MIGlobalUtils
+Imports IxviLor.Globals.MIGlobalUtils
 Imports Infragistics.Win.UltraWinEditors
 Imports Infragistics.Win
 

@@ -50,7 +50,7 @@ Public Class MISAEItemFinder : Inherits MIAccountingItemFinder
         resourceLanguage = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper()
         ' Resource name is the assembly name plus ".SAERes" plus the upper-cased three-letter
         ' culture language, so an English culture looks up "<assembly>.SAERes" + "ENG".
-        rmLocal = New Resources.ResourceManager(AssemblyName + ".SAERes" + resourceLanguage, commAssembly)
+        rmLocal = New System.Resources.ResourceManager(AssemblyName + ".SAERes" + resourceLanguage, commAssembly)
 
         If dialogTitle IsNot Nothing Then
             Me.Text = dialogTitle
@@ -126,7 +126,7 @@ Public Class MISAEItemFinder : Inherits MIAccountingItemFinder
 
         ' Without add-item permission nothing is read or saved.
         If IxviLor.ClientGlobals.MIPermissions.CheckPermission( _
-            MIConst.PermissionRequest.AddItem, True) = False Then
+            IxviLor.Globals.gPermissions.MaintainItems, True) = False Then
             Exit Sub
         End If
 
@@ -188,10 +188,10 @@ Public Class MISAEItemFinder : Inherits MIAccountingItemFinder
                 sf.UpdateStatus(itemName, inc)
 
                 ' Make sure this item will fit in the MAS item id filed
-                If IxviLor.ClientGlobals.MIGlobalUtils.FitsMask(itemName, Me.itemMask) = False Then
+                If IxviLor.Globals.MIGlobalUtils.FitsMask(itemName, Me.itemMask) = False Then
                     Dim msgargp(1) As String
                     'Show full name if its descriptions are used as item ids
-                    If Not IxviLor.ClientGlobals.MIGlobalUtils.FitsMask(itemName, Me.itemMask) Then
+                    If Not IxviLor.Globals.MIGlobalUtils.FitsMask(itemName, Me.itemMask) Then
                         msgargp(0) = itemName
                     Else
                         msgargp(0) = itemFullName
@@ -291,15 +291,15 @@ Public Class MISAEItemFinder : Inherits MIAccountingItemFinder
                 If row.Cells("AsAssembly").Value = True Then
                     ' The assembly type is set before the template is applied, which is why the
                     ' template field list leaves out type for assemblies.
-                    tr("type") = IxviLor.ClientGlobals.gItemType.assembly
+                    tr("type") = IxviLor.Globals.gItemType.assembly
                 End If
 
                 tr("track") = row.Cells("track").Value
                 ' Active in the grid comes from the inverted INACTIVE flag read in ReadICItems.
                 If CType(row.Cells("Active").Value, Boolean) = True Then
-                    tr("status") = IxviLor.ClientGlobals.gItemStatus.active
+                    tr("status") = IxviLor.Globals.gMIITEMStatus.ACTIVE
                 Else
-                    tr("status") = IxviLor.ClientGlobals.gItemStatus.inactive
+                    tr("status") = IxviLor.Globals.gMIITEMStatus.INACTIVE
                 End If
 
                 ' Now - If we are using a template - we need to override
@@ -360,7 +360,7 @@ Public Class MISAEItemFinder : Inherits MIAccountingItemFinder
             ' The BOM step needs an assembly row, a readable BOM source, add-BOM permission and a
             ' Yes answer; if any fails, createBOMs is cleared so the summary reports items only.
             If (createBOMs AndAlso CanReadBOMs() _
-                AndAlso IxviLor.ClientGlobals.MIPermissions.CheckPermission(MIConst.PermissionRequest.AddBOM, _
+                AndAlso IxviLor.ClientGlobals.MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.MaintainBOMs, _
                                             False) _
                 AndAlso MessageBox.Show(rmLocal.GetString("askCreateBOMs"), Me.Text, _
                                            MessageBoxButtons.YesNo, _
@@ -570,9 +570,9 @@ Public Class MISAEItemFinder : Inherits MIAccountingItemFinder
             ' Serial tracking takes precedence over lot tracking, and the lot flag is checked only
             ' when the version string compares at or above "56A"; otherwise track stays unset.
             If (view2.Fields.FieldByName("SERIALNO").Value) Then
-                trow("track") = IxviLor.ClientGlobals.gItemTrack.serialized
+                trow("track") = IxviLor.Globals.gItemTrack.serialized
             ElseIf (sagever >= "56A" AndAlso view2.Fields.FieldByName("LOTITEM").Value) Then
-                trow("track") = IxviLor.ClientGlobals.gItemTrack.lot
+                trow("track") = IxviLor.Globals.gItemTrack.lot
             End If
             ' In mode 1 the assembly option is forced off so the import never creates assemblies
             ' or BOMs.
@@ -616,7 +616,7 @@ Public Class MISAEItemFinder : Inherits MIAccountingItemFinder
             End If
 
             'Get Reorder Level
-            trow("ReorderPoint") = CType(acctXfc, MISAEInterface).GetICReorderLevel(MIAccountingInterface.ItemType.Purchased, _
+            trow("ReorderPoint") = CType(acctXfc, MISAEInterface).GetICReorderLevel(MIAccountingItemFinder.AccountingItemTypes.inventoryItem, _
                                                              trow("Name"), cmbFromLocation.Value)
 
             'Set the price to null

@@ -21,7 +21,7 @@ Public Class MISAEOptions
         ' The resource name is built from the assembly name, ".SAERes" and the upper-cased
         ' three-letter language code, so an English culture ("eng") looks for
         ' "<assembly>.SAEResENG".
-        rmLocal = New Resources.ResourceManager([String].Concat(ExecutingAssembly.GetName().Name, ".SAERes", LangCode), ExecutingAssembly)
+        rmLocal = New System.Resources.ResourceManager([String].Concat(ExecutingAssembly.GetName().Name, ".SAERes", LangCode), ExecutingAssembly)
 
         ' Loads once from whichever options row is current when the panel is built; later handlers
         ' read cmMIOPTN.Current again each time.

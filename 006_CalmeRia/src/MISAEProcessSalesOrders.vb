@@ -299,7 +299,7 @@ Public Class MISAEProcessSalesOrders
                                     DT.Item("revId") = aRow("revId")
                                     ' When Finished Goods Only is checked, mapped items of any
                                     ' other type are dropped.
-                                    includeLine = Not chkFGOnly.Checked OrElse aRow("type") = IxviLor.ClientGlobals.gItemType.FinishedGood
+                                    includeLine = Not chkFGOnly.Checked OrElse aRow("type") = IxviLor.Globals.gItemType.FinishedGood
                                 Else
                                     ' A row matching only the bare unformatted id is a mapping
                                     ' error. The line is not added, and the error goes to the

@@ -45,7 +45,7 @@ Public Class MISAESOFinder
 
         ' rmLocal supplies the progress text "readingSOsstatus" used while reading orders, while
         ' rmCommon supplies the captions and warnings.
-        rmLocal = New Resources.ResourceManager(asm.GetName.Name & ".SAERes" & twoLetterISO, asm)
+        rmLocal = New System.Resources.ResourceManager(asm.GetName.Name & ".SAERes" & twoLetterISO, asm)
         ' Sets the base class's aggregateDetails flag before any read takes place.
         Me.aggregateDetails = False
     End Sub
@@ -482,7 +482,7 @@ Public Class MISAESOFinder
             ' Any rows added before the failure stay in the grid, and the cursor reset and LogOff
             ' below still run.
             CType(acctXfc, MISAEInterface).ReportSAEError(ex)
-            CheckForErrors(acctXfc.errTable, "", True)
+            MIShowErrors.CheckForErrors(acctXfc.errTable, "", True)
         Finally
             msgctrl.Close()
         End Try

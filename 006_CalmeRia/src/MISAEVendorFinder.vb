@@ -117,7 +117,7 @@ Public Class MISAEVendorFinder
         Dim factor As Integer
 
         ' Without the vendor permission nothing is imported and the form stays open.
-        If Not MIPermissions.CheckPermission(PermissionFeature.AccountingVendors, True) Then
+        If Not MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.MaintainSuppliers, True) Then
             Exit Sub
         End If
 

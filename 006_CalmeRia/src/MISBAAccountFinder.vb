@@ -14,12 +14,12 @@ Public Class MISBAAccountFinder
         MyBase.New(mode)
 
         Dim strMsg As String = ""
-        Dim tmpPerm As IxviLor.ClientGlobals.MIPermissionsClass = MIPermissions
+        Dim tmpPerm As IxviLor.ClientGlobals.MIPermissions = Nothing
         Dim allowed As Boolean
 
         ' The license check reports its reason through strMsg, which is passed by reference, and
         ' that text becomes the exception message below.
-        allowed = tmpPerm.CheckLicense(accountingWrapper.BusinessSolution.SBA, True, strMsg)
+        allowed = tmpPerm.CheckLicense(gLicenseTypes.AcctMicrosoft, True, strMsg)
         If Not allowed Then
             ' Throwing here ends construction before InitializeComponent runs, so no finder form
             ' is ever built without the license.

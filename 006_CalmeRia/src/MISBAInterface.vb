@@ -2708,7 +2708,7 @@ Public Class MISBAInterface
     ''' of the new heads are deleted, then new lines are added in sorted order for sales items
     ''' present on the order. The order is saved only if something changed.
     ''' </summary>
-    Private Sub UpdateSOSLTInfo(ByRef slhistRows() As DataRow, soId As String, ByRef stat As MIConnectStatus)
+    Private Overloads Sub UpdateSOSLTInfo(ByRef slhistRows() As DataRow, soId As String, ByRef stat As MIConnectStatus)
 
         ' check whether this is implemented
         If MIConfigManager.GetOptionXML("sltSOSw") <> "1" Then
@@ -2865,7 +2865,7 @@ Public Class MISBAInterface
     ''' alone. soId has the same display|guid form as in UpdateSOSLTInfo, and a value without | is
     ''' ignored.
     ''' </summary>
-    Private Sub CleanSOSLTInfo(soId As String, ByRef stat As MIConnectStatus)
+    Private Overloads Sub CleanSOSLTInfo(soId As String, ByRef stat As MIConnectStatus)
 
         ' check whether this is implemented
         If MIConfigManager.GetOptionXML("sltSOSw") <> "1" Then

@@ -59,7 +59,7 @@ Public Class MISBASOFinder
 
         ' The status dialog shows progress while the orders are read and is disposed in the
         ' Finally block.
-        Dim statusDlg As New MIUIBase.MIConnectStatus
+        Dim statusDlg As New MIConnectStatus
         Try
             statusDlg.Show()
 

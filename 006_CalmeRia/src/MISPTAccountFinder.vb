@@ -18,7 +18,7 @@ Public Class MISPTAccountFinder
         ' three-letter ISO language code. For example, an assembly named X under an English
         ' culture gives "X.SPTResENG".
         Dim s As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-        Me.rmLocal = New Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
+        Me.rmLocal = New System.Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
     End Sub
     ''' <summary>
     ''' Same setup as the parameterless constructor, except the caller's mode is handed to the base
@@ -30,7 +30,7 @@ Public Class MISPTAccountFinder
         Dim ci As System.Reflection.Assembly
         ci = Me.GetType.Assembly    'use the namespae for this class to determine the resource file name
         Dim s As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-        Me.rmLocal = New Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
+        Me.rmLocal = New System.Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
     End Sub
     ''' <summary>
     ''' Holds the exporter that CreateExporter returns. Because it is typed As Object, every call on

@@ -20,7 +20,7 @@ Public Class MISPTCheckMatchingGLAccounts
         Dim ci As System.Reflection.Assembly
         ci = Me.GetType.Assembly    'use the namespae for this class to determine the resource file name
         Dim s As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-        Me.rmLocal = New Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
+        Me.rmLocal = New System.Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
 
     End Sub
 
@@ -35,7 +35,7 @@ Public Class MISPTCheckMatchingGLAccounts
         Dim ci As System.Reflection.Assembly
         ci = Me.GetType.Assembly    'use the namespae for this class to determine the resource file name
         Dim s As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-        Me.rmLocal = New Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
+        Me.rmLocal = New System.Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
     End Sub
 
 
@@ -49,7 +49,7 @@ Public Class MISPTCheckMatchingGLAccounts
         Dim ci As System.Reflection.Assembly
         ci = Me.GetType.Assembly    'use the namespae for this class to determine the resource file name
         Dim s As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-        Me.rmLocal = New Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
+        Me.rmLocal = New System.Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
     End Sub
 
     ''' <summary>
@@ -62,7 +62,7 @@ Public Class MISPTCheckMatchingGLAccounts
         Dim ci As System.Reflection.Assembly
         ci = Me.GetType.Assembly    'use the namespae for this class to determine the resource file name
         Dim s As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-        Me.rmLocal = New Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
+        Me.rmLocal = New System.Resources.ResourceManager((ci.GetName().Name + ".SPTRes" & s), ci)
     End Sub
 
     Private Sub MISPTCheckMatchingGLAccounts_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -22,7 +22,7 @@ Public Class MISPTCustomerFinder
             ' The resource name is the assembly name plus ".SPTRes" plus the upper-cased
             ' three-letter language code, so an English culture ("eng") looks up
             ' "<assembly>.SPTResENG".
-            rmLocal = New Resources.ResourceManager(asm.GetName.Name & ".SPTRes" & suffix, asm)
+            rmLocal = New System.Resources.ResourceManager(asm.GetName.Name & ".SPTRes" & suffix, asm)
             If Not IsNothing(dialogTitle) Then
                 Me.Text = dialogTitle
             End If

@@ -253,7 +253,7 @@ Partial Public Class MISPTInterface
 	''' </summary>
 	Private Sub ReadSOInfo_getSI(ByVal filename As String, Optional ByVal strFrom As String = "")
 		Dim peachObject As Object
-		peachObject = Me.CreateExporter(MIAccountingInterface.EntityType.SI)
+		peachObject = Me.CreateExporter(MISPTExportTypes.eExportSalesInvoice)
 		Try
 			With peachObject
 				' The field list is cleared first so fields from an earlier export on the same
@@ -268,7 +268,7 @@ Partial Public Class MISPTInterface
 				.AddToExportFieldList(NameValue.QuoteGoodThruDate)
 				.AddToExportFieldList(NameValue.SalesLines)
 
-				.SetFileType(FileType.XML)
+				.SetFileType(SDK.FileType.XML)
 				.SetFilename(filename)
 
 				If Not IsDBNull(strFrom) Then

@@ -326,7 +326,7 @@ Partial Public Class MISPTInterface
     ''' but still returns True. showErrors only decides whether rows are displayed; they are
     ''' inserted either way.
     ''' </summary>
-    Public Overrides Function CheckSalesItemSLTMode(ByVal sbmItemId As String, ByVal sbmItemTrack As IxviLor.ClientGlobals.gItemTrack, _
+    Public Overrides Function CheckSalesItemSLTMode(ByVal sbmItemId As String, ByVal sbmItemTrack As IxviLor.Globals.gItemTrack, _
                                                     ByVal salesItem As String, Optional ByVal showErrors As Boolean = True) As Boolean
 
         Dim sbmItem

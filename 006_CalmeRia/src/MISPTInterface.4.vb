@@ -279,7 +279,7 @@ Partial Public Class MISPTInterface
     ''' Creates a single ledger account only when CheckAccountExists returns False. That also
     ''' happens when the lookup itself failed, so an export error leads to an import attempt.
     ''' </summary>
-    Protected Overrides Sub CreateAccount(ByVal acctNum As String, ByVal acctName As String, ByVal sbmAcctType As IxviLor.ClientGlobals.gGLAcctTypes)
+    Protected Overrides Sub CreateAccount(ByVal acctNum As String, ByVal acctName As String, ByVal sbmAcctType As IxviLor.Globals.gGLAcctTypes)
         If CheckAccountExists(acctNum, acctName) = False Then
             Dim filename As String = getTempFileName()
             Dim impImporter As Object

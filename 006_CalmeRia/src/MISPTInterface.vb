@@ -85,7 +85,7 @@ Partial Public Class MISPTInterface
         Dim ErrorSuggestion As String = ""
         ' The license check comes before any other setup, so without the integration feature no
         ' instance is built and the suggestion text becomes the exception message.
-        If Not ClientGlobals.MIPermissions.CheckLicense(MIFeature.PeachtreeIntegration, , ErrorSuggestion) Then
+        If Not ClientGlobals.MIPermissions.CheckLicense(gLicenseTypes.AcctPeachTree, , ErrorSuggestion) Then
             Throw New Exception(ErrorSuggestion)
         End If
 
@@ -101,7 +101,7 @@ Partial Public Class MISPTInterface
         Dim upgradekey As String = String.Empty
         Using client As New MISourceComponent()
 
-            client.AdminService(, OptionCategories.SBMBackOffice, True)
+            client.AdminService("", IxviLor.Globals.gAdminOps.GetSysInfo, True)
             ' upgradekey is taken from the baseLicense column only when the admin call reported no
             ' errors and returned at least one row; otherwise it stays empty.
             If client.ErrorTable.Rows.Count = 0 AndAlso client.AdminDS IsNot Nothing AndAlso client.AdminDS.Tables.Count > 0 AndAlso client.AdminDS.Tables(0).Rows.Count > 0 Then
@@ -112,7 +112,7 @@ Partial Public Class MISPTInterface
         ' The key manager returns Base64 text. The first 32 decoded bytes are read as UTF-8 and
         ' wrapped in a SecureString, so the decoded value must hold at least 32 bytes or GetString
         ' throws.
-        _peachTreeP = System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ZenveNorClient.GetValue(ZenveNorClient.ReqKey.PeachTreePassword, upgradekey)), 0, 32).ToSecureString
+        _peachTreeP = System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(ZenveNorClient.GetValue(ZenveNorClient.ReqKey.SRN_PeachtreeP, upgradekey)), 0, 32).ToSecureString
         ' Called last, because it reads rmLocal and the settings, and it may load the interop
         ' assembly that LogOn needs.
         InitializeInterface()
@@ -342,7 +342,7 @@ Partial Public Class MISPTInterface
                 Try
                     If PeachtreeInstance.CompanyIsOpen Then
                         Dim verified = VerifyCompany(True)
-                        CheckForErrors(errTable)
+                        MIShowErrors.CheckForErrors(errTable)
                         connectStatus.Dispose()
                         Return verified
                     End If
@@ -404,7 +404,7 @@ Partial Public Class MISPTInterface
                 ' are then reported and cleared, and a failed check is repeated once without
                 ' prompts.
                 Dim verified = VerifyCompany(True)
-                CheckForErrors(errTable)
+                MIShowErrors.CheckForErrors(errTable)
                 errTable.Clear()
                 If Not verified Then
                     verified = VerifyCompany(False)
@@ -442,7 +442,7 @@ Partial Public Class MISPTInterface
             System.Threading.Thread.Sleep(100)
             Try
                 If Not (PeachtreeInstance Is Nothing) Then
-                    CheckForErrors(errTable)
+                    MIShowErrors.CheckForErrors(errTable)
 
                     Exit Sub
                 End If
@@ -790,7 +790,7 @@ Partial Public Class MISPTInterface
         Try
 
             CheckAccountExists("2000", "Accounts Payable")
-            If CheckForErrors(errTable) Then
+            If MIShowErrors.CheckForErrors(errTable) Then
                 errTable.Clear()
                 If ErrorsOn Then
                     If MsgBox(rmLocal.GetString("PlsCheckSPTCompanyContinue"), MsgBoxStyle.RetryCancel, "Login to  Peachtree") = MsgBoxResult.Cancel Then

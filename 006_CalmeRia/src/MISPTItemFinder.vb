@@ -24,7 +24,7 @@ Public Class MISPTItemFinder
     ' Loads strings from a resource set named after the assembly plus "SPTRes" and the upper-cased
     ' three-letter language code. For example, English gives "<assembly>.SPTResENG". Every
     ' rmLocal.GetString call below reads from this set.
-    rmLocal = New Resources.ResourceManager(currentAssem.GetName.Name & ".SPTRes" & currentLangSpecific, currentAssem)
+    rmLocal = New System.Resources.ResourceManager(currentAssem.GetName.Name & ".SPTRes" & currentLangSpecific, currentAssem)
 
     If Not dialogTitle Is Nothing Then
       Me.Text = dialogTitle
@@ -127,7 +127,7 @@ Public Class MISPTItemFinder
   ''' </summary>
   Private Sub GetAllInventoryItems(ByVal filename As String, Optional ByVal searchType As String = "ALL", Optional ByVal strFrom As String = "", Optional ByVal strTo As String = "")
 
-    Me._exporter = CType(Me.acctXfc, MISPTInterface).CreateExporter(MIAccountingInterface.ExportType.Inventory)
+    Me._exporter = CType(Me.acctXfc, MISPTInterface).CreateExporter(PeachtreeXMLExportType.Items)
 
     Try
       With Me._exporter
@@ -173,7 +173,7 @@ Public Class MISPTItemFinder
   ''' </summary>
   Private Sub GetInventoryItemsByType(ByVal filename As String, Optional ByVal searchType As String = "ALL", Optional ByVal strFrom As String = "", Optional ByVal strTo As String = "")
 
-    Me._exporter = CType(Me.acctXfc, MISPTInterface).CreateExporter(MIAccountingInterface.ExportType.Inventory)
+    Me._exporter = CType(Me.acctXfc, MISPTInterface).CreateExporter(PeachtreeXMLExportType.Items)
 
     Try
       With Me._exporter
@@ -229,7 +229,7 @@ Public Class MISPTItemFinder
 
     ' Serialized items count only when the lot-tracking option is on and the lot licence check
     ' also passes.
-    Dim hasLotTrack As Boolean = CBool(IxviLor.ClientGlobals.MIConfigManager.Options("lotTrackSw")) AndAlso ClientGlobals.MIPermissions.CheckLicense(MIAppsGlobals.LicenseId.haveLot, False, Nothing)
+    Dim hasLotTrack As Boolean = CBool(IxviLor.ClientGlobals.MIConfigManager.Options("lotTrackSw")) AndAlso ClientGlobals.MIPermissions.CheckLicense(gLicenseTypes.SLT, False, Nothing)
 
     Try
       Dim doc As New Xml.XmlDocument
@@ -283,18 +283,18 @@ Public Class MISPTItemFinder
               Select Case n1.ChildNodes(nodepos).InnerText
                 Case "Stock item", "Substock item"
                   row("Type") = MIAccountingItemFinder.AccountingItemTypes.inventoryItem
-                  row("track") = IxviLor.ClientGlobals.gItemTrack.gItemTrack_None
+                  row("track") = IxviLor.Globals.gItemTrack.gItemTrack_None
                   row_ok = True
                 Case "Master Stock item"
                   row_ok = False
                 Case "Assembly"
                   row("Type") = MIAccountingItemFinder.AccountingItemTypes.inventoryAssembly
-                  row("track") = IxviLor.ClientGlobals.gItemTrack.gItemTrack_None
+                  row("track") = IxviLor.Globals.gItemTrack.gItemTrack_None
                   row_ok = True
                 Case "Serialized Stock item"
                   If hasLotTrack Then
                     row("Type") = MIAccountingItemFinder.AccountingItemTypes.inventoryItem
-                    row("track") = IxviLor.ClientGlobals.gItemTrack.gItemTrack_Serial
+                    row("track") = IxviLor.Globals.gItemTrack.gItemTrack_Serial
                     row_ok = True
                   Else
                     row_ok = False
@@ -302,7 +302,7 @@ Public Class MISPTItemFinder
                 Case "Serialized Assembly"
                   If hasLotTrack Then
                     row("Type") = MIAccountingItemFinder.AccountingItemTypes.inventoryAssembly
-                    row("track") = IxviLor.ClientGlobals.gItemTrack.gItemTrack_Serial
+                    row("track") = IxviLor.Globals.gItemTrack.gItemTrack_Serial
                     row_ok = True
                   Else
                     row_ok = False
@@ -378,7 +378,7 @@ Public Class MISPTItemFinder
 
   Private Sub btnImportRange_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnImportRange.Click
     ' ImportRange runs only when CheckPermission returns True for this permission.
-    If IxviLor.ClientGlobals.MIPermissions.CheckPermission(IxviLor.ClientGlobals.gPermission.gPerm_userArg10, True) Then
+    If IxviLor.ClientGlobals.MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.ImportProc, True) Then
       ImportRange()
     End If
   End Sub
@@ -426,7 +426,7 @@ Public Class MISPTItemFinder
         ' A False result from AddSBMItem ends the whole import at that item. Rows already added
         ' stay imported and no summary is shown.
         If Not AddSBMItem(CStr(row("Name")), CStr(row("FullName")),
-                          ClientGlobals.gItemType.gItemType_INV, CStr(row("Descr")),
+                          IxviLor.Globals.gItemType.gItemType_INV, CStr(row("Descr")),
                           CDbl(row("ReorderPoint")), isAssembly, row("track")) Then
           Exit Sub
         Else
@@ -456,8 +456,8 @@ Public Class MISPTItemFinder
       For Each row As DataRow In Me.salesItemTable.Rows
         ' This pass passes no tracking, unlike the first loop, which used each row's track value.
         If Not AddSBMItem(CStr(row("Name")), CStr(row("FullName")),
-                          ClientGlobals.gItemType.gItemType_INV, CStr(row("Descr")),
-                          CDbl(row("ReorderPoint")), isAssembly, ClientGlobals.gItemTrack.gItemTrack_None) Then
+                          IxviLor.Globals.gItemType.gItemType_INV, CStr(row("Descr")),
+                          CDbl(row("ReorderPoint")), isAssembly, IxviLor.Globals.gItemTrack.gItemTrack_None) Then
           Exit Sub
         Else
           iPercent += iMaxPercent

@@ -16,7 +16,7 @@ Imports IxviLor.ClientGlobals
 ''' accounting exporter writes to temporary files, and the files are then read back with
 ''' XmlDocument.
 ''' </summary>
-Public Class MISPTProcessSalesOrders
+Partial Public Class MISPTProcessSalesOrders
     Inherits MIProcessSalesOrders
 
     ''' <summary>
@@ -44,7 +44,7 @@ Public Class MISPTProcessSalesOrders
         ' three-letter culture language. For example, an assembly named X under an English culture
         ' gives "X.SPTResENG".
         Dim L As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-        rmLocal = New Resources.ResourceManager(a.GetName.Name + ".SPTRes" + L, a)
+        rmLocal = New System.Resources.ResourceManager(a.GetName.Name + ".SPTRes" + L, a)
 
         ' The cast throws InvalidCastException if acctXfc is a different interface type. If
         ' acctXfc is Nothing at this point, CType returns Nothing and _sptXfc stays Nothing.

@@ -59,7 +59,7 @@ Public Class MISSAAccountFinder
         ' invalid-cast error.
         mySSATransfer = acctXfc
         Dim row As DataRow
-        mySSATransfer.ReadAllRecords("tAccount")
+        mySSATransfer.ReadAllRecords("tAccount", True)
         If Not IxviLor.ClientGlobals.MIShowErrors.CheckForErrors(mySSATransfer.errTable, Me.Text) Then
 
 

@@ -31,7 +31,7 @@ Public Class MISSAItemFinder
         ' language code in upper case. For example, an assembly "X" under an English culture gives
         ' "X.QBResENG".
         Dim rmLang = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
-        rmLocal = New Resources.ResourceManager(executionAssembly.GetName().Name & ".QBRes" & rmLang, executionAssembly)
+        rmLocal = New System.Resources.ResourceManager(executionAssembly.GetName().Name & ".QBRes" & rmLang, executionAssembly)
 
         ' Set custom title, if provided
         If dialogTitle IsNot Nothing Then

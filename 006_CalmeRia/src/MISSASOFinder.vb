@@ -331,7 +331,7 @@ Public Class MISSASOFinder
                                             ' "woh-line" pairs, for example "W1-3, W2-1".
                                             If (drWod.Item("oeOrdDtLn") = 0 OrElse drWod.Item("oeOrdDtLn") = drs(i).Item("nLineNum")) Then
                                                 If (drWod.Item("partId") = drDetail.Item("SBMItem") AndAlso
-                                                drWod.Item("partId@MIITEM>type") = IxviLor.ClientGlobals.gItemType.Stock) Then '2 is stock
+                                                drWod.Item("partId@MIITEM>type") = IxviLor.Globals.gItemType.Stock) Then '2 is stock
                                                     If (drDetail.Item("SBMWO").Length > 0) Then
                                                         drDetail.Item("SBMWO") &= ", "
                                                     End If

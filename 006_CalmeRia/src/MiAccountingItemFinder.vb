@@ -197,7 +197,7 @@ Public Class MIAccountingItemFinder
             ' Ok, get something to work with.
             Me.itemMask = IxviLor.TblDefManager.MITblDefManager.GetFieldMask("MIITEM", "itemId")
             ' itemMask must be read first, because this length comes from it.
-            Me.maxItemIdLen = IxviLor.ClientGlobals.MIGlobalUtils.MaxMaskChars(Me.itemMask)
+            Me.maxItemIdLen = IxviLor.Globals.MIGlobalUtils.MaxMaskChars(Me.itemMask)
             ' A private component, separate from the designer ones. Import reads into it and
             ' writes through it.
             source = New MISourceComponent.MISourceComponent()
@@ -497,10 +497,10 @@ Public Class MIAccountingItemFinder
                         stat.UpdateStatus(itemStr, i)
                         ' The name must fit the item mask, and the full name must fit the sales
                         ' field length. Failing either skips the row.
-                        If Not IxviLor.ClientGlobals.MIGlobalUtils.FitsMask(itemStr, Me.itemMask) Or (status.Length > maxLen) Then
+                        If Not IxviLor.Globals.MIGlobalUtils.FitsMask(itemStr, Me.itemMask) Or (status.Length > maxLen) Then
 
                             Dim errorArray As String() = New String(1) {}
-                            If Not IxviLor.ClientGlobals.MIGlobalUtils.FitsMask(itemStr, Me.itemMask) Then
+                            If Not IxviLor.Globals.MIGlobalUtils.FitsMask(itemStr, Me.itemMask) Then
                                 errorArray(0) = itemStr
                             Else
                                 errorArray(0) = status
@@ -545,7 +545,7 @@ Public Class MIAccountingItemFinder
                                     'Assembly item cpns do not have cost/price. 
                                     'Make sure that those conditions are taken into account. 
                                     If skipInactivePurchaseOnlyItems AndAlso row.Cells("AsAssembly").Value = True AndAlso
-                                       source.DS.Tables("MIITEM").Rows(0)("status") = IxviLor.ClientGlobals.gMIITEMStatus.gsMIITEMStatusNotActive Then
+                                       source.DS.Tables("MIITEM").Rows(0)("status") = IxviLor.Globals.gMIITEMStatus.gsMIITEMStatusNotActive Then
                                         ' po holds full names. Adding one here keeps that assembly
                                         ' out of the later BOM pass, because its existing item is
                                         ' inactive.
@@ -616,7 +616,7 @@ Public Class MIAccountingItemFinder
                                     If row.Cells("AsAssembly").Value = True Then
                                         ' Rows flagged AsAssembly are saved with the assembly item
                                         ' type.
-                                        dRow("type") = IxviLor.ClientGlobals.gItemType.gsItemTypeAssembly
+                                        dRow("type") = IxviLor.Globals.gItemType.gsItemTypeAssembly
                                     End If
                                     If Not IsDBNull(row.Cells("track").Value) Then
                                         dRow("track") = row.Cells("track").Value
@@ -637,7 +637,7 @@ Public Class MIAccountingItemFinder
                                     If Not IsDBNull(row.Cells("Active")) Then
                                         ' The grid's Active flag is mapped to the MIITEM active or
                                         ' not-active status code.
-                                        dRow("status") = If(CBool(row.Cells("Active").Value), IxviLor.ClientGlobals.gMIITEMStatus.gsMIITEMStatusActive, IxviLor.ClientGlobals.gMIITEMStatus.gsMIITEMStatusNotActive)
+                                        dRow("status") = If(CBool(row.Cells("Active").Value), IxviLor.Globals.gMIITEMStatus.gsMIITEMStatusActive, IxviLor.Globals.gMIITEMStatus.gsMIITEMStatusNotActive)
                                     End If
 
 
@@ -673,7 +673,7 @@ Public Class MIAccountingItemFinder
 
                     ' AndAlso keeps the question from appearing unless there are candidates, the
                     ' override can read BOMs and the BOM permission is granted.
-                    If keepGoing AndAlso CanReadBOMs() AndAlso IxviLor.ClientGlobals.MIPermissions.CheckPermission(IxviLor.ClientGlobals.gPermissionTable.gPermMIBOMH, False) AndAlso
+                    If keepGoing AndAlso CanReadBOMs() AndAlso IxviLor.ClientGlobals.MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.MaintainBOMs, False) AndAlso
                            MessageBox.Show(Me.rmLocal.GetString("askCreateBOMs"), Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                         ' The status window is shown again for the BOM pass after being hidden
                         ' when the item pass finished.
@@ -724,13 +724,13 @@ Public Class MIAccountingItemFinder
     ' Adds an item to the MIITEM table.
     ' <param name="itemName">The name/Number of the item to be created in the accounting package</param>
     ' <param name="fullName">The Full Name of the Item</param>
-    ' <param name="itemType">The type of the item to be imported see IxviLor.ClientGlobals.gItemType</param>
+    ' <param name="itemType">The type of the item to be imported see IxviLor.Globals.gItemType</param>
     ' <param name="descr">The description of the item to be imported</param>
     ' <param name="reorderLevel">A number to set for the reorder points</param>
     ' <param name="ignoreErrors">Set when the user chooses not to be asked again; skips the item without asking</param>
     ' <param name="track">a number to set for the track field (what to track Serial/Lot numbers)</param>
     ' <returns>A boolean if successful</returns>
-    Protected Overridable Function AddSBMItem(itemName As String, fullName As String, itemType As IxviLor.ClientGlobals.gItemType, descr As String, reorderLevel As Double, ByRef ignoreErrors As Boolean, Optional track As IxviLor.ClientGlobals.gItemTrack = IxviLor.ClientGlobals.gItemTrack.Off) As Boolean
+    Protected Overridable Function AddSBMItem(itemName As String, fullName As String, itemType As IxviLor.Globals.gItemType, descr As String, reorderLevel As Double, ByRef ignoreErrors As Boolean, Optional track As IxviLor.Globals.gItemTrack = IxviLor.Globals.gItemTrack.NONE) As Boolean
         ' okToAdd set to True in fact means "skip this item". The method then returns True so the
         ' caller carries on. False means the user chose to stop. ignoreErrors plays the same role
         ' as abortAll in ImportSelectedItems.
@@ -757,8 +757,8 @@ Public Class MIAccountingItemFinder
         End If
         ' And binds tighter than Or, so the full-name mask test is applied even when a quote has
         ' already marked the item for skipping.
-        If Not okToAdd AndAlso Not IxviLor.ClientGlobals.MIGlobalUtils.FitsMask(itemName, itemMask) _
-                Or Not IxviLor.ClientGlobals.MIGlobalUtils.FitsMask(fullName, itemMask) Then
+        If Not okToAdd AndAlso Not IxviLor.Globals.MIGlobalUtils.FitsMask(itemName, itemMask) _
+                Or Not IxviLor.Globals.MIGlobalUtils.FitsMask(fullName, itemMask) Then
 
             ' Item is way too long, so do we ignore this or just cancel?
             If ignoreErrors Then
@@ -768,7 +768,7 @@ Public Class MIAccountingItemFinder
                 faStr = New String(1) {}
                 ' The message names whichever of the two names failed the mask. The limit shown is
                 ' maxItemIdLen.
-                If Not IxviLor.ClientGlobals.MIGlobalUtils.FitsMask(itemName, itemMask) Then
+                If Not IxviLor.Globals.MIGlobalUtils.FitsMask(itemName, itemMask) Then
                     faStr(0) = itemName
                 Else
                     faStr(0) = fullName
@@ -931,9 +931,9 @@ Public Class MIAccountingItemFinder
     Private Sub inventoryGrid_InitializeRow(sender As Object, e As Infragistics.Win.UltraWinGrid.InitializeRowEventArgs) Handles inventoryGrid.InitializeRow
         ' A missing acctModule option counts as acctUnknown, so the generic display conversion
         ' applies.
-        Dim accountingModule As IxviLor.ClientGlobals.gAcctModules = CType(CInt(If(IxviLor.ClientGlobals.MIConfigManager.Options("acctModule"), IxviLor.ClientGlobals.gAcctModules.acctUnknown)), IxviLor.ClientGlobals.gAcctModules)
-        If accountingModule = IxviLor.ClientGlobals.gAcctModules.acctNetSuite OrElse _
-            accountingModule = IxviLor.ClientGlobals.gAcctModules.acctMSNavision Then
+        Dim accountingModule As IxviLor.Globals.gAcctModules = CType(CInt(If(IxviLor.ClientGlobals.MIConfigManager.Options("acctModule"), IxviLor.Globals.gAcctModules.acctUnknown)), IxviLor.Globals.gAcctModules)
+        If accountingModule = IxviLor.Globals.gAcctModules.acctNetSuite OrElse _
+            accountingModule = IxviLor.Globals.gAcctModules.acctMSNavision Then
             ' For these two modules the full name is shown as it is. Other modules pass it through
             ' DisplayableSalesItem.
             e.Row.Cells("DispFullName").Value = e.Row.Cells("FullName").Value
@@ -946,7 +946,7 @@ Public Class MIAccountingItemFinder
         If e.Row.Band.Columns.Exists("friendlyTrack") Then
             ' Turns the numeric track code into its display text from the MIITEM.track field
             ' definition.
-            e.Row.Cells("friendlyTrack").Value = IxviLor.TblDefManager.MITblDefManager.GetPresentsString("MIITEM", "track", CInt(e.Row.Cells("track").Value))
+            e.Row.Cells("friendlyTrack").Value = IxviLor.TblDefManager.MITblDefManager.GetPresentsString(IxviLor.TblDefManager.MITblDefManager.GetFieldDef("MIITEM", "track", True), CInt(e.Row.Cells("track").Value))
         End If
 
         ' Commits the cell writes above to the underlying data row.
@@ -1024,7 +1024,7 @@ Public Class MIAccountingItemFinder
     ''' Appends one error row and returns the same table, so calls can be chained.
     ''' </summary>
     Protected Function InsertErrRow(ByVal ErrorTable As DataTable _
-            , ByVal Priority As IxviLor.ClientGlobals.gErrLevels _
+            , ByVal Priority As IxviLor.Globals.gErrLevels _
             , ByVal errMsg As String _
             , Optional ByVal tbl As String = "" _
             , Optional ByVal errCode As Integer = 0 _

@@ -159,7 +159,7 @@ Public MustInherit Class MIAccountingInterface
     Public Sub New()
         Dim asm As System.Reflection.Assembly = Me.GetType().Assembly
         Dim lang As String = Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper()
-        rmCommon = New Resources.ResourceManager(asm.GetName().Name & ".Res" & lang, asm)
+        rmCommon = New System.Resources.ResourceManager(asm.GetName().Name & ".Res" & lang, asm)
         ' errTable must exist before ClearErrors, UserAbort or any transfer method runs, so it is
         ' built here rather than on first use.
         errTable = buildErrTable()
@@ -279,7 +279,7 @@ Public MustInherit Class MIAccountingInterface
                 ' stored text is decrypted first and XML-decoded second, the reverse of the order
                 ' used in CombineCompanyFileAndCredentials.
                 If (colonPtr < (userNamePwd.Length - 1)) Then
-                    interfacePassword = IxviLor.SharedGlobals.MIEncoding.XMLDecode(IxviLor.ClientGlobals.EncDec.PWDecrypt(userNamePwd.Substring(colonPtr + 1), Nothing))
+                    interfacePassword = IxviLor.SharedGlobals.MIEncoding.XMLDecode(IxviLor.Globals.EncDec.PWDecrypt(userNamePwd.Substring(colonPtr + 1), Nothing))
                 End If
             End If
         Else
@@ -293,7 +293,7 @@ Public MustInherit Class MIAccountingInterface
         ' or whitespace-only user name, only the file name is returned and the password is
         ' dropped, so a password saved without a user name is lost on the next parse.
         If (userName IsNot Nothing) AndAlso (userName.Trim().Length > 0) Then
-            Return fileName + "@" + userName + ":" + IxviLor.SharedGlobals.MIEncoding.XMLEncode(IxviLor.ClientGlobals.EncDec.PWEncrypt(password, Nothing))
+            Return fileName + "@" + userName + ":" + IxviLor.SharedGlobals.MIEncoding.XMLEncode(IxviLor.Globals.EncDec.PWEncrypt(password, Nothing))
         Else
             Return fileName
         End If
@@ -440,49 +440,49 @@ Public MustInherit Class MIAccountingInterface
             Select Case type
                 Case gAcctModules.QuickBooks
                     If Not MIPermissions.CheckLicense( _
-                    MIPermissions.permissionType.QuickBooks, _
+                    gLicenseTypes.AcctQuickBooks, _
                     True, customerName) Then
                         Throw New SBMLicenseException(customerName)
                     End If
                     newXfc = MIQBInterface.Instance
                 Case gAcctModules.Intacct
                     If Not MIPermissions.CheckLicense( _
-                       MIPermissions.permissionType.Intacct, _
+                       gLicenseTypes.AcctIntacct, _
                        True, customerName) Then
                         Throw New SBMLicenseException(customerName)
                     End If
                     newXfc = MIIntacctInterface.Instance
                 Case gAcctModules.Sisters
                     If Not MIPermissions.CheckLicense( _
-                       MIPermissions.permissionType.Sisters, _
+                       gLicenseTypes.AcctMicrosoft, _
                        True, customerName) Then
                         Throw New SBMLicenseException(customerName)
                     End If
                     newXfc = MISBAInterface.Instance
                 Case gAcctModules.Solution
                     If Not MIPermissions.CheckLicense( _
-                       MIPermissions.permissionType.Solution, _
+                       gLicenseTypes.AcctAccpac, _
                        True, customerName) Then
                         Throw New SBMLicenseException(customerName)
                     End If
                     newXfc = New MISAEInterface
                 Case gAcctModules.SolutionAc
                     If Not MIPermissions.CheckLicense( _
-                       MIPermissions.permissionType.SolutionAc, _
+                       gLicenseTypes.AcctSimply, _
                        True, customerName) Then
                         Throw New SBMLicenseException(customerName)
                     End If
                     newXfc = New LorsaNix
                 Case gAcctModules.FORTEG5
                     If Not MIPermissions.CheckLicense( _
-                       MIPermissions.permissionType.FORTE_G5, _
+                       gLicenseTypes.AcctPeachTree, _
                        True, customerName) Then
                         Throw New SBMLicenseException(customerName)
                     End If
                     newXfc = MISPTInterface.Instance
                 Case gAcctModules.QuickBooksOnline
                     If Not MIPermissions.CheckLicense(
-                       MIPermissions.permissionType.QuickBooksOnline,
+                       gLicenseTypes.AcctQBO,
                        True, customerName) Then
                         Throw New SBMLicenseException(customerName)
                     End If
@@ -1872,7 +1872,7 @@ Public MustInherit Class MIAccountingInterface
         Return Nothing
     End Function
 
-    Public Overridable Function CheckSalesItemSLTMode(ByVal sbmItemId As String, ByVal sbmItemTrack As IxviLor.ClientGlobals.gItemTrack, _
+    Public Overridable Function CheckSalesItemSLTMode(ByVal sbmItemId As String, ByVal sbmItemTrack As IxviLor.Globals.gItemTrack, _
                               ByVal salesItem As String, Optional ByVal showErrors As Boolean = True) As Boolean
         ' Accepts every item's tracking mode. ParseSalesItem and FindSalesItem call this only when
         ' the connector can assign serial or lot numbers, which the base cannot.
@@ -2270,7 +2270,7 @@ Public MustInherit Class MIAccountingInterface
 
     Public Shared Function ParseSalesItem(ByVal salesItem As String, _
                                 ByVal sbmItem As Object, _
-                                ByVal sbmItemTrack As IxviLor.ClientGlobals.gItemTrack) As String
+                                ByVal sbmItemTrack As IxviLor.Globals.gItemTrack) As String
 
 
         Using xfc As MIAccountingInterface = CreateAccountingInterface()
@@ -2300,7 +2300,7 @@ Public MustInherit Class MIAccountingInterface
     End Function
 
     Public Shared Function FindSalesItem(ByVal sbmItemId As Object, _
-                                        ByVal sbmItemTrack As IxviLor.ClientGlobals.gItemTrack, _
+                                        ByVal sbmItemTrack As IxviLor.Globals.gItemTrack, _
                                          Optional ByVal dialogTitle As String = Nothing, _
                                          Optional ByVal isTemplate As Boolean = False) As String
         Dim finder As MIAccountingItemFinder

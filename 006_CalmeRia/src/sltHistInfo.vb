@@ -14,7 +14,7 @@ Public Class sltHistInfo
     Public salesItem As String
     Public descr As String = ""
     Public qty As Decimal = 0
-    Public track As IxviLor.ClientGlobals.gItemTrack = gItemTrack.tNone
+    Public track As IxviLor.Globals.gItemTrack = gItemTrack.tNone
 
     ''' <summary>
     ''' Each argument is copied to its field unchanged and without checks, so Nothing strings or a

@@ -58,6 +58,16 @@ Public Enum gAcctModules
     Accpac = 10      'Accpac Advantage
     Intacct = 11     'Sage Intacct
     QuickBooksOnline = 12 'QuickBooks Online
+    ' Names 006 uses for the modules its connectors serve (factory, options and finders).
+    Sisters = Microsoft
+    Solution = Accpac
+    SolutionAc = Simply
+    FORTEG5 = PeachTree
+    acctUnknown = None
+    agQuickBooks = QuickBooks
+    agSage300 = Accpac
+    acctMSNavision = 13 ' no counterpart: 006 MiAccountingItemFinder (display conversion)
+    acctNetSuite = 14 ' no counterpart: 006 MiAccountingItemFinder (display conversion)
 End Enum
 
 ''' <summary>
@@ -96,6 +106,38 @@ Public Enum gAcctXfcCapability
     createSalesOrders = 28
     SyncCurrencyRates = 29
     readSalesReceipts = 30
+    ' Names 006's MIAccountingInterface.CanDo and its callers use.
+    TRANSFER_TO_SALES = transferToSales
+    READ_SALES_ORDERS = readSalesOrders
+    READ_SALES_INVOICES = readSalesInvoices
+    READ_SALES_INVENTORY = readSalesInventory
+    IMPORT_SUPPLIER = readSuppliers
+    READ_ACCTS = readAccounts
+    EXPORT_ITEM = exportItems
+    EXPORT_SUPPLIER = exportSuppliers
+    EXPORT_SUBLEDGER = exportSubledger
+    EXPORT_ACCOUNTS = exportAccounts
+    INVOICE_PO = invoicePO
+    UPDATE_SALES_ORDERS = updateSalesOrders
+    READ_INV_MINLEVELS = readInvMinLevel
+    READ_INV_MAXLEVELS = readInvMaxLevel
+    READ_INV_REORDR_LEVELS = readInvReorderLevel
+    READ_INV_ONSO_LEVELS = readInvOnSalesOrderLevel
+    READ_SALES_ORDERS_ON_BACKORDER = readSOOnBackorder
+    SPECIFY_SALES_LOC = specifySalesLocation
+    SPECIFY_SO_ITEM_LOCATIONS = specifySalesOrderItemLocations
+    SHOW_NATIVE_SALES_ORDERS = showNativeSalesOrders
+    SPECIFY_SO_LINES = specifySalesOrderLines
+    READ_SALES_ESTIMATES = readSalesEstimates
+    READ_CUSTOMERS = readCustomers
+    SLT_PREASSIGNMENT = preassignSLT
+    ASSIGN_SERIAL_NUMBERS = assignSerialNumbers
+    ASSIGN_LOT_NUMBERS = assignLotNumbers
+    CREATE_SALES_ORDER = createSalesOrders
+    SYNCH_CURRENCIES = SyncCurrencyRates
+    READ_SALES_RECEIPTS = readSalesReceipts
+    cCreateVendor = exportSuppliers
+    canFilterLocations = specifySalesLocation
 End Enum
 #End Region
 
@@ -167,6 +209,8 @@ Public Enum gSLTransTypes
     ItemFromSales = 40
     MoveFromLoc = 41
     RecoverWip = 42
+    invAdjust = PIWriteOffStk ' 006 MIQBOInterface.4 (quantities taken off stock)
+    gsItemLineRet = ReturnItem ' 006 MIQBInterface.9 (item lines returned from sales)
 End Enum
 Public Enum gMonitorActivity
     NONE = 0

@@ -174,4 +174,16 @@ Public Enum gPermissions
     ShopOpsPlanning
 
     CustomizeUI
+    Write = MaintainOptions ' 006 MIQBOInterface (saving the options row)
+End Enum
+
+''' <summary>
+''' The security options the sales-order screens check, as the gPermissions they stand for
+''' (006 MIProcessSalesOrders).
+''' </summary>
+Public Enum gSecurityOptions
+    stExpandWo = gPermissions.MaintainWO
+    stAssyMO = gPermissions.MaintainMOs
+    stEnableTransfers = gPermissions.StockTransDirect
+    stAutoBuildSets = gPermissions.StockTransAutoBuild
 End Enum

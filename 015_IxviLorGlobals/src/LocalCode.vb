@@ -260,4 +260,30 @@ Public Enum gTransTypes
     SCRAP_COMPONENT
     SCRAP_KIT
     COMMIT_GRP_RES
+    ' Names 006's connectors use for subledger transaction types, by meaning.
+    PurchaseOrder = OPEN_PO
+    PO_ENTRY = OPEN_PO
+    POPUR = BUY_STK
+    POReceipt = RECEIVE_STK
+    POCloseVend = CLOSE_PO
+    APBill = INVOICE_PO
+    AP = INVOICE_PO
+    AP_ENTRY = INVOICE_PO
+    inBillSupllier = INVOICE_PO
+    salesOrder = SALES_ITEM
+    inShipping = SALES_ITEM
+    inFinishedPartsInvoice = SALES_KIT
+    inChargetoWO = DISPENSE_RES
+    inWOMatRequirements = RESERVE_BOM
+    inCheckIssueMat = COMMIT_RES
+    inBackflushIssue = DISP_RES_KIT
+    inMatReq = RESERVE_ITEM
+    inIssueMat = DISPENSE_STK
+    inWOReceipt = BUILD_STK
+    ' No counterpart; callers: 006 MISAEInterface.3 (GL source codes) and MISPTInterface.2/.3.
+    inCashSpent = 33
+    inCustomerCredit = 34
+    PaymentApplied = 35
+    ptReturnCredit = 36
+    ptPurchMiscCharge = 37
 End Enum

@@ -158,6 +158,7 @@ Public Enum gMIXCHKDBMode
     Rollback
     Commit
     Preview
+    singleItem = Automatic ' 006 MIProcessSalesOrders
 End Enum
 ''' <summary>
 ''' specifiedQuantity is 0, the icTo levels take 1 to 6, and the sbmTo levels take 7 to 9. There
@@ -193,6 +194,9 @@ Public Enum gMIXCHKMode
     CREATE_BUYERS_ADVICE_MRP = 14
     INVOICE_LIST = 15
     SALES_TRANSFER_LIST_ACCOUNTS = 16
+    ' Names 006 MIProcessSalesOrders sets on the MIXCHK row for a single sales order.
+    singleGL = CHECK
+    salesTransfer = SALES_TRANSFER_LIST
 End Enum
 ''' <summary>
 ''' Values read as two bits: 1 adds reserve, 2 adds on order, and 3 is both together, which is

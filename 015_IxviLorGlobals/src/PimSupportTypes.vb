@@ -33,6 +33,128 @@ Public Enum gGLAcctTypes
     OtherExpense
     Cash
     InventoryAsset
+    ' Names 006's connectors use when they map account types, by meaning.
+    income_statement = IncomeStatement
+    Balance = BalanceSheet
+    Balance_Sheet = BalanceSheet
+    RETAINED_EARNINGS = RetainedEarnings
+    ACCT_RETAINED_EARNINGS = RetainedEarnings
+    ACCT_BANK = Bank
+    CashInBank = Bank
+    gBank = Bank
+    gGLBank = Bank
+    gCashDisbursments = Bank
+    gCashReceipts = Bank
+    ACCTS_REC = AccountReceivable
+    ACCT_ACCOUNT_RECEIVABLE = AccountReceivable
+    AccountsReceivable = AccountReceivable
+    atReceivable = AccountReceivable
+    gAccountsReceivable = AccountReceivable
+    gcCurrentReceivables = AccountReceivable
+    OTHER_CURRENT_ASSET = OtherCurrentAsset
+    ACCT_NONINVENTORY_ASSET = OtherCurrentAsset
+    atOtherCurrentAssets = OtherCurrentAsset
+    gcOtherCurrentAsset = OtherCurrentAsset
+    gPrepaidExpenses = OtherCurrentAsset
+    GSTReceivable = OtherCurrentAsset
+    CCReceivable = OtherCurrentAsset
+    FIXED_ASSET = FixedAsset
+    ACCT_FIXED_ASSET = FixedAsset
+    FixedAssets = FixedAsset
+    atFixedAssets = FixedAsset
+    gFixedAsset = FixedAsset
+    gcFixedAsset = FixedAsset
+    OTHER_ASSET = OtherAsset
+    ACCT_OTHER_ASSET = OtherAsset
+    OtherNonCurrentAsset = OtherAsset
+    atLongTermAssets = OtherAsset
+    gcOtherAsset = OtherAsset
+    Assets = OtherAsset
+    gglAssets = OtherAsset
+    ACCT_ACCOUNT_PAYABLE = AccountsPayable
+    atPayable = AccountsPayable
+    gAccountsPayable = AccountsPayable
+    gcAccountsPayable = AccountsPayable
+    ACCT_CREDITCARD = CreditCard
+    gcCreditCard = CreditCard
+    OTHER_CURRENT_LIABILITY = OtherCurrentLiability
+    CURRENT_LIABILITY = OtherCurrentLiability
+    CurrentLiability = OtherCurrentLiability
+    ACCT_OTHER_LIABILITY = OtherCurrentLiability
+    gcOtherCurrentLiability = OtherCurrentLiability
+    Liabilities = OtherCurrentLiability
+    gLiability = OtherCurrentLiability
+    gEmployeeLiability = OtherCurrentLiability
+    gAccruedEmployeeExpense = OtherCurrentLiability
+    GSTPayable = OtherCurrentLiability
+    TaxesPayable = OtherCurrentLiability
+    LONG_TERM_LIABILITY = LongTermLiability
+    ACCT_LT_LIABILITY = LongTermLiability
+    Long_TermLiability = LongTermLiability
+    LongTermDebt = LongTermLiability
+    OtherNonCurrentLiability = LongTermLiability
+    atLongTermLiability = LongTermLiability
+    gcLongTermLiability = LongTermLiability
+    ACCT_EQUITY = Equity
+    atEquity = Equity
+    gEquity = Equity
+    gcEquity = Equity
+    gcOtherCapital = Equity
+    ACCT_REVENUE = Income
+    ACCT_SALES = Income
+    atIncome = Income
+    gIncome = Income
+    gcIncome = Income
+    gContraIncome = Income
+    SalesDisc = Income
+    ACCT_COGS = COGS
+    COST_OF_SALES = COGS
+    CostOfGoods = COGS
+    CostOfGoodsSold = COGS
+    gcCOGS = COGS
+    COGSDisc = COGS
+    ACCT_EXPENSE = Expense
+    ACCT_OPERATING_EXPENSE = Expense
+    Expenses = Expense
+    atExpense = Expense
+    atLabor = Expense
+    atOutsideProcessing = Expense
+    gExpense = Expense
+    gcExpense = Expense
+    gEmployeeExpense = Expense
+    gPayroll = Expense
+    gPayrollTaxes = Expense
+    ExpenseDisc = Expense
+    gOtherIncome = OtherIncome
+    gcOtherIncome = OtherIncome
+    gOtherExpense = OtherExpense
+    gcOtherExpense = OtherExpense
+    ACCT_CASH = Cash
+    atCash = Cash
+    gcCash = Cash
+    gcCurrentCash = Cash
+    ACCT_INVENTORY_ASSET = InventoryAsset
+    INVENTORY = InventoryAsset
+    FGInventory = InventoryAsset
+    atItems = InventoryAsset
+    gInventory = InventoryAsset
+    gcInventory = InventoryAsset
+    ' No counterpart; values by meaning. Callers: 006 MIQBInterface, MIQBOInterface, MISBAInterface,
+    ' MISAEInterface.2, MISPTInterface.16, LorsaNix.4/.6/.12, MIIntacctInterface.
+    NOT_SET = -1
+    NoType = NOT_SET
+    None = NOT_SET
+    AREstimate = 20
+    Payable_N_A = 21
+    SharedWithQB = 22
+    atOther = 23
+    gHeader = 24
+    FinancialCharge = 25
+    EquityOtherCreditCardAsset = 26
+    glAT_Asset = 27
+    glAT_Liability = 28
+    ssGLCreditAcct = 29
+    ssGLDebitAcct = 30
 End Enum
 Public Enum gMIGLACCTStatus As Byte
     ACTIVE = 0
@@ -54,11 +176,38 @@ Public Enum gItemType
     PROC_ITEM = 4
     NOT_INVENTORIED = 99
     COMMENT_ONLY = 100
+    ' Names 006 uses for item types, by meaning.
+    Stock = RAW_ITEM
+    StockItem = RAW_ITEM
+    itemTypeStocked = RAW_ITEM
+    gItemType_INV = RAW_ITEM
+    FG = FG_ITEM
+    Finished = FG_ITEM
+    FinishedGood = FG_ITEM
+    AssemblyFG = FG_ITEM
+    AssemblyItem = FG_ITEM
+    BuildIt = FG_ITEM
+    assembly = FG_ITEM
+    gsItemTypeAssembly = FG_ITEM
+    itemTypeAssembly = FG_ITEM
+    kIATypeAI = FG_ITEM
+    Task = NOT_INVENTORIED
 End Enum
 Public Enum gItemTrack
     NONE = 0
     LOT = 1
     SERIAL = 2
+    ' Names 006 uses for item tracking, by meaning.
+    tNone = NONE
+    gItemTrack_None = NONE
+    Disabled = NONE
+    LotTrack = LOT
+    LotTracking = LOT
+    SerialTrack = SERIAL
+    serialized = SERIAL
+    gItemTrack_Serial = SERIAL
+    SERIAL_TFT_REQUIRED = SERIAL
+    SERIAL_TFT_BLANK = SERIAL
 End Enum
 Public Enum gItemStockStatus
     NOMINAL = 0
@@ -84,6 +233,11 @@ Public Enum gMIITEMStatus As Byte
     ACTIVE = 0
     INACTIVE = 1
     ENGINEERING = 2
+    ' Names 006 uses.
+    itemStatusActive = ACTIVE
+    itemStatusInactive = INACTIVE
+    gsMIITEMStatusActive = ACTIVE
+    gsMIITEMStatusNotActive = INACTIVE
 End Enum
 ''' <summary>
 ''' AS_SET to ALWAYS take 0 to 5 and NOTAPPLICABLE is set apart at 10, so a new rule added after
@@ -98,6 +252,7 @@ Public Enum gAutoBuild
     REORDER
     ALWAYS
     NOTAPPLICABLE = 10
+    autoBuild = ALWAYS ' 006 MIProcessSalesOrders (sales transfer override)
 End Enum
 <DescriptionAttribute("ITEM COSTING METHOD ENUMERATION")> _
 Public Enum gCostMethod
@@ -105,6 +260,7 @@ Public Enum gCostMethod
     AVG
     FIFO
     LIFO
+    fIFOStd = FIFO ' 006 MIExportItems
 End Enum
 <DescriptionAttribute("MIDLOC STATUS ENUMERATION")> _
 Public Enum gMIDLOCStatus As Byte

@@ -35,6 +35,8 @@ Public Enum gErrLevels
     gInformational
     [Error] = gSevere ' 011 MI.Sys.MIDBMgr.vb
     Success = gInformational ' 010 MISourceComponent.CreateDataSet: a first error row at this level lets the read go on
+    informational = gInformational ' 006
+    levelError = gSevere ' 006
 End Enum
 
 ''' <summary>

@@ -15,6 +15,15 @@ Public Class APITransactionResponse
         End Get
     End Property
 
+    ''' <summary>
+    ''' True when the committed request came back without errors.
+    ''' </summary>
+    Public ReadOnly Property Success As Boolean
+        Get
+            Return Not HasError
+        End Get
+    End Property
+
     Public Overrides ReadOnly Property Operation As String
         Get
             Return "API Transaction"

@@ -38,6 +38,25 @@ Public Enum AccountType
     ACCOUNT_RECEIVABLE
     BANK
     RETAINED_EARNINGS
+    ' Names 006 MIIntacctInterface.ConvertToIntacctCategory uses, by meaning.
+    IncomeStatement = INCOME_STATEMENT
+    Liability = OTHER_CURRENT_LIABILITY
+    OtherExpense = OTHER_EXPENSE
+    OtherIncome = OTHER_INCOME
+    FixedAsset = FIXED_ASSET
+    CashReceipts = CASH
+    CashDisbursements = CASH
+    AccountsReceivable = ACCOUNT_RECEIVABLE
+    AccountsPayable = ACCOUNTS_PAYABLE
+    PrepaidExpenses = OTHER_CURRENT_ASSETS
+    Inventory = INVENTORY_ASSET
+    EmployeeLiability = OTHER_CURRENT_LIABILITY
+    AccruedEmployeeExpense = OTHER_CURRENT_LIABILITY
+    EmployeeExpense = EXPENSE
+    Payroll = EXPENSE
+    PayrollTaxes = EXPENSE
+    ContraIncome = INCOME
+    Header = UNKNOWN
 End Enum
 Public Enum TransactionType
     CREDIT
@@ -50,6 +69,12 @@ Public Enum ICTransactionType
     <Toolkit.stringvalue("undefined")> UNDEFINED
     <Toolkit.stringvalue("IxviLor Inventory Transfer In")> IXVILOR_INV_TRANSFER_IN
     <Toolkit.stringvalue("IxviLor Inventory Transfer Out")> IXVILOR_INV_TRANSFER_OUT
+    ' Names 006 uses (MIIntacctInterface.7, MIIntacctInterface1): stock into sales is a transfer in.
+    <Toolkit.StringValue("IxviLor Inventory Transfer In")> Debit = IXVILOR_INV_TRANSFER_IN
+    <Toolkit.StringValue("IxviLor Inventory Transfer Out")> Credit = IXVILOR_INV_TRANSFER_OUT
+    ' No counterpart: the kit build and unbuild documents 006 MIIntacctInterface1 posts.
+    <Toolkit.StringValue("Build Kits")> Assembly = 3
+    <Toolkit.StringValue("Disassemble Kits")> Disassembly = 4
 End Enum
 
 Public Enum DTDVersion

@@ -18,6 +18,9 @@ Public Class FilterExpression
         [And]
         <StringValue("or")>
         [Or]
+        ' Names 006 uses (MIIntacctInterface).
+        <StringValue("and")> _AND = [And]
+        <StringValue("or")> _OR = [Or]
     End Enum
 
     ''' <summary>
@@ -41,6 +44,9 @@ Public Class FilterExpression
         IsNotNull
         <StringValue("notequalto")>
         NE
+        ' Names 006 uses (MIIntacctInterface).
+        <StringValue("equalto")> _EQ = EQ
+        <StringValue("notequalto")> _NOTEQ = NE
     End Enum
 
     Private Class InvalidFilterException

@@ -64,6 +64,11 @@ Public Class Item
         <StringValue("Non-Inventory (Sales only)")> Non_Inventory_Sales_Only
         <StringValue("Kit")> Kit
         <StringValue("Stockable Kit")> Stockable_Kit
+        ' Names 006 uses (MIIntacctInterface, MIIntacctItemFinder).
+        <StringValue("Inventory")> Stock = Inventory
+        <StringValue("Non-Inventory")> NonInventory = Non_Inventory
+        <StringValue("Non-Inventory (Sales only)")> Service = Non_Inventory_Sales_Only
+        <StringValue("Stockable Kit")> IC = Stockable_Kit
     End Enum
 
     Public Enum CostMethods
@@ -71,6 +76,7 @@ Public Class Item
         <StringValue("Average")> Average
         <StringValue("FIFO")> FIFO
         <StringValue("LIFO")> LIFO
+        <StringValue("Standard")> StandardCost = Standard ' 006 MIIntacctInterface
     End Enum
 
     Public Enum StatusType

@@ -25,6 +25,12 @@ Public Class ListFilter
 		[And]
 		<StringValue("or")> _
 		[Or]
+	    ' Names 006 uses (MIIntacctInterface, finders).
+	    <StringValue("and")> _AND = [And]
+	    <StringValue("or")> _OR = [Or]
+	    <StringValue("or")> OR_ = [Or]
+	    <StringValue("or")> OrLogical = [Or]
+	    <StringValue("or")> OrOp = [Or]
 	End Enum
 
 	Public Enum ExpressionOperators
@@ -44,6 +50,11 @@ Public Class ListFilter
 		[Like]
 		<StringValue("!=")> _
 		NE
+	    ' Names 006 uses (MIIntacctInterface, finders).
+	    <StringValue("=")> _EQ = EQ
+	    <StringValue("=")> EqualTo = EQ
+	    <StringValue("is null")> _ISBLANK = IsNull
+	    <StringValue("like")> _LK = [Like]
 	End Enum
 
 	Public ReadOnly Property Xml() As XElement

@@ -102,5 +102,16 @@ Namespace CalvoVan
             End Set
         End Property
 
+
+        ''' <summary>
+        ''' The quantity this transaction holds of one item: the sum of Qty over its sales item lines
+        ''' whose ItemRef is itemId. MIQBOInterface sums it over the estimates for QtyOnSalesEstimate.
+        ''' </summary>
+        Public Function GetItemQtyFromSalesTxn(ByVal itemId As String) As Decimal
+            If Me.Line Is Nothing Then Return 0
+            Return Me.Line.Where(Function(l) l.SalesItemLineDetail IsNot Nothing AndAlso l.SalesItemLineDetail.ItemRef IsNot Nothing AndAlso
+                                             l.SalesItemLineDetail.ItemRef.Value = itemId).Sum(Function(l) l.SalesItemLineDetail.Qty)
+        End Function
+
     End Class
 End Namespace

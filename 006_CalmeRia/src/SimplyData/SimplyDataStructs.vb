@@ -34,7 +34,7 @@ Friend Class Item
     ''' </summary>
     Public Shared Function lBcdToLong(ByVal pRecord() As Byte, _
                                           ByVal length As Short) As Integer
-        If SSAVersion = "2008-2012" Then
+        If LorsaNix.SSAVersion = "2008-2012" Then
             Return lBcdToLongOld(pRecord, length)
         Else
             Return lBcdToLongNew(pRecord, length)
@@ -45,7 +45,7 @@ Friend Class Item
     Public Shared Function pLongToBcd(ByVal pRecord() As Byte, _
                                          ByVal lValue As Integer, _
                                          ByVal length As Short) As Integer
-        If SSAVersion = "2008-2012" Then
+        If LorsaNix.SSAVersion = "2008-2012" Then
             Return pLongToBcdOld(pRecord, lValue, length)
         Else
             Return pLongToBcdNew(pRecord, lValue, length)

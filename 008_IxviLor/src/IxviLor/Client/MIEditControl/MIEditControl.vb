@@ -665,6 +665,13 @@ Public Class MIEditControl
         qDec = 7
         mDec = 8
         tDec = 9
+        ' Names 006's forms set: the default (none), no decimals, and the money precision.
+        enDefault = none
+        UseGlobal = none
+        Unknown = none
+        MIINVOICEREF = none
+        dec0 = pr_0
+        UseRoverPrec = mDec
     End Enum
 
 

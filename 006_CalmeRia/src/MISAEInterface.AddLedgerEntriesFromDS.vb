@@ -1,0 +1,10 @@
+' AddLedgerEntriesFromDS, which the base class declares MustOverride and the Accpac connector
+' lacked. Like this connector's AddLedgerEntry, it posts nothing and returns the error table.
+Partial Public Class MISAEInterface
+    Inherits MIAccountingInterface
+
+    Public Overrides Function AddLedgerEntriesFromDS(ByVal subledgerDS As DataSet, ByVal consolidation As Integer) As DataTable
+        Return errTable
+    End Function
+
+End Class
