@@ -102,7 +102,7 @@ Partial Public Class MIStandardTableDefs
                             Dim poUnitPrice As Double
                             ' Received lines use cost when it is positive and fall back to
                             ' price otherwise; all other statuses use price.
-                            If dr("dStatus") = IxviLor.ClientGlobals.gMIPODStatus.POD_STATUS_RECEIVED Then
+                            If dr("dStatus") = IxviLor.Globals.gMIPODStatus.ReceivedCosted Then
                                 If dr("cost") > 0 Then
                                     poUnitPrice = dr("cost") * poXStk
                                 Else

@@ -12,7 +12,7 @@ Partial Public Class MIStandardTableDefs
     ''' <summary>
     ''' Calculated grid columns for each table key, read through the default property below.
     ''' </summary>
-    Private _tableGridUnboundColumns As Dictionary(Of String, UnboundColumn())
+    Private _tableGridUnboundColumns As New Dictionary(Of String, UnboundColumn())
 
     ''' <summary>
     ''' As the default property, it lets callers write defs(tableKey), and a key with no entry
