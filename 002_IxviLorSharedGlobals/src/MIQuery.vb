@@ -99,6 +99,42 @@ Partial Public Class MIQuery
     End Class
 
     ''' <summary>
+    ''' The XML of a built-in dashboard alert (DefaultAlert1 to DefaultAlert4): its displayName and
+    ''' the exportedQuery (table and filter parts) that MIQueryBuilder saves; includeChart adds a
+    ''' doughnut chart grouped by the alert's group column. Nothing for any other id.
+    ''' </summary>
+    Public Shared Function GetDefaultAlertXML(ByVal alertId As String, ByVal includeChart As Boolean) As String
+        ' id: display name, table, group column, filter part (left field, operator, compare type, right field or value)
+        Dim alerts As New Dictionary(Of String, String()) From {
+            {"DefaultAlert1", {"Items Below Minimum", "MIILOC", "locId", "qStk", "<", "Field", "minLvl"}},
+            {"DefaultAlert2", {"Items To Reorder", "MIILOC", "locId", "qStk", "<=", "Field", "ordLvl"}},
+            {"DefaultAlert3", {"Late Manufacturing Orders", "MIMOH", "locId", "endDt", "<", "RelativeDate", "0"}},
+            {"DefaultAlert4", {"Open Purchase Orders", "MIPOH", "suplId", "closeDt", "IS NULL", "Value", ""}}}
+        Dim a As String() = Nothing
+        If alertId Is Nothing OrElse Not alerts.TryGetValue(alertId, a) Then Return Nothing
+        Dim doc As New XmlDocument()
+        Dim root As XmlElement = doc.CreateElement(alertId)
+        doc.AppendChild(root)
+        root.AppendChild(doc.CreateElement("displayName")).InnerText = a(0)
+        If includeChart Then
+            Dim chart As XmlNode = root.AppendChild(doc.CreateElement("chart"))
+            chart.AppendChild(doc.CreateElement("type")).InnerText = "doughnut"
+            chart.AppendChild(doc.CreateElement("groupBy")).InnerText = a(2)
+        End If
+        Dim query As XmlNode = root.AppendChild(doc.CreateElement("exportedQuery"))
+        query.AppendChild(doc.CreateElement("SBMversion")).InnerText = "6.4"
+        query.AppendChild(doc.CreateElement("tableName")).InnerText = a(1)
+        Dim part As New FilterCriteria With {.fieldName = a(3), .fieldValue = a(3), .opText = a(4), .opValue = a(4), .opCompareType = a(5)}
+        Select Case a(5)
+            Case "Field" : part.fieldName2 = a(6) : part.fieldValue2 = a(6) : part.fieldType = "Numeric"
+            Case "RelativeDate" : part.testValue = a(6) : part.dateSpanValue = "Days" : part.fieldType = "Date"
+            Case Else : part.testText = a(6) : part.fieldType = "String"
+        End Select
+        part.ToXml(doc, CType(query.AppendChild(doc.CreateElement("filterParts")), XmlElement))
+        Return doc.OuterXml
+    End Function
+
+    ''' <summary>
     ''' Holds the criteria list of one table and builds the filter text from it. SetQueryFilter
     ''' renders one comparison into its queryCriteria; ConstructFilter joins all rows in order.
     ''' </summary>
@@ -163,6 +199,16 @@ Partial Public Class MIQuery
         Public Function ReplacePlaceHolders(ByVal filter As String) As String
             If filter Is Nothing Then Return Nothing
             Return filter.Replace(CurrentUserPlaceHolder, Quote(If(_userId, "")))
+        End Function
+
+        ''' <summary>
+        ''' The SQL name of a column of this engine's table: "[table].[col]", under tableAlias when
+        ''' one is given; a related column "keys@REL>col" is named in its own table, "[REL].[col]".
+        ''' </summary>
+        Public Function ConvertFieldToSQL(ByVal fieldName As String, ByVal tableAlias As String) As String
+            Dim gt As Integer = fieldName.IndexOf(">"c), at As Integer = fieldName.IndexOf("@"c)
+            If at >= 0 AndAlso gt > at Then Return Field(fieldName.Substring(at + 1, gt - at - 1)) & "." & Field(fieldName.Substring(gt + 1))
+            Return Field(If(tableAlias, TableName)) & "." & Field(fieldName)
         End Function
 
         Private Shared Function Field(ByVal name As String) As String

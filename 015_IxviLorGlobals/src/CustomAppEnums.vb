@@ -68,6 +68,7 @@ Public Enum gAcctModules
     agSage300 = Accpac
     acctMSNavision = 13 ' no counterpart: 006 MiAccountingItemFinder (display conversion)
     acctNetSuite = 14 ' no counterpart: 006 MiAccountingItemFinder (display conversion)
+    SO_Cloud = 15 ' no counterpart: 018 MI_IAPI (licence list, integration module)
 End Enum
 
 ''' <summary>
@@ -145,6 +146,9 @@ End Enum
 Public Enum gMIXMOPCMode
     PROCESS = 0
     WO_PROCESS = 1
+    gciMIXMOPCDefault = PROCESS ' 018 MI_IAPI.9 (shop operations)
+    Preview = 2 ' no counterpart; 018 MI_IAPI.4 and .7 (check and preview runs)
+    kiSvcCheck = Preview
 End Enum
 ''' <summary>
 ''' Numbered 0 to 22 without gaps. The shop operations START_OPERATION to SCRAP_OPERATION are 10
@@ -175,6 +179,11 @@ Public Enum gMIXMOPCTypes
     DISPENSE_LABOR = 20
     MO_PURCHASE = 21
     OPERATION_BILL_OF_LADEN = 22
+    deliverToSalesOrder = TRANSFER_TO_SALES ' 018 MI_IAPI.8
+    ' No counterpart; callers: 018 MI_IAPI.8 (types that need the MO completion permission).
+    problemRejectMaterial = 23
+    preProduceMaterialIssue = 24
+    preProduceRejectMaterial = 25
 End Enum
 ''' <summary>
 ''' Forward movements take 0 to 10, and each reversing movement is its forward partner plus 32.
@@ -211,6 +220,28 @@ Public Enum gSLTransTypes
     RecoverWip = 42
     invAdjust = PIWriteOffStk ' 006 MIQBOInterface.4 (quantities taken off stock)
     gsItemLineRet = ReturnItem ' 006 MIQBInterface.9 (item lines returned from sales)
+    ' Serial/lot history types 018 MI_IAPI.11 reads from MISLTH, by meaning (new and removed pair +32 apart).
+    kTktNewProduced = Assemble
+    kTktRmvProduced = Disassemble
+    kRcptNewReceipt = ReceiveItem
+    kRcptRmvReceipt = ReturnItem
+    kRcptNewCount = PIRecoverStk
+    kRcptRmvCount = PIWriteOffStk
+    kTktNewCount = PIRecoverWip
+    kTktRmvCount = PIWriteOffWip
+    kTktNewReceipt = WipToStk
+    kTktRmvReceipt = StockToWip
+    kRcptNewConsume = DispenseStk
+    kTktNewConsume = DispenseWip
+    kRcptExecuteTransfer = MoveToLoc
+    ' No counterpart; callers: 018 MI_IAPI.11 (issue and consume types left as they are, temporary transfers).
+    kRcptExistConsume = 43
+    kRcptNewIssue = 44
+    kRcptExistIssue = 45
+    kTktExistConsume = 46
+    kTktNewIssue = 47
+    kTktExistIssue = 48
+    kTempTransfer = 49
 End Enum
 Public Enum gMonitorActivity
     NONE = 0
@@ -361,6 +392,15 @@ Public Enum gLicenseTypes
     ' Names 011 MISrcDbManager (SetLicenses, RenewLicenses) reads for the assignable user licences.
     License_System_User = Users
     giLicensedUser = Users
+    ICCIntegration = 30 ' no counterpart: 018 MI_IAPI (licence list, enabled with the SO_Cloud module)
+
+End Enum
+
+''' <summary>
+''' The licence each feature needs, as the gLicenseTypes it stands for (018 MI_IAPI.8).
+''' </summary>
+Public Enum gLicenseFeature
+    SalesOrderEntry = gLicenseTypes.ManufacturingOrders
 
 End Enum
 

@@ -286,4 +286,36 @@ Public Enum gTransTypes
     PaymentApplied = 35
     ptReturnCredit = 36
     ptPurchMiscCharge = 37
+    ' Names 018 MI_IAPI uses for check and process transaction types, by meaning.
+    kiPOReceive = RECEIVE_STK
+    kiPOBuild = BUY_STK
+    gTransTypePOXchk = BUY_STK
+    ASSY_RSRV = RESERVE_BOM
+    ASSY_RSRV_PARENT_ONLY = RESERVE_KIT
+    TransferToAccountingInterface = SALES_ITEM
+    kReceiptPutaway = RECEIVE_STK
+    kTransferPutaway = MOVE_STK
+    gTransTypeWOQTY = RESERVE_BOM
+    kiWOReserve = gTransTypeWOQTY
+    gTransTypeWQTY2 = COMMIT_STK
+    kiSHOPWorkOrderAllocate = gTransTypeWQTY2
+    item_used_by_WO = gTransTypeWQTY2
+    gTransTypeWOQTY2 = COMMIT_RES
+    kiSHOPWorkOrderAllocateReserveComponentsToWIP = gTransTypeWOQTY2
+    gTransTypeXWQTY = BUILD_WIP
+    kiWOAssyCompleteFromWIP = gTransTypeXWQTY
+    item_completed_by_WO = gTransTypeXWQTY
+    gTransTypeXWQTY2 = BUILD_RES
+    kiWOAssyCompleteFromRsrv = gTransTypeXWQTY2
+    gTransTypeAWQTY = BUILD_STK
+    kiWOAssyCompleteFromStock = gTransTypeAWQTY
+    gTransTypeXWO = SALES_KIT
+    kiWOTransferToSales = gTransTypeXWO
+    deliverToSalesOrder = gTransTypeXWO
+    ' No counterpart; callers: 018 MI_IAPI.11 (MILOGH header types) and MI_IAPI.8 (WO permission groups).
+    kDisassembled = 38
+    kTransferConsume = 39
+    item_Used_by_NS_WO = 40
+    xfer_MO_WO = 41
+    deliver_to_prior_WO = 42
 End Enum

@@ -104,6 +104,16 @@ Public Enum gMILOGDTypes
     INC_INV
     DEC_RES
     INC_RES
+    ' No counterpart; callers: 018 MI_IAPI.11 (detail kinds, each issue paired with its receipt) and ItemInfo.
+    kMILOGDType_ConsumeIssue = 15
+    kMILOGDType_ConsumeReceipt = 16
+    kMILOGDType_ReturnIssue = 17
+    kMILOGDType_ReturnReceipt = 18
+    kMILOGDType_ProduceIssue = 19
+    kMILOGDType_ProduceReceipt = 20
+    kMILOGDType_DisassemblyIssue = 21
+    kMILOGDType_DisassemblyReceipt = 22
+    gMIXFERCorr = 23
 End Enum
 ''' <summary>
 ''' PROCESSED_OK is 0, the error states run 1 to 16, and the success states jump to 100 and 101.

@@ -55,5 +55,9 @@ Public Enum gCustomFieldTypes
     WebAddress = gUrl
     URI = gEmailAddress
     File = gFileRef
+    gCustFldNoteTypeFull = gMultiLineText ' 018 MI_IAPI.3 (custom field definitions)
+    ' No counterpart; callers: 018 MI_IAPI.3 (fields that keep only a default value).
+    gCustFldCodeType = 10
+    gCustFldNoteTypeMini = 11
 End Enum
 #End Region

@@ -159,6 +159,23 @@ Public Enum gMIXCHKDBMode
     Commit
     Preview
     singleItem = Automatic ' 006 MIProcessSalesOrders
+    ' Names 018 MI_IAPI uses, by meaning: a run that posts at once, a preview, and the
+    ' open (Start), commit and rollback steps of a run held open across the accounting post.
+    process = Automatic
+    gciMIXCHKDBModeStandard = Automatic
+    gMIXCHKDBModeEntry = Automatic
+    MODE_PREPROC = Automatic
+    kiXCHKDBModeCheck = Preview
+    PreviewDTandAddSLTinfo = Preview
+    MODE_NORMAL = Start
+    ProcessDT = Start
+    gMIXCHKDBModeAwait = Start
+    MODE_POSTPROC = Commit
+    FinalizeDatabaseTXN = Commit
+    gMIXCHKDBModeCompleted = Commit
+    AbortDatabaseTXN = Rollback
+    gMIXCHKDBModeCancel = Rollback
+    CheckFields = 5 ' no counterpart: 018 MI_IAPI.12 (serial/lot runs that skip the item check)
 End Enum
 ''' <summary>
 ''' specifiedQuantity is 0, the icTo levels take 1 to 6, and the sbmTo levels take 7 to 9. There
@@ -197,6 +214,12 @@ Public Enum gMIXCHKMode
     ' Names 006 MIProcessSalesOrders sets on the MIXCHK row for a single sales order.
     singleGL = CHECK
     salesTransfer = SALES_TRANSFER_LIST
+    ' Names 018 MI_IAPI sets on the MIXCHK row, by meaning.
+    Preview = CHECK
+    MODE_SL = CHECK
+    MODE_NORMAL = TRANSFER
+    direct = TRANSFER
+    gMIXCHKModePOXCHK = TRANSFER
 End Enum
 ''' <summary>
 ''' Values read as two bits: 1 adds reserve, 2 adds on order, and 3 is both together, which is

@@ -192,6 +192,8 @@ Public Enum gItemType
     itemTypeAssembly = FG_ITEM
     kIATypeAI = FG_ITEM
     Task = NOT_INVENTORIED
+    kItemTypeComponent = RSC_ITEM ' 018 MI_IAPI.11 (resources flagged bHuman)
+    kItemTypeWIP = FG_ITEM ' 018 MI_IAPI.11 (assemblies in WIP)
 End Enum
 Public Enum gItemTrack
     NONE = 0
@@ -208,6 +210,7 @@ Public Enum gItemTrack
     gItemTrack_Serial = SERIAL
     SERIAL_TFT_REQUIRED = SERIAL
     SERIAL_TFT_BLANK = SERIAL
+    tLoc = 3 ' no counterpart: 018 MI_IAPI.12 (MISLTH rows tracked by location)
 End Enum
 Public Enum gItemStockStatus
     NOMINAL = 0
@@ -253,6 +256,8 @@ Public Enum gAutoBuild
     ALWAYS
     NOTAPPLICABLE = 10
     autoBuild = ALWAYS ' 006 MIProcessSalesOrders (sales transfer override)
+    BUILD_ASK = AS_SET ' 018 MI_IAPI.5 (bulk allocation)
+    BUILD_IF_STOCK = ZERO ' 018 MI_IAPI.5 (reserve and move)
 End Enum
 <DescriptionAttribute("ITEM COSTING METHOD ENUMERATION")> _
 Public Enum gCostMethod

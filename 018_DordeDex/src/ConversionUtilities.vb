@@ -76,48 +76,48 @@ Module ConversionUtilities
         Return CType(thing, ItemTracking)
     End Function
 
-    Public Function ConvertToInternalTrackingType(ByVal thing As Object) As IxviLor.ClientGlobals.gItemTrack
-        Return CType(thing, IxviLor.ClientGlobals.gItemTrack)
+    Public Function ConvertToInternalTrackingType(ByVal thing As Object) As IxviLor.Globals.gItemTrack
+        Return CType(thing, IxviLor.Globals.gItemTrack)
     End Function
 
-    Public Function ConvertToInternalTransactionType(ByVal thing As Object) As IxviLor.ClientGlobals.gTransTypes
-        Return CType(thing, IxviLor.ClientGlobals.gTransTypes)
+    Public Function ConvertToInternalTransactionType(ByVal thing As Object) As IxviLor.Globals.gTransTypes
+        Return CType(thing, IxviLor.Globals.gTransTypes)
     End Function
 
-    Public Function ConvertToInternalItemType(ByVal thing As Object) As IxviLor.ClientGlobals.gItemType
-        Return CType(thing, IxviLor.ClientGlobals.gItemType)
+    Public Function ConvertToInternalItemType(ByVal thing As Object) As IxviLor.Globals.gItemType
+        Return CType(thing, IxviLor.Globals.gItemType)
     End Function
 
-    Public Function ConvertToInternalTransactionDetailType(ByVal thing As Object) As IxviLor.ClientGlobals.gMILOGDTypes
-        Return CType(thing, IxviLor.ClientGlobals.gMILOGDTypes)
+    Public Function ConvertToInternalTransactionDetailType(ByVal thing As Object) As IxviLor.Globals.gMILOGDTypes
+        Return CType(thing, IxviLor.Globals.gMILOGDTypes)
     End Function
 
-    Public Function ConvertToInternalSLTransactionType(ByVal thing As Object) As IxviLor.ClientGlobals.gSLTransTypes
-        Return CType(thing, IxviLor.ClientGlobals.gSLTransTypes)
+    Public Function ConvertToInternalSLTransactionType(ByVal thing As Object) As IxviLor.Globals.gSLTransTypes
+        Return CType(thing, IxviLor.Globals.gSLTransTypes)
     End Function
 
-    Public Function ConvertToInternalLicenseType(ByVal thing As Object) As IxviLor.ClientGlobals.gLicenseTypes
-        Return CType(thing, IxviLor.ClientGlobals.gLicenseTypes)
+    Public Function ConvertToInternalLicenseType(ByVal thing As Object) As IxviLor.Globals.gLicenseTypes
+        Return CType(thing, IxviLor.Globals.gLicenseTypes)
     End Function
 
     ''' <summary>
     ''' Unlike the other enum converters, this one takes a typed Autobuild and maps it by underlying
     ''' number, so it relies on the two enums sharing numeric values.
     ''' </summary>
-    Public Function ConvertToInternalAutobuild(ByVal autobuildOverride As Autobuild) As IxviLor.ClientGlobals.gAutoBuild
-        Return CType(autobuildOverride, IxviLor.ClientGlobals.gAutoBuild)
+    Public Function ConvertToInternalAutobuild(ByVal autobuildOverride As Autobuild) As IxviLor.Globals.gAutoBuild
+        Return CType(autobuildOverride, IxviLor.Globals.gAutoBuild)
     End Function
 
-    Public Function ConvertToInternalCostMethod(ByVal thing As Object) As IxviLor.ClientGlobals.gCostMethod
-        Return CType(thing, IxviLor.ClientGlobals.gCostMethod)
+    Public Function ConvertToInternalCostMethod(ByVal thing As Object) As IxviLor.Globals.gCostMethod
+        Return CType(thing, IxviLor.Globals.gCostMethod)
     End Function
 
-    Public Function ConvertToInternalMIXCHKDBMode(ByVal thing As Object) As IxviLor.ClientGlobals.gMIXCHKDBMode
-        Return CType(thing, IxviLor.ClientGlobals.gMIXCHKDBMode)
+    Public Function ConvertToInternalMIXCHKDBMode(ByVal thing As Object) As IxviLor.Globals.gMIXCHKDBMode
+        Return CType(thing, IxviLor.Globals.gMIXCHKDBMode)
     End Function
 
-    Public Function ConvertToInteralErrorLevel(ByVal thing As Object) As IxviLor.ClientGlobals.gErrLevels
-        Return CType(thing, IxviLor.ClientGlobals.gErrLevels)
+    Public Function ConvertToInteralErrorLevel(ByVal thing As Object) As IxviLor.Globals.gErrLevels
+        Return CType(thing, IxviLor.Globals.gErrLevels)
     End Function
 
 #End Region
@@ -154,8 +154,8 @@ Module ConversionUtilities
         Return CInt(MIConfigManager.Options(optionName))
     End Function
 
-    Public Function GetAccountingModuleOption(ByVal optionName As String) As IxviLor.ClientGlobals.gAcctModules
-        Return CType(MIConfigManager.Options(optionName), IxviLor.ClientGlobals.gAcctModules)
+    Public Function GetAccountingModuleOption(ByVal optionName As String) As IxviLor.Globals.gAcctModules
+        Return CType(MIConfigManager.Options(optionName), IxviLor.Globals.gAcctModules)
     End Function
 
 #End Region

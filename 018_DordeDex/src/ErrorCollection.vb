@@ -123,7 +123,7 @@ Friend Class ErrorCollection
             ' If we are only receiving an informational, then we should not process the error message.
             Dim level As gErrLevels
             level = ConversionUtilities.ConvertToInteralErrorLevel(.Item("PRIORITY"))
-            item.informational = If(level = gErrLevels.gINFO, True, False)
+            item.informational = If(level = gErrLevels.gInformational, True, False)
 
             ' See if we have details that we can add to the error message.
             Dim frName As String = ConversionUtilities.ConvertToString(.Item("FRIENDLY_NAME"))

@@ -44,7 +44,7 @@ Public Class ItemInfo
     ''' while itemType and transType take the enum's zero value.
     ''' </summary>
     Public transDetailType As gMILOGDTypes = gMILOGDTypes.gMIXFERCorr
-    Public slTransType As gSLTransTypes = gSLTransTypes.gISSUED
+    Public slTransType As gSLTransTypes = gSLTransTypes.DispenseStk
 End Class
 
 <CLSCompliant(True)> _
@@ -63,11 +63,11 @@ Public Class SLTInfo
     Public parentItemId As String
     Public parentSlId As String
     Public transSeqNo As Integer = 0
-    Public slTransType As gSLTransTypes = gSLTransTypes.gISSUED
+    Public slTransType As gSLTransTypes = gSLTransTypes.DispenseStk
     Public binTransType As Integer = 0
     Public locId As String = Nothing
-    Public trackType As IxviLor.ClientGlobals.gItemTrack = IxviLor.ClientGlobals.gItemTrack.gNone
-    Public parentTrackType As IxviLor.ClientGlobals.gItemTrack = IxviLor.ClientGlobals.gItemTrack.gNone
+    Public trackType As IxviLor.Globals.gItemTrack = IxviLor.Globals.gItemTrack.NONE
+    Public parentTrackType As IxviLor.Globals.gItemTrack = IxviLor.Globals.gItemTrack.NONE
 
     ''' <summary>
     ''' Leaves every field at its declared default.
@@ -83,7 +83,7 @@ Public Class SLTInfo
             Optional ByVal itemNo As String = Nothing, Optional ByVal parentSlNo As String = Nothing, _
             Optional ByVal parentItemNo As String = Nothing, Optional ByVal binNo As String = Nothing, _
             Optional ByVal wipQty As Decimal = 0, Optional ByVal autoCreateNew As Boolean = False, _
-            Optional ByVal slTransactionType As gSLTransTypes = gSLTransTypes.gISSUED, _
+            Optional ByVal slTransactionType As gSLTransTypes = gSLTransTypes.DispenseStk, _
             Optional ByVal binTransactionType As Integer = 0, Optional ByVal location As String = Nothing, _
             Optional ByVal slType As ItemTracking = ItemTracking.None, Optional ByVal parentSlType As ItemTracking = ItemTracking.None)
 

@@ -9,7 +9,7 @@ Public Class LastTransInfo
     ''' transactionDate starts as today's date in ISO form, so it holds a date even before SetInfo
     ''' runs.
     ''' </summary>
-    Public transactionDate As String = IxviLor.ClientGlobals.MIGlobalUtils.ConvertToISODateString(Date.Today(), True)
+    Public transactionDate As String = IxviLor.Globals.MIGlobalUtils.ConvertToISODateString(Date.Today(), True)
     Public entry1 As Integer
     Public entry2 As Integer
 

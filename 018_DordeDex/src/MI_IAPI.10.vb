@@ -505,7 +505,7 @@ Partial Public Class MI_IAPI
                 ElseIf shortColname = "oeOrdNo" Then
                     ' Order numbers are shown through the accounting integration's reference
                     ' formatter, but only when no earlier rule matched.
-                    Return CalmeRia.MIAccountingInterface.DisplayableSORef(CStr(val))
+                    Return CalmeRia.MIAccountingInterface.DisplayableSORef(CStr(val), 0, False)
                 Else
                     Return val
                 End If
@@ -550,7 +550,7 @@ Partial Public Class MI_IAPI
         ElseIf Char.IsDigit(decimalPrecision(0)) Then
             scale = Integer.Parse(decimalPrecision)
         Else
-            scale = ConvertToInteger(Options(decimalPrecision))
+            scale = ConvertToInteger(MIConfigManager.Options(decimalPrecision))
         End If
 
         Dim currency As String = "$"

@@ -239,7 +239,7 @@ Partial Public Class MI_IAPI
                     ' need to create one for lItemInfo
                     lItemInfo = New ItemInfo
                     lItemInfo.transType = ConvertToInternalTransactionType(dRow.Item("type"))
-                    lItemInfo.itemId = MITblDefManager.GetFormattedStringFromFieldMask("MIITEM", "itemId", dRow.Item("itemId"), True)
+                    lItemInfo.itemId = GetFormattedStringFromFieldMask("MIITEM", "itemId", dRow.Item("itemId"), True)
                     If Not IsDBNull(dRow.Item("revId")) Then
                         lItemInfo.bomRevision = ConvertToString(dRow.Item("revId"))
                     End If
@@ -247,7 +247,7 @@ Partial Public Class MI_IAPI
                     ' gives 5.
                     lItemInfo.quantity = ConvertToDecimal(Math.Abs(ConvertToDecimal(dRow.Item("qty"))))
                     lItemInfo.isParentItem = True
-                    lItemInfo.location = MITblDefManager.GetFormattedStringFromFieldMask("MIDLOC", "locId", dRow.Item("locId"), True)
+                    lItemInfo.location = GetFormattedStringFromFieldMask("MIDLOC", "locId", dRow.Item("locId"), True)
                     iItem = srcItemInfo.DS.Tables("MIITEM").Rows.Find(dRow.Item("itemId"))
                     lItemInfo.itemTrack = ConvertToExternalItemTracking(iItem.Item("track"))
                     lItemInfo.itemType = ConvertToInternalItemType(iItem.Item("type"))
@@ -340,7 +340,7 @@ Partial Public Class MI_IAPI
                             ' Under a parent-producing header, a disassembly issue of a WIP
                             ' item is dropped when the item has no tracking or when the
                             ' lotTrackWipSw option is off.
-                            If ConvertToInternalTransactionDetailType(dRow2.Item("type")) = gMILOGDTypes.kMILOGDType_DisassemblyIssue AndAlso ConvertToInternalItemType(iItem.Item("type")) = gItemType.kItemTypeWIP AndAlso (ConvertToInternalTrackingType(iItem.Item("track")) = gItemTrack.kItemTrackNone OrElse Not ConvertToBoolean(MIConfigManager.Options("lotTrackWipSw"))) Then
+                            If ConvertToInternalTransactionDetailType(dRow2.Item("type")) = gMILOGDTypes.kMILOGDType_DisassemblyIssue AndAlso ConvertToInternalItemType(iItem.Item("type")) = gItemType.kItemTypeWIP AndAlso (ConvertToInternalTrackingType(iItem.Item("track")) = gItemTrack.NONE OrElse Not ConvertToBoolean(MIConfigManager.Options("lotTrackWipSw"))) Then
                                 Continue For
                             End If
                         End If
@@ -396,18 +396,18 @@ Partial Public Class MI_IAPI
                                 lSLTItemInfo.transType = ConvertToInternalTransactionType(dRow.Item("type"))
                                 lSLTItemInfo.transDetailType = ConvertToInternalTransactionDetailType(dRow2.Item("type"))
                                 lSLTItemInfo.transSeqNo = ConvertToInteger(dRow2.Item("detail"))
-                                lSLTItemInfo.itemId = MITblDefManager.GetFormattedStringFromFieldMask("MIITEM", "itemId", dRow2.Item("itemId"), True)
+                                lSLTItemInfo.itemId = GetFormattedStringFromFieldMask("MIITEM", "itemId", dRow2.Item("itemId"), True)
                                 lSLTItemInfo.quantity = ConvertToDecimal(dRow2.Item("qty"))
 
                                 ' Parent fields are filled only when the detail item differs
                                 ' from the header item. A detail row for the header's own item
                                 ' leaves parentItemId and parentQuantity unset.
                                 If ConvertToString(dRow.Item("itemId")) <> ConvertToString(dRow2.Item("itemId")) Then
-                                    lSLTItemInfo.parentItemId = MITblDefManager.GetFormattedStringFromFieldMask("MIITEM", "itemId", dRow.Item("itemId"), True)
+                                    lSLTItemInfo.parentItemId = GetFormattedStringFromFieldMask("MIITEM", "itemId", dRow.Item("itemId"), True)
                                     lSLTItemInfo.parentQuantity = Math.Abs(ConvertToDecimal(dRow.Item("qty")))
                                 End If
                                 lSLTItemInfo.isParentItem = False
-                                lSLTItemInfo.location = MITblDefManager.GetFormattedStringFromFieldMask("MIDLOC", "locId", dRow2.Item("locId"), True)
+                                lSLTItemInfo.location = GetFormattedStringFromFieldMask("MIDLOC", "locId", dRow2.Item("locId"), True)
                                 lSLTItemInfo.itemTrack = ConvertToExternalItemTracking(iItem.Item("track"))
                                 lSLTItemInfo.itemType = ConvertToInternalItemType(iItem.Item("type"))
                                 lSLTItemInfo.description = ConvertToString(iItem.Item("descr"))
@@ -607,6 +607,15 @@ Partial Public Class MI_IAPI
         Return itemList
 
     End Function
+    ''' <summary>
+    ''' Keeps only the entries of the list's last transaction type, so an item that appears once
+    ''' per transaction type (for example the issue and the receipt half) is listed once.
+    ''' </summary>
+    Private Function RemoveDuplicateItemsBasedOnLastTransType(ByVal itemList As List(Of ItemInfo)) As List(Of ItemInfo)
+        If itemList.Count = 0 Then Return itemList
+        Return RemoveAllButTransType(itemList, itemList(itemList.Count - 1).transType)
+    End Function
+
     ''' <summary>
     ''' Returns a new list holding only the entries of the given transaction type, in their
     ''' original order. The input list is left unchanged, and the result can be empty.

@@ -80,7 +80,7 @@ Partial Public Class MI_IAPI
         ' IndexOutOfRangeException.
         dr = ds.Tables("MIXSLT").Rows(0)
         dr("dbMode") = gMIXCHKDBMode.CheckFields ' no need to check item yet
-        dr("type") = gMIXSLTTypes.AssignSet
+        dr("type") = gMIXSLTTypes.DoAssignment
 
         ' tranDate is stored as passed, with no format check. GetSLTPreassignList, by contrast,
         ' parses it as yyyyMMdd.

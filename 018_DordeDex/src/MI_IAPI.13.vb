@@ -64,12 +64,19 @@ Partial Public Class MI_IAPI
         Minimum = 3
         Reorder = 4
         Always = 5
+        ' 004's spellings (request models and the MO shop-operation controllers)
+        AUTOBUILD_ADAPTIVE = AsSet
+        None = Never
+        Off = Never ' MI_IAPI.6 (receipt on a purchase order without the override permission)
     End Enum
 
     Public Enum CompleteStockUsage As Integer
         FromStock = 0
         FromWIP = 1
         FromReserve = 2
+        ' 004's spellings (CompleteWorkOrderController)
+        Regular = FromStock
+        ReservedToFin = FromReserve
     End Enum
 
     Public Enum DispenseFromUsage As Integer
@@ -102,11 +109,23 @@ Partial Public Class MI_IAPI
         LogLabor = 3
         ScrapComponent = 4
         ScrapAssembly = 5
+        ' 004's spellings (the MO and work-order shop-operation controllers)
+        SOT_SETUP = Start
+        PRODUCTION = Complete
+        SOT_TIME = LogTime
+        POST_PRODUCTION = LogTime
+        SOT_LABOR = LogLabor
+        DIRECT_LABOR = LogLabor
+        SOT_COMPONENT = ScrapComponent
+        SCRAP_COMP = ScrapComponent
+        SOT_ASSEMBLY = ScrapAssembly
+        SCRAP_ASM = ScrapAssembly
     End Enum
 
     Public Enum StartStockUsage As Integer
         StockToWIP = 0
         ReserveToWIP = 1
+        Regular = StockToWIP ' 004's spelling (AllocateWorkOrderController)
     End Enum
 
     ''' <summary>
@@ -181,6 +200,22 @@ Public Enum MapFormat As Integer
     MapOnlyColDescription = 5
     GenericMapCol = 6
     GenericMapDescription = 7
+    ' 004's spellings (BaseMMController, GenericController, the master-file controllers)
+    DatabaseName = ColName
+    DatabaseColumn = ColDescription
+    MappingName = MapName
+    MappingColumn = MapDescription
+    DatabaseTable = MapOnly
+    MappingTable = MapOnlyColDescription
+    GenericDatabase = GenericMapCol
+    GenericMapping = GenericMapDescription
+    ByMap = GenericMapCol
+    ByDBName = GenericMapDescription
+    TRMSetup = MapOnly
+    ' No counterpart here: 004 DashboardAlertsController (GetKeys, queries) and CustomFieldsController
+    NoFormattedValues = 8
+    NoEnums = 9
+    MIS_FORMAT = 10
 End Enum
 
 Public Enum SortDirection As Integer

@@ -263,7 +263,7 @@ Partial Public Class MI_IAPI
 
         Return (From colDef As IxviLor.ClientGlobals.DataGridCtl
                 In colDefCollection
-                Where colDef.DatabaseFieldName = colName
+                Where colDef.ColumnName = colName
             ).FirstOrDefault()
 
     End Function

@@ -160,7 +160,7 @@ Partial Public Class MI_IAPI
             Return Nothing
         Finally
             If doLogOff Then
-                DoLogoff()
+                Me.DoLogoff()
             End If
         End Try
     End Function
@@ -224,7 +224,7 @@ Partial Public Class MI_IAPI
             ' Nothing when there is no session; it collects the criteria added below.
             Dim queryEngine As New MIQuery.MIQueryEngine(ret.TableName,
                                                  Nothing,
-                                                 ClientGlobals.MISession.getCurrentSession()?.sUserId)
+                                                 MISession.getCurrentSession()?.sUserId)
 
             Dim filterPartsNode As XmlNode =
                 (From node As XmlNode In exportedQueryE.ChildNodes
@@ -269,7 +269,7 @@ Partial Public Class MI_IAPI
             Return Nothing
         Finally
             If doLogOff Then
-                DoLogoff()
+                Me.DoLogoff()
             End If
         End Try
     End Function
@@ -374,7 +374,7 @@ Partial Public Class MI_IAPI
             Return Nothing
         Finally
             If doLogOff Then
-                DoLogoff()
+                Me.DoLogoff()
             End If
         End Try
     End Function
@@ -489,7 +489,7 @@ Partial Public Class MI_IAPI
             AddError(ex.Message)
         Finally
             If doLogOff Then
-                DoLogoff()
+                Me.DoLogoff()
             End If
         End Try
     End Sub
@@ -519,7 +519,7 @@ Partial Public Class MI_IAPI
             Return Nothing
         Finally
             If doLogOff Then
-                DoLogoff()
+                Me.DoLogoff()
             End If
         End Try
     End Function
@@ -548,7 +548,7 @@ Partial Public Class MI_IAPI
             Return Nothing
         Finally
             If doLogOff Then
-                DoLogoff()
+                Me.DoLogoff()
             End If
         End Try
     End Function
@@ -620,7 +620,7 @@ Partial Public Class MI_IAPI
             Return Nothing
         Finally
             If doLogOff Then
-                DoLogoff()
+                Me.DoLogoff()
             End If
         End Try
     End Function
@@ -651,7 +651,7 @@ Partial Public Class MI_IAPI
             Dim row As DataRow = MITblDefManager.GetFLDSRow(tableName, fieldName)
             lclFieldDef.id = "custFld" & row("fldId")
             lclFieldDef.description = row("label")
-            lclFieldDef.type = CType(row("type"), g.gCustomFieldTypes)
+            lclFieldDef.type = CType(row("type"), IxviLor.Globals.gCustomFieldTypes)
             lclFieldDef.order = row("dispOrd")
 
             ' Blank or whitespace defaults and masks become Nothing, so the typed parses below
@@ -663,16 +663,16 @@ Partial Public Class MI_IAPI
             ' Types without a Case here keep only id, description, type and order.
             Select Case row("type")
 
-                Case g.gCustomFieldTypes.gCusTypeText
+                Case IxviLor.Globals.gCustomFieldTypes.gText
                     lclFieldDef.defaultValue = defVal
                     lclFieldDef.mask = mask
-                Case g.gCustomFieldTypes.gCustFldCodeType,
-                     g.gCustomFieldTypes.gCustFldNoteTypeFull,
-                     g.gCustomFieldTypes.gCustFldNoteTypeMini,
-                     g.gCustomFieldTypes.gCusTypeMemo
+                Case IxviLor.Globals.gCustomFieldTypes.gCustFldCodeType,
+                     IxviLor.Globals.gCustomFieldTypes.gCustFldNoteTypeFull,
+                     IxviLor.Globals.gCustomFieldTypes.gCustFldNoteTypeMini,
+                     IxviLor.Globals.gCustomFieldTypes.gMultiLineText
                     lclFieldDef.defaultValue = defVal
 
-                Case g.gCustomFieldTypes.gCusTypeNumeric
+                Case IxviLor.Globals.gCustomFieldTypes.gNumeric
                     ' The decimal column is turned into a formatting value by
                     ' GetNumericFormatting.
                     lclFieldDef.formatting =
@@ -685,13 +685,13 @@ Partial Public Class MI_IAPI
                         lclFieldDef.defaultValue = defaultNumericValue
                     End If
 
-                Case g.gCustomFieldTypes.gCusTypeInteger
+                Case IxviLor.Globals.gCustomFieldTypes.gInt
                     Dim defaultIntegerValue As Integer
                     If Integer.TryParse(defVal, defaultIntegerValue) Then
                         lclFieldDef.defaultValue = defaultIntegerValue
                     End If
 
-                Case g.gCustomFieldTypes.gCusTypeCheckBox ' custom.b_bool
+                Case IxviLor.Globals.gCustomFieldTypes.gBool ' custom.b_bool
                     'converting specific type string into boolean value
                     Dim defaultBooleanValue As Boolean
                     ' Boolean.TryParse accepts only True or False in any letter case, so a
@@ -700,7 +700,7 @@ Partial Public Class MI_IAPI
                         lclFieldDef.defaultValue = defaultBooleanValue
                     End If
 
-                Case g.gCustomFieldTypes.gCusTypeDate
+                Case IxviLor.Globals.gCustomFieldTypes.gDateTime
                     lclFieldDef.mask = mask
                     Dim defaultDateTimeValue As Date
                     ' Date.TryParse reads the default using the current culture; text that
@@ -709,7 +709,7 @@ Partial Public Class MI_IAPI
                         lclFieldDef.defaultValue = defaultDateTimeValue
                     End If
 
-                Case g.gCustomFieldTypes.gCusTypePresents
+                Case IxviLor.Globals.gCustomFieldTypes.gList
                     ' pList is split on commas with quotes left in place. GetPresentsTupleList
                     ' turns each entry into a label and integer pair, and both arrays keep the
                     ' same order, so presentsList(i) matches presentsValues(i).
@@ -758,8 +758,8 @@ Partial Public Class MI_IAPI
     Public Function CheckDispenseItemRequirements(itemNo As String, qty As Decimal,
                                                   location As String, Optional binNo As String = Nothing,
                                                   Optional reverse As Boolean = False, Optional jobId As String = Nothing,
-                                                  Optional AutoBuild As g.gAutoBuild = g.gAutoBuild.gAutoBuildOn) As List(Of ItemInfo)
-        Return CheckDirectTransactionRequirements(g.gTransTypes.gDispense, itemNo, Nothing, qty, location, binNo, reverse, AutoBuild,
+                                                  Optional AutoBuild As IxviLor.Globals.gAutoBuild = IxviLor.Globals.gAutoBuild.ALWAYS) As List(Of ItemInfo)
+        Return CheckDirectTransactionRequirements(IxviLor.Globals.gTransTypes.DISPENSE_STK, itemNo, Nothing, qty, location, binNo, reverse, AutoBuild,
                                                   Nothing, Nothing, Nothing, jobId)
     End Function
 
@@ -769,8 +769,8 @@ Partial Public Class MI_IAPI
     Public Function CheckScrapItemRequirements(itemNo As String, qty As Decimal,
                                                   location As String, Optional binNo As String = Nothing,
                                                   Optional reverse As Boolean = False, Optional jobId As String = Nothing,
-                                                  Optional AutoBuild As g.gAutoBuild = g.gAutoBuild.gAutoBuildOff) As List(Of ItemInfo)
-        Return CheckDirectTransactionRequirements(g.gTransTypes.gScrap, itemNo, Nothing, qty, location, binNo, reverse, AutoBuild,
+                                                  Optional AutoBuild As IxviLor.Globals.gAutoBuild = IxviLor.Globals.gAutoBuild.NEVER) As List(Of ItemInfo)
+        Return CheckDirectTransactionRequirements(IxviLor.Globals.gTransTypes.WASTE_STK, itemNo, Nothing, qty, location, binNo, reverse, AutoBuild,
                                                   Nothing, Nothing, Nothing, jobId)
     End Function
 
@@ -782,8 +782,8 @@ Partial Public Class MI_IAPI
     Public Function CheckMoveItemRequirements(itemNo As String, qty As Decimal, fromLocation As String,
                                               toLocation As String, Optional binNo As String = Nothing, Optional toBinNo As String = Nothing,
                                               Optional reverse As Boolean = False, Optional jobId As String = Nothing) As List(Of ItemInfo)
-        Return CheckDirectTransactionRequirements(g.gTransTypes.gMove, itemNo, Nothing, qty, fromLocation, binNo, reverse,
-                                                  g.gAutoBuild.gAutoBuildOn, toLocation, toBinNo, Nothing, jobId)
+        Return CheckDirectTransactionRequirements(IxviLor.Globals.gTransTypes.MOVE_STK, itemNo, Nothing, qty, fromLocation, binNo, reverse,
+                                                  IxviLor.Globals.gAutoBuild.ALWAYS, toLocation, toBinNo, Nothing, jobId)
     End Function
 
 End Class

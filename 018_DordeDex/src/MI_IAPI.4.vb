@@ -23,7 +23,7 @@ Partial Public Class MI_IAPI
        Optional autoBuildOverride As gAutoBuild = 0) As List(Of ItemInfo)
         ' Every direct-transaction wrapper in this file passes Nothing for the two arguments that
         ' follow the auto-build value.
-        Return CheckDirectTransactionRequirements(gTransTypes.kiTransferToSales, itemNo, Nothing, qty, sbmLocation, binNo, reverse, autoBuildOverride, Nothing, Nothing, salesItem, jobId)
+        Return CheckDirectTransactionRequirements(gTransTypes.SALES_ITEM, itemNo, Nothing, qty, sbmLocation, binNo, reverse, autoBuildOverride, Nothing, Nothing, salesItem, jobId)
     End Function
 
     ''' <summary>
@@ -37,24 +37,24 @@ Partial Public Class MI_IAPI
                                                    Optional ByVal binNo As String = Nothing,
                                                    Optional reverse As Boolean = False,
                                                    Optional ByVal jobId As String = Nothing,
-                                                   Optional AutoBuild As gAutoBuild = gAutoBuild.kiAutoBuildAlways) As List(Of ItemInfo)
-        Return CheckDirectTransactionRequirements(gTransTypes.kiBuildAssy, bomItem, bomRev, qty, location, binNo, reverse, AutoBuild, Nothing, Nothing, Nothing, jobId)
+                                                   Optional AutoBuild As gAutoBuild = gAutoBuild.ALWAYS) As List(Of ItemInfo)
+        Return CheckDirectTransactionRequirements(gTransTypes.BUILD_STK, bomItem, bomRev, qty, location, binNo, reverse, AutoBuild, Nothing, Nothing, Nothing, jobId)
     End Function
 
     ''' <summary>
     ''' Allocate and dispense take no bin parameter, so both pass Nothing in the bin position of the
     ''' shared check.
     ''' </summary>
-    Public Function CheckAllocateAssemblyComponentsRequirements(bomItem As String, bomRev As String, qty As Decimal, location As String, Optional reverse As Boolean = False, Optional ByVal jobId As String = Nothing, Optional ByVal AutoBuild As gAutoBuild = gAutoBuild.kiAutoBuildAlways) As List(Of ItemInfo)
-        Return CheckDirectTransactionRequirements(gTransTypes.kiAllocate, bomItem, bomRev, qty, location, Nothing, reverse, AutoBuild, Nothing, Nothing, Nothing, jobId)
+    Public Function CheckAllocateAssemblyComponentsRequirements(bomItem As String, bomRev As String, qty As Decimal, location As String, Optional reverse As Boolean = False, Optional ByVal jobId As String = Nothing, Optional ByVal AutoBuild As gAutoBuild = gAutoBuild.ALWAYS) As List(Of ItemInfo)
+        Return CheckDirectTransactionRequirements(gTransTypes.COMMIT_STK, bomItem, bomRev, qty, location, Nothing, reverse, AutoBuild, Nothing, Nothing, Nothing, jobId)
     End Function
 
     ''' <summary>
     ''' Here AutoBuild comes before jobId, the reverse of the allocate check. Callers passing these
     ''' two positionally must not assume the two signatures line up.
     ''' </summary>
-    Public Function CheckDispenseAssemblyComponentsRequirements(bomItem As String, bomRev As String, qty As Decimal, location As String, Optional reverse As Boolean = False, Optional ByVal AutoBuild As gAutoBuild = gAutoBuild.kiAutoBuildAlways, Optional ByVal jobId As String = Nothing) As List(Of ItemInfo)
-        Return CheckDirectTransactionRequirements(gTransTypes.kiDispenseComponents, bomItem, bomRev, qty, location, Nothing, reverse, AutoBuild, Nothing, Nothing, Nothing, jobId)
+    Public Function CheckDispenseAssemblyComponentsRequirements(bomItem As String, bomRev As String, qty As Decimal, location As String, Optional reverse As Boolean = False, Optional ByVal AutoBuild As gAutoBuild = gAutoBuild.ALWAYS, Optional ByVal jobId As String = Nothing) As List(Of ItemInfo)
+        Return CheckDirectTransactionRequirements(gTransTypes.DISP_STK_KIT, bomItem, bomRev, qty, location, Nothing, reverse, AutoBuild, Nothing, Nothing, Nothing, jobId)
     End Function
 
     ''' <summary>
@@ -67,8 +67,8 @@ Partial Public Class MI_IAPI
                                                        Optional ByVal binNo As String = Nothing,
                                                        Optional reverse As Boolean = False,
                                                        Optional ByVal jobId As String = Nothing,
-                                                       Optional ByVal AutoBuild As gAutoBuild = gAutoBuild.kiAutoBuildAlways) As List(Of ItemInfo)
-        Return CheckDirectTransactionRequirements(gTransTypes.kiScrapWIP, itemNo, Nothing, qty, location, binNo, reverse, AutoBuild, Nothing, Nothing, Nothing, jobId)
+                                                       Optional ByVal AutoBuild As gAutoBuild = gAutoBuild.ALWAYS) As List(Of ItemInfo)
+        Return CheckDirectTransactionRequirements(gTransTypes.SCRAP_COMPONENT, itemNo, Nothing, qty, location, binNo, reverse, AutoBuild, Nothing, Nothing, Nothing, jobId)
     End Function
 
 #Region " Purchase Order Functions "
@@ -128,7 +128,7 @@ Partial Public Class MI_IAPI
                     .Item("date") = ConvertToISODateString(Date.Today)
                     ' The mode and dbMode pair selects the check variant on both levels, while the
                     ' kind of transaction travels separately in the type column.
-                    .Item("mode") = gMIXCHKMode.MIXCHKModeCheck
+                    .Item("mode") = gMIXCHKMode.CHECK
                     .Item("dbMode") = gMIXCHKDBMode.kiXCHKDBModeCheck
                     .Item("type") = gTransTypes.kiPOReceive
                     ' reverse goes into inverseDir, so the same request checks undoing a receipt
@@ -205,7 +205,7 @@ Partial Public Class MI_IAPI
                     ' from useLotQty.
                     .Item("byLot") = usePOUnits
                     .Item("date") = ConvertToISODateString(Date.Today)
-                    .Item("mode") = gMIXCHKMode.MIXCHKModeCheck
+                    .Item("mode") = gMIXCHKMode.CHECK
                     .Item("dbMode") = gMIXCHKDBMode.kiXCHKDBModeCheck
                     .Item("type") = gTransTypes.kiPOBuild
                     .Item("inverseDir") = reverse
@@ -264,7 +264,7 @@ Partial Public Class MI_IAPI
     ''' checks default auto-build to Autobuild.Never unless the caller overrides it.
     ''' </summary>
     Public Function CheckReserveMORequirements(moId As String, qty As Decimal, Optional reverse As Boolean = False, Optional autoBuildOverride As Autobuild = Autobuild.Never) As List(Of ItemInfo)
-        Return CheckMOTransactionRequirements(moId, qty, gMIXMOPCTypes.kiMOReserve, reverse, autoBuildOverride, -1, Nothing)
+        Return CheckMOTransactionRequirements(moId, qty, gMIXMOPCTypes.RESERVE_ASSY, reverse, autoBuildOverride, -1, Nothing)
     End Function
 
     ''' <summary>
@@ -275,9 +275,9 @@ Partial Public Class MI_IAPI
         Dim Type As gMIXMOPCTypes
         Select Case stockUsage
             Case StartStockUsage.ReserveToWIP
-                Type = gMIXMOPCTypes.kiMOReserveWIP
+                Type = gMIXMOPCTypes.COMMIT_ASSY_RES
             Case Else
-                Type = gMIXMOPCTypes.kiMOIssue
+                Type = gMIXMOPCTypes.COMMIT_ASSY_STK
         End Select
         Return CheckMOTransactionRequirements(moId, qty, Type, reverse, autoBuildOverride, -1, Nothing)
     End Function
@@ -291,9 +291,9 @@ Partial Public Class MI_IAPI
         Dim Type As gMIXMOPCTypes
         Select Case stockUsage
             Case StartStockUsage.ReserveToWIP
-                Type = gMIXMOPCTypes.kiMODetailReserveWIP
+                Type = gMIXMOPCTypes.COMMIT_ITEM_RES
             Case Else
-                Type = gMIXMOPCTypes.kiMODetailIssue
+                Type = gMIXMOPCTypes.COMMIT_ITEM_STK
         End Select
         Return CheckMOTransactionRequirements(moId, qty, Type, reverse, autoBuildOverride, moLine, binNo)
     End Function
@@ -303,7 +303,7 @@ Partial Public Class MI_IAPI
     ''' Reserving a detail line forwards the line and bin, as the detail start check does.
     ''' </summary>
     Public Function CheckReserveMODetailRequirements(moId As String, moLine As Integer, qty As Decimal, Optional reverse As Boolean = False, Optional ByVal binNo As String = Nothing, Optional autoBuildOverride As Autobuild = Autobuild.Never) As List(Of ItemInfo)
-        Return CheckMOTransactionRequirements(moId, qty, gMIXMOPCTypes.kiMODetailReserve, reverse, autoBuildOverride, moLine, binNo)
+        Return CheckMOTransactionRequirements(moId, qty, gMIXMOPCTypes.RESERVE_ITEM, reverse, autoBuildOverride, moLine, binNo)
     End Function
 
     ''' <summary>
@@ -311,8 +311,8 @@ Partial Public Class MI_IAPI
     ''' Auto-build is fixed at Never here and cannot be chosen by the caller.
     ''' </summary>
     Public Function CheckScrapMODetailRequirements(moId As String, moLine As Integer, qty As Decimal, Optional fromStock As Boolean = False, Optional reverse As Boolean = False, Optional ByVal binNo As String = Nothing) As List(Of ItemInfo)
-        Dim Type As gMIXMOPCTypes = gMIXMOPCTypes.kiMOScrap
-        If fromStock Then Type = gMIXMOPCTypes.kiMODetailScrap
+        Dim Type As gMIXMOPCTypes = gMIXMOPCTypes.SCRAP_COMPONENT_WIP
+        If fromStock Then Type = gMIXMOPCTypes.SCRAP_ITEM
         Return CheckMOTransactionRequirements(moId, qty, Type, reverse, Autobuild.Never, moLine, binNo)
     End Function
 
@@ -322,7 +322,7 @@ Partial Public Class MI_IAPI
     ''' bin.
     ''' </summary>
     Public Function CheckCompleteMORequirements(moId As String, qty As Decimal, Optional reverse As Boolean = False, Optional autoBuildOverride As Autobuild = Autobuild.Never, Optional ByVal bin As String = Nothing) As List(Of ItemInfo)
-        Return CheckMOTransactionRequirements(moId, qty, gMIXMOPCTypes.kiMOBuild, reverse, autoBuildOverride, -1, bin)
+        Return CheckMOTransactionRequirements(moId, qty, gMIXMOPCTypes.COMPLETE_ASSY, reverse, autoBuildOverride, -1, bin)
     End Function
 
     ''' <summary>
@@ -330,7 +330,7 @@ Partial Public Class MI_IAPI
     ''' and let the caller override it.
     ''' </summary>
     Public Function CheckTransferMOToSalesRequirements(moId As String, qty As Decimal, Optional reverse As Boolean = False, Optional ByVal bin As String = Nothing) As List(Of ItemInfo)
-        Return CheckMOTransactionRequirements(moId, qty, gMIXMOPCTypes.kiMOTransferToSales, reverse, Autobuild.AsSet, -1, bin)
+        Return CheckMOTransactionRequirements(moId, qty, gMIXMOPCTypes.TRANSFER_TO_SALES, reverse, Autobuild.AsSet, -1, bin)
     End Function
 #End Region
 
@@ -483,22 +483,22 @@ Partial Public Class MI_IAPI
                     ' checked above. A value outside these cases leaves the type column unchanged.
                     Select Case type
                         Case ShopOperationTypes.Start
-                            .Item("type") = gMIXMOPCTypes.kiOPStart
+                            .Item("type") = gMIXMOPCTypes.START_OPERATION
                         Case ShopOperationTypes.Complete
-                            .Item("type") = gMIXMOPCTypes.kiOPComplete
+                            .Item("type") = gMIXMOPCTypes.COMPLETE_OPERATION
                         Case ShopOperationTypes.LogTime
                             .Item("runtime") = runtime
-                            .Item("type") = gMIXMOPCTypes.kiOPLogTime
+                            .Item("type") = gMIXMOPCTypes.LOG_TIME
                         Case ShopOperationTypes.LogLabor
                             .Item("itemId") = laborItem
                             .Item("runtime") = runtime
-                            .Item("type") = gMIXMOPCTypes.kiOPLogLabor
+                            .Item("type") = gMIXMOPCTypes.DISPENSE_LABOR
                         Case ShopOperationTypes.ScrapComponent
                             .Item("itemId") = scrapItem
-                            .Item("type") = gMIXMOPCTypes.kiOPScrapComponent
+                            .Item("type") = gMIXMOPCTypes.SCRAP_OPERATION
                         Case ShopOperationTypes.ScrapAssembly
                             .Item("itemId") = "" 'blank item to scrap assembly operation
-                            .Item("type") = gMIXMOPCTypes.kiOPScrapComponent
+                            .Item("type") = gMIXMOPCTypes.SCRAP_OPERATION
                     End Select
 
                     ' qty is written for every operation, and the bin only when supplied.
@@ -644,22 +644,22 @@ Partial Public Class MI_IAPI
                     ' ScrapAssembly again reuses the component scrap type.
                     Select Case type
                         Case ShopOperationTypes.Start
-                            .Item("type") = gMIXWOPCShopOps.kiOPStartWO
+                            .Item("type") = gMIXWOPCShopOps.START_OPERATION
                         Case ShopOperationTypes.Complete
-                            .Item("type") = gMIXWOPCShopOps.kiOPCompleteWO
+                            .Item("type") = gMIXWOPCShopOps.COMPLETE_OPERATION
                         Case ShopOperationTypes.LogTime
                             .Item("runtime") = runtime
-                            .Item("type") = gMIXWOPCShopOps.kiOPLogTimeWO
+                            .Item("type") = gMIXWOPCShopOps.LOG_TIME
                         Case ShopOperationTypes.LogLabor
                             .Item("runtime") = runtime
                             .Item("itemId") = laborItem
-                            .Item("type") = gMIXWOPCShopOps.kiOPLogLaborWO
+                            .Item("type") = gMIXWOPCShopOps.DISPENSE_LABOR
                         Case ShopOperationTypes.ScrapComponent
                             .Item("itemId") = scrapItem
-                            .Item("type") = gMIXWOPCShopOps.kiOPScrapComponentWO
+                            .Item("type") = gMIXWOPCShopOps.SCRAP_OPERATION
                         Case ShopOperationTypes.ScrapAssembly
                             .Item("itemId") = "" 'specify "" to scrap the assembly item
-                            .Item("type") = gMIXWOPCShopOps.kiOPScrapComponentWO
+                            .Item("type") = gMIXWOPCShopOps.SCRAP_OPERATION
                     End Select
 
                     ' Unlike the MO variant, no bin is written here; only qty follows the

@@ -50,9 +50,9 @@ Partial Public Class MI_IAPI
         ' Each key is reformatted to its table's field mask before lookup, so callers may pass
         ' unpadded values. The formatted itemNo and location are the ones copied into the returned
         ' ItemInfo.
-        batchId = MITblDefManager.GetFormattedStringFromFieldMask("MIPIBH", "batchId", batchId)
-        itemNo = MITblDefManager.GetFormattedStringFromFieldMask("MIITEM", "itemId", itemNo)
-        location = MITblDefManager.GetFormattedStringFromFieldMask("MIDLOC", "locId", location)
+        batchId = GetFormattedStringFromFieldMask("MIPIBH", "batchId", batchId)
+        itemNo = GetFormattedStringFromFieldMask("MIITEM", "itemId", itemNo)
+        location = GetFormattedStringFromFieldMask("MIDLOC", "locId", location)
 
         ' The MIPIBH key is userId, batchId, 0, so a batch id that belongs to another user is
         ' reported as not found.
@@ -153,7 +153,7 @@ Partial Public Class MI_IAPI
 
         ' Check permissions
 
-        Dim msg As String = MIPermissions.CheckLicense2(gMILicenses.MI_LIC_TOOLS)
+        Dim msg As String = MIPermissions.CheckLicense2(gLicenseTypes.ShopFloor)
         ' CheckLicense2 and CheckPermission2 return a message when the check fails and Nothing
         ' when it passes, so any non-Nothing result ends the call.
         If Not msg Is Nothing Then
@@ -161,7 +161,7 @@ Partial Public Class MI_IAPI
             Return Nothing
         End If
 
-        msg = MIPermissions.CheckPermission2(gMIPermissionsI.Perm_I_View_Tools)
+        msg = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.ToolsInquiry)
         If Not msg Is Nothing Then
             AddError(msg)
             Return Nothing
@@ -252,10 +252,10 @@ Partial Public Class MI_IAPI
                                  Optional ByVal slInfoList As List(Of SLTInfo) = Nothing _
                                     ) As TransactionResult
 
-        Dim iInternalTransType As gTransTypes = gTransTypes.ITEM_DISPN
+        Dim iInternalTransType As gTransTypes = gTransTypes.DISPENSE_STK
 
         If dispenseFrom = DispenseFromUsage.Reserve Then
-            iInternalTransType = gTransTypes.ITEM_DISP_FROM_RSV
+            iInternalTransType = gTransTypes.DISPENSE_RES
         End If
 
         ' The public Autobuild value is converted to its internal form before being passed on.
@@ -286,7 +286,7 @@ Partial Public Class MI_IAPI
                                     ) As TransactionResult
 
 
-        Return DoDirectItemTransfer(itemNo, Nothing, qty, location, transDate, gTransTypes.ITEM_SCRAP, _
+        Return DoDirectItemTransfer(itemNo, Nothing, qty, location, transDate, gTransTypes.WASTE_STK, _
                                                            Nothing, _
                                                            reverse, _
                                                            comment, ConvertToInternalAutobuild(autobuildOverride), _
@@ -310,7 +310,7 @@ Partial Public Class MI_IAPI
                                  Optional ByVal binNo As String = Nothing _
                                     ) As TransactionResult
 
-        Return DoDirectItemTransfer(itemNo, Nothing, qty, location, transDate, gTransTypes.BULK_ALLOCATE, Nothing, reverse, comment, gAutoBuild.BUILD_ASK,
+        Return DoDirectItemTransfer(itemNo, Nothing, qty, location, transDate, gTransTypes.COMMIT_ITEM_STK, Nothing, reverse, comment, gAutoBuild.BUILD_ASK,
                                     jobNo, binNo, Nothing)
 
     End Function
@@ -330,7 +330,7 @@ Partial Public Class MI_IAPI
                                         ) As TransactionResult
 
 
-        Return DoDirectItemTransfer(itemNo, Nothing, qty, location, transDate, gTransTypes.ITEM_RESERVE, Nothing, reverse, comment, gAutoBuild.BUILD_IF_STOCK, jobNo, BinId)
+        Return DoDirectItemTransfer(itemNo, Nothing, qty, location, transDate, gTransTypes.RESERVE_ITEM, Nothing, reverse, comment, gAutoBuild.BUILD_IF_STOCK, jobNo, BinId)
 
     End Function
 
@@ -352,7 +352,7 @@ Partial Public Class MI_IAPI
 
         ' fromLocation fills the source location and toLocation the destination argument. toBinNo
         ' is passed last, after slInfoList.
-        Return DoDirectItemTransfer(itemNo, Nothing, qty, fromLocation, transDate, gTransTypes.ITEM_XTRN_XFR, toLocation, False, comment, gAutoBuild.BUILD_IF_STOCK, jobNo, fromBinNo,
+        Return DoDirectItemTransfer(itemNo, Nothing, qty, fromLocation, transDate, gTransTypes.MOVE_STK, toLocation, False, comment, gAutoBuild.BUILD_IF_STOCK, jobNo, fromBinNo,
                                     slInfoList, toBinNo)
 
     End Function
@@ -397,7 +397,7 @@ Partial Public Class MI_IAPI
 
         ' A user without the autobuild permission has any requested override replaced with
         ' gAutoBuild.BUILD_ASK.
-        autobuildOverride = If(MIPermissions.CheckPermission(gMIPermissionsI.Perm_I_Autobuild, False), autobuildOverride, gAutoBuild.BUILD_ASK)
+        autobuildOverride = If(MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransAutoBuild, False), autobuildOverride, gAutoBuild.BUILD_ASK)
 
         ' Declared outside the Try so the Finally block can test whether the shared component was
         ' ever reached.
@@ -405,7 +405,7 @@ Partial Public Class MI_IAPI
 
         Try
 
-            Dim msg As String = MIPermissions.CheckPermission2(gMIPermissionsI.Perm_ITEM_Transfer)
+            Dim msg As String = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.StockTransDirect)
             If Not msg Is Nothing Then
 
                 AddError(msg)
@@ -441,7 +441,7 @@ Partial Public Class MI_IAPI
             ' The type is set before the itemId flush, and the flush lets the component fill
             ' fields derived from the item. The read of itemId@MIITEM>sales just below depends on
             ' that flush having run.
-            rXCHK("type") = gTransTypes.ITEM_XFR_TO_SALES
+            rXCHK("type") = gTransTypes.SALES_ITEM
             rXCHK("itemId") = itemNo
             src.FlushDT("MIXCHK", "itemId", rXCHK)
 
@@ -603,7 +603,7 @@ Partial Public Class MI_IAPI
 
                     'just transferring, cost is the std/avg cost
 
-                    If ConvertToInternalCostMethod(MIConfigManager.Options("costMethod")) = gCostMethod.COST_METHOD_STANDARD Then
+                    If ConvertToInternalCostMethod(MIConfigManager.Options("costMethod")) = gCostMethod.STD Then
 
                         trueCost = ConvertToDecimal(src.DS.Tables("MIITEM").Rows(0)("cStd"))
 
@@ -780,14 +780,14 @@ Partial Public Class MI_IAPI
                              Optional ByVal binNo As String = Nothing, _
                              Optional ByVal slInfoList As List(Of SLTInfo) = Nothing) As TransactionResult
 
-        Dim iTransType As gTransTypes = gTransTypes.ASSY_CMPL
+        Dim iTransType As gTransTypes = gTransTypes.BUILD_STK
 
         If completeFrom = CompleteStockUsage.FromReserve Then
-            iTransType = gTransTypes.ASSY_CMPL_FROM_RSV
+            iTransType = gTransTypes.BUILD_RES
         End If
 
         If completeFrom = CompleteStockUsage.FromWIP Then
-            iTransType = gTransTypes.ASSY_CMPL_FROM_WIP
+            iTransType = gTransTypes.BUILD_WIP
         End If
 
 
@@ -817,10 +817,10 @@ Partial Public Class MI_IAPI
                              Optional ByVal jobNo As String = Nothing, _
                              Optional ByVal slInfoList As List(Of SLTInfo) = Nothing) As TransactionResult
 
-        Dim iInternalTransType As gTransTypes = gTransTypes.ASSY_ALLOC
+        Dim iInternalTransType As gTransTypes = gTransTypes.COMMIT_STK
 
         If allocateFrom = DispenseFromUsage.Reserve Then
-            iInternalTransType = gTransTypes.ASSY_ALLOC_FROM_RSV
+            iInternalTransType = gTransTypes.COMMIT_RES
         End If
 
         Return DoDirectItemTransfer(bomItem, bomRev, qty, location, transDate, iInternalTransType, _
@@ -893,10 +893,10 @@ Partial Public Class MI_IAPI
                              Optional ByVal jobNo As String = Nothing, _
                              Optional ByVal slInfoList As List(Of SLTInfo) = Nothing) As TransactionResult
 
-        Dim iInternalTransType As gTransTypes = gTransTypes.ASSY_DISPN
+        Dim iInternalTransType As gTransTypes = gTransTypes.DISP_STK_KIT
 
         If reserveFrom = DispenseFromUsage.Reserve Then
-            iInternalTransType = gTransTypes.ASSY_DISPN_FROM_RSV
+            iInternalTransType = gTransTypes.DISP_RES_KIT
         End If
 
         Return DoDirectItemTransfer(bomItem, bomRev, qty, location, transDate, iInternalTransType, _
@@ -926,7 +926,7 @@ Partial Public Class MI_IAPI
 
 
         Return DoDirectItemTransfer(itemNo, Nothing, qty, location, transDate, _
-                                    gTransTypes.ITEM_SCRAP_FROM_WIP, _
+                                    gTransTypes.SCRAP_COMPONENT, _
                                     Nothing, _
                                     reverse, _
                                     comment, ConvertToInternalAutobuild(autobuildOverride), _
@@ -968,7 +968,7 @@ Partial Public Class MI_IAPI
 
         Try
 
-            Dim msg As String = MIPermissions.CheckPermission2(gMIPermissionsI.Perm_ITEM_Transfer)
+            Dim msg As String = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.StockTransDirect)
             If Not msg Is Nothing Then
 
                 AddError(msg)
@@ -1002,7 +1002,7 @@ Partial Public Class MI_IAPI
             ' Processing is started with dbMode PREPROC, unlike TransferItemToSales, which
             ' switches to MODE_NORMAL before its posting run.
             rXCHK("dbMode") = gMIXCHKDBMode.MODE_PREPROC
-            rXCHK("type") = gTransTypes.ITEM_RCV
+            rXCHK("type") = gTransTypes.RECEIVE_STK
             rXCHK("inverseDir") = reverse
             rXCHK("qty") = qty
             ' byLot tells processing whether qty is counted in lots rather than single units.

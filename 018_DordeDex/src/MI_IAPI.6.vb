@@ -79,7 +79,7 @@ Partial Public Class MI_IAPI
                 AddError(sError)
                 Return TransactionResult.HasErrors
             End If
-            sError = MIPermissions.CheckPermission2(gSecurityOptions.secOPPurchaseInventory)
+            sError = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.POReceive)
 
             If sError IsNot Nothing Then
                 AddError(sError)
@@ -226,7 +226,7 @@ Partial Public Class MI_IAPI
 
             ' Physical inventory needs only this permission; unlike the receipt, no licence
             ' check is made here.
-            sError = MIPermissions.CheckPermission2(gSecurityOptions.secOPPhysicalInventory)
+            sError = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.PhysicalInv)
 
             If sError IsNot Nothing Then
                 AddError(sError)
@@ -242,7 +242,7 @@ Partial Public Class MI_IAPI
 
 
             ' Read the batch header table.
-            srcPIB.ReadOne("MIPIBH", New Object() {connection.userId, batchId, 0}, False, LockTypes.mnNoLock)
+            srcPIB.ReadOne("MIPIBH", New Object() {connection.userId, batchId, 0}, False, 5)
             ConvertErrors(srcPIB.ErrorTable)
             If CheckForErrors() Then
                 Return TransactionResult.HasErrors
@@ -281,7 +281,7 @@ Partial Public Class MI_IAPI
                         ' Apostrophes are doubled so the filter string stays valid; for
                         ' example, lot A'7 becomes 'A''7' inside the criteria.
                         Dim rowCriteria As String = "itemId = '" & Replace(itemNo, "'", "''") & "' AND lotId = '" & Replace(slInfo.slId, "'", "''") & "'"
-                        srcPIB.FindByRecSearch("MISLNH", rowCriteria, 0, Nothing, Nothing, False, LockTypes.mnNoLock, True, False)
+                        srcPIB.FindByRecSearch("MISLNH", rowCriteria, 0, Nothing, Nothing, False, 5, True, False)
                         ' When MISLNH has no header for this item and lot, a new header row is
                         ' added. Each lot is then known before detail rows refer to it.
                         If (srcPIB.DS.Tables("MISLNH").Rows.Count = 0) Then
@@ -419,7 +419,7 @@ Partial Public Class MI_IAPI
     ' +-----------------------------------------------------------+'
     ' The Autobuild override provided with the following functions
     ' will only be used if the user has the ability to override
-    ' autobuild settings: gSecurityOptions.secOPAutoBuildOverride
+    ' autobuild settings: IxviLor.Globals.gPermissions.StockTransAutoBuild
 
 #Region "                 Reserve Work Order                          "
 
@@ -538,12 +538,12 @@ Partial Public Class MI_IAPI
         ' The caller's autobuild choice is kept only when the user holds the override
         ' permission; otherwise it becomes Off. This happens before the Try block, so it
         ' applies to every later step.
-        autobuildOverride = CType(If(MIPermissions.CheckPermission(gSecurityOptions.secOPAutoBuildOverride, False), autobuildOverride, Autobuild.Off), Autobuild)
+        autobuildOverride = CType(If(MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransAutoBuild, False), autobuildOverride, Autobuild.Off), Autobuild)
         Dim src As MISourceComponent = Nothing
         Dim table As String = "MIXWOPC"
 
         Try
-            Dim sError As String = MIPermissions.CheckPermission2(gSecurityOptions.secOPTransferWostoSales)
+            Dim sError As String = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.WOComplete)
 
             If sError IsNot Nothing Then
                 AddError(sError)
@@ -596,7 +596,7 @@ Partial Public Class MI_IAPI
 
             ' Reading the MIWOH header fills the dataset, and the loop below searches that
             ' dataset's MIWOD rows for the requested line.
-            src.ReadOne("MIWOH", New Object() {WorkOrderId}, False, LockTypes.mnNoLock)
+            src.ReadOne("MIWOH", New Object() {WorkOrderId}, False, 5)
             ConvertErrors(src.ErrorTable)
             If CheckForErrors() Then
                 Return TransactionResult.HasErrors
@@ -803,7 +803,7 @@ Partial Public Class MI_IAPI
     ' +-------------------------------------------------------------+'
     ' The Autobuild override provided with the following functions
     ' will only be used if the user has the ability to override
-    ' autobuild settings: gSecurityOptions.secOPAutoBuildOverride
+    ' autobuild settings: IxviLor.Globals.gPermissions.StockTransAutoBuild
 
 #Region "                     Reserve MO                              "
 
@@ -822,7 +822,7 @@ Partial Public Class MI_IAPI
     Public Function ReserveMO(moId As String, qty As Decimal, transDate As DateTime, Optional reverse As Boolean = False, Optional comment As String = Nothing, Optional autobuildOverride As Autobuild = Autobuild.AsSet, Optional slInfoList As List(Of SLTInfo) = Nothing) As TransactionResult
         ' A reservation posts the XMORsrv type with no bin. The remaining arguments go to
         ' ProcessMO unchanged.
-        Return ProcessMO(moId, qty, transDate, gMIXMOPCTypes.XMORsrv, reverse, comment, autobuildOverride, slInfoList, Nothing)
+        Return ProcessMO(moId, qty, transDate, gMIXMOPCTypes.RESERVE_ASSY, reverse, comment, autobuildOverride, slInfoList, Nothing)
     End Function
 
 #End Region
@@ -848,9 +848,9 @@ Partial Public Class MI_IAPI
         ' maps to XMOAstk. Starting never passes a bin.
         Select Case stockUsage
             Case StartStockUsage.ReserveToWIP
-                origin = gMIXMOPCTypes.XMOAsrv
+                origin = gMIXMOPCTypes.COMMIT_ASSY_RES
             Case Else
-                origin = gMIXMOPCTypes.XMOAstk
+                origin = gMIXMOPCTypes.COMMIT_ASSY_STK
         End Select
 
         Return ProcessMO(moId, qty, transDate, origin, reverse, comment, autobuildOverride, slInfoList, Nothing)
@@ -863,7 +863,7 @@ Partial Public Class MI_IAPI
     Public Function CompleteMO(moId As String, qty As Decimal, transDate As DateTime, Optional reverse As Boolean = False, Optional comment As String = Nothing, Optional autobuildOverride As Autobuild = Autobuild.AsSet, Optional binNo As String = Nothing, Optional slInfoList As List(Of SLTInfo) = Nothing) As TransactionResult
         ' Completion posts the XMOCstk type and is the only MO method that passes binNo on to
         ' ProcessMO.
-        Return ProcessMO(moId, qty, transDate, gMIXMOPCTypes.XMOCstk, reverse, comment, autobuildOverride, slInfoList, binNo)
+        Return ProcessMO(moId, qty, transDate, gMIXMOPCTypes.COMPLETE_ASSY, reverse, comment, autobuildOverride, slInfoList, binNo)
     End Function
 
 #End Region

@@ -53,10 +53,10 @@ Partial Public Class MI_IAPI
         End If
         ' Without the autobuild override permission, the caller's choice is replaced by gAutoBuild
         ' value 1. With the permission, the argument passes through unchanged.
-        autobuildOverride = IIf(MIPermissions.CheckPermission(MIPermissions.ePermissionsForAPIValidation.accessTPSAutobuildOverride, False), autobuildOverride, CType(1, gAutoBuild))
+        autobuildOverride = IIf(MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransAutoBuild, False), autobuildOverride, CType(1, gAutoBuild))
         ' Applies the mohId field mask so the id matches the stored formatting. The sales order
         ' step later compares this formatted value with the loaded MIMOH row.
-        moId = MITblDefManager.GetFormattedStringFromFieldMask("MIXMOPC", "mohId", moId, False)
+        moId = GetFormattedStringFromFieldMask("MIXMOPC", "mohId", moId, False)
         ' Hides the field of the same name and stays Nothing until it is pointed at srcXMOPC
         ' below. The rollback in Finally is skipped while it is Nothing.
         Dim srcXCHK As MISourceComponent = Nothing
@@ -67,7 +67,7 @@ Partial Public Class MI_IAPI
         Try
             ' CheckPermission2 returns a message when access is denied and Nothing when it is
             ' allowed.
-            Dim msg As String = MIPermissions.CheckPermission2(MIPermissions.ePermissionsForAPIValidation.accessXMOPCTransferMOToSales)
+            Dim msg As String = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.MOComplete)
             If msg IsNot Nothing Then
                 AddError(msg)
                 Return TransactionResult.HasErrors
@@ -98,7 +98,7 @@ Partial Public Class MI_IAPI
                 ' id are written on every call. Location, bin and comment are written only when
                 ' the caller supplies them.
                 Dim row As DataRow = .DS.Tables(tableName).Rows(0)
-                row("type") = gMIXMOPCTypes.TransferMOToSales
+                row("type") = gMIXMOPCTypes.TRANSFER_TO_SALES
                 ' Mode stays Preview. Whether the work is committed is driven by the dbMode
                 ' column: ProcessDT, then FinalizeDatabaseTXN, or AbortDatabaseTXN on failure.
                 row("mode") = gMIXMOPCMode.Preview
@@ -333,12 +333,12 @@ Partial Public Class MI_IAPI
         ' ReserveToWIP maps to Allocate3ToWIP. Every other StartStockUsage value, including the
         ' default StockToWIP, maps to Allocate1ToWIP. Validation and processing all happen in
         ' ProcessMODetail.
-        Dim transactionType As IxviLor.ClientGlobals.gMIXMOPCTypes
+        Dim transactionType As IxviLor.Globals.gMIXMOPCTypes
         Select Case stockUsage
             Case StartStockUsage.ReserveToWIP
-                transactionType = IxviLor.ClientGlobals.gMIXMOPCTypes.Allocate3ToWIP
+                transactionType = IxviLor.Globals.gMIXMOPCTypes.COMMIT_ITEM_RES
             Case Else
-                transactionType = IxviLor.ClientGlobals.gMIXMOPCTypes.Allocate1ToWIP
+                transactionType = IxviLor.Globals.gMIXMOPCTypes.COMMIT_ITEM_STK
         End Select
         ' ProcessMODetail takes comment, autobuild, bin and serial/lot in that order, which
         ' differs from this method's own parameter order.
@@ -365,7 +365,7 @@ Partial Public Class MI_IAPI
         ' The type is always Allocate2ToIntrnOrder. BinNo comes right after reverse in this
         ' signature, while in the start and scrap methods it follows autobuildOverride, so
         ' positional callers must follow this order.
-        Return ProcessMODetail(moId, moLine, qty, transDate, IxviLor.ClientGlobals.gMIXMOPCTypes.Allocate2ToIntrnOrder, reverse, comment, autobuildOverride, BinNo, slInfoList)
+        Return ProcessMODetail(moId, moLine, qty, transDate, IxviLor.Globals.gMIXMOPCTypes.RESERVE_ITEM, reverse, comment, autobuildOverride, BinNo, slInfoList)
     End Function
 
     ''' <summary>
@@ -389,9 +389,9 @@ Partial Public Class MI_IAPI
 
         ' The default is scrapping the MO component, and fromStock switches to the from-stock
         ' variant. Nothing else differs from the other detail methods.
-        Dim transactionType As IxviLor.ClientGlobals.gMIXMOPCTypes = IxviLor.ClientGlobals.gMIXMOPCTypes.MO_Scrap_Comp
+        Dim transactionType As IxviLor.Globals.gMIXMOPCTypes = IxviLor.Globals.gMIXMOPCTypes.SCRAP_COMPONENT_WIP
         If fromStock Then
-            transactionType = IxviLor.ClientGlobals.gMIXMOPCTypes.MO_Scrap_Comp_From_Stock
+            transactionType = IxviLor.Globals.gMIXMOPCTypes.SCRAP_ITEM
         End If
 
         Return ProcessMODetail(moId, moLine, qty, transDate, transactionType,
@@ -430,13 +430,13 @@ Partial Public Class MI_IAPI
         Dim errMsg As String
         ' The PPT license and the tool permission are both checked before the Try block is
         ' entered.
-        errMsg = IxviLor.ClientGlobals.MIPermissions.CheckLicense2(IxviLor.License.eLicensableProduct.PPT)
+        errMsg = IxviLor.ClientGlobals.MIPermissions.CheckLicense2(gLicenseTypes.ShopFloor)
         If errMsg IsNot Nothing Then
             AddError(errMsg)
             Return TransactionResult.HasErrors
         End If
 
-        errMsg = IxviLor.ClientGlobals.MIPermissions.CheckPermission2(IxviLor.ClientGlobals.ePermissions.accessToolDispenseAndVerify)
+        errMsg = IxviLor.ClientGlobals.MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.PostShopFloorOps)
         If errMsg IsNot Nothing Then
             AddError(errMsg)
             Return TransactionResult.HasErrors
@@ -597,7 +597,7 @@ Partial Public Class MI_IAPI
     Public Function LogMOOperationTime(ByVal moId As String, ByVal opName As String, ByVal transactionDate As Date, runtimeMinutes As Decimal, Optional ByVal comment As String = Nothing) As TransactionResult
         ' Time logging forwards quantity 0 and autobuild Off, with no item, serial/lot list or
         ' bin. runtimeMinutes is the value being logged.
-        Return PerformMOShopOperation(moId, opName, ShopOperationTypes.LogTime, 0.0, transactionDate, runtimeMinutes, Nothing, comment, gAutoBuild.Off, Nothing, Nothing)
+        Return PerformMOShopOperation(moId, opName, ShopOperationTypes.LogTime, 0.0, transactionDate, runtimeMinutes, Nothing, comment, gAutoBuild.NEVER, Nothing, Nothing)
     End Function
 
     ''' <summary>
@@ -612,7 +612,7 @@ Partial Public Class MI_IAPI
     Public Function LogWorkOrderOperationTime(ByVal WorkOrderId As String, ByVal WorkOrderLine As Integer, ByVal opName As String, runtimeMinutes As Decimal, ByVal transactionDate As Date, Optional ByVal comment As String = Nothing) As TransactionResult
         ' runtimeMinutes comes before transactionDate in this signature, the reverse of
         ' LogMOOperationTime.
-        Return PerformWOShopOperation(WorkOrderId, WorkOrderLine, opName, ShopOperationTypes.LogTime, 0.0, transactionDate, runtimeMinutes, Nothing, comment, gAutoBuild.Off, Nothing, Nothing)
+        Return PerformWOShopOperation(WorkOrderId, WorkOrderLine, opName, ShopOperationTypes.LogTime, 0.0, transactionDate, runtimeMinutes, Nothing, comment, gAutoBuild.NEVER, Nothing, Nothing)
     End Function
 
     ''' <summary>
@@ -629,7 +629,7 @@ Partial Public Class MI_IAPI
     Public Function LogMOOperationLabor(ByVal moId As String, ByVal opName As String, ByVal laborItem As String, ByVal qty As Decimal, ByVal transactionDate As Date, runtime As Decimal, Optional ByVal comment As String = Nothing) As TransactionResult
         ' The labor item goes into the item argument, the same slot ScrapMOOperationComponent uses
         ' for the component item.
-        Return PerformMOShopOperation(moId, opName, ShopOperationTypes.LogLabor, qty, transactionDate, runtime, laborItem, comment, gAutoBuild.Off, Nothing, Nothing)
+        Return PerformMOShopOperation(moId, opName, ShopOperationTypes.LogLabor, qty, transactionDate, runtime, laborItem, comment, gAutoBuild.NEVER, Nothing, Nothing)
     End Function
 
     ''' <summary>
@@ -645,7 +645,7 @@ Partial Public Class MI_IAPI
     ''' <returns></returns>
     Public Function LogWorkOrderOperationLabor(ByVal WorkOrderId As String, ByVal WorkOrderLine As Integer, ByVal opName As String, ByVal laborItem As String, ByVal qty As Decimal, ByVal transactionDate As Date, Optional ByVal runTime As Decimal = 0.0, Optional ByVal comment As String = Nothing) As TransactionResult
         ' runTime is optional here with a default of 0, while the MO variant requires it.
-        Return PerformWOShopOperation(WorkOrderId, WorkOrderLine, opName, ShopOperationTypes.LogLabor, qty, transactionDate, runTime, laborItem, comment, gAutoBuild.Off, Nothing, Nothing)
+        Return PerformWOShopOperation(WorkOrderId, WorkOrderLine, opName, ShopOperationTypes.LogLabor, qty, transactionDate, runTime, laborItem, comment, gAutoBuild.NEVER, Nothing, Nothing)
     End Function
 
     ''' <summary>
@@ -662,7 +662,7 @@ Partial Public Class MI_IAPI
                                      Optional ByVal comment As String = Nothing,
                                      Optional ByVal slInfoList As List(Of SLTInfo) = Nothing) As TransactionResult
         ' Assembly scrap always forwards autobuild Off, with no runtime, item or bin.
-        Return PerformMOShopOperation(moId, opName, ShopOperationTypes.ScrapAssembly, qty, transactionDate, 0, Nothing, comment, gAutoBuild.Off, slInfoList, Nothing)
+        Return PerformMOShopOperation(moId, opName, ShopOperationTypes.ScrapAssembly, qty, transactionDate, 0, Nothing, comment, gAutoBuild.NEVER, slInfoList, Nothing)
     End Function
 
     ''' <summary>
@@ -680,7 +680,7 @@ Partial Public Class MI_IAPI
                                      Optional ByVal comment As String = Nothing,
                                      Optional ByVal slInfoList As List(Of SLTInfo) = Nothing) As TransactionResult
         ' Work order counterpart of assembly scrap, with the same fixed values.
-        Return PerformWOShopOperation(WorkOrderId, WorkOrderLine, opName, ShopOperationTypes.ScrapAssembly, qty, transactionDate, 0, Nothing, comment, gAutoBuild.Off, slInfoList, Nothing)
+        Return PerformWOShopOperation(WorkOrderId, WorkOrderLine, opName, ShopOperationTypes.ScrapAssembly, qty, transactionDate, 0, Nothing, comment, gAutoBuild.NEVER, slInfoList, Nothing)
     End Function
 
     ''' <summary>
@@ -699,7 +699,7 @@ Partial Public Class MI_IAPI
                                      Optional ByVal binNo As String = Nothing, Optional ByVal comment As String = Nothing,
                                      Optional ByVal slInfoList As List(Of SLTInfo) = Nothing) As TransactionResult
         ' The component item and bin are forwarded. Runtime is always 0 and autobuild is Off.
-        Return PerformMOShopOperation(moId, opName, ShopOperationTypes.ScrapComponent, qty, transactionDate, 0, itemNo, comment, gAutoBuild.Off, slInfoList, binNo)
+        Return PerformMOShopOperation(moId, opName, ShopOperationTypes.ScrapComponent, qty, transactionDate, 0, itemNo, comment, gAutoBuild.NEVER, slInfoList, binNo)
     End Function
 
     ''' <summary>
@@ -720,7 +720,7 @@ Partial Public Class MI_IAPI
                                      Optional ByVal slInfoList As List(Of SLTInfo) = Nothing) As TransactionResult
         ' Here comment comes before binNo in the signature, the reverse of
         ' ScrapMOOperationComponent.
-        Return PerformWOShopOperation(WorkOrderId, WorkOrderLine, opName, ShopOperationTypes.ScrapComponent, qty, transactionDate, 0, itemNo, comment, gAutoBuild.Off, slInfoList, binNo)
+        Return PerformWOShopOperation(WorkOrderId, WorkOrderLine, opName, ShopOperationTypes.ScrapComponent, qty, transactionDate, 0, itemNo, comment, gAutoBuild.NEVER, slInfoList, binNo)
     End Function
 
 #End Region
@@ -776,10 +776,10 @@ Partial Public Class MI_IAPI
         sourceComponent.ProcessTable(tableName, 0, False, False, Nothing)
         ' For example, the default 100 ms becomes 300 ms between polls.
         If IxviLor.ClientGlobals.MIUtils.SessionIsConnectedToAzure Then sleepIntervalMilliseconds *= 3 ' Account for the poor Azure performance.
-        ' There is no timeout: the loop waits as long as ProcessResult reads Processing. The
+        ' There is no timeout: the loop waits as long as ProcessResult reads Incomplete. The
         ' result is not inspected here, so callers convert the component's ErrorTable afterwards.
         Using processCheck = New ProcessCheck(sourceComponent, processTitle, "", 100, True)
-            While processCheck.ProcessResult = ProcessCheck.ProcessResultType.Processing
+            While processCheck.ProcessResult = ProcessCheck.ProcessResultType.Incomplete
                 Threading.Thread.Sleep(sleepIntervalMilliseconds)
             End While
         End Using
@@ -803,9 +803,9 @@ Partial Public Class MI_IAPI
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function CheckDirectTransactionRequirements(
-        ByVal transType As IxviLor.ClientGlobals.gTransTypes, ByVal itemNo As String, ByVal bomRev As String, ByVal qty As Decimal, ByVal location As String,
+        ByVal transType As IxviLor.Globals.gTransTypes, ByVal itemNo As String, ByVal bomRev As String, ByVal qty As Decimal, ByVal location As String,
         Optional ByVal binNo As String = Nothing, Optional ByVal reverse As Boolean = False,
-        Optional ByVal autobuildOverride As IxviLor.ClientGlobals.gAutoBuild = gAutoBuild.Off, Optional ByVal toLocation As String = Nothing, Optional ByVal toBinNo As String = Nothing, Optional ByVal salesItem As String = Nothing, Optional ByVal jobId As String = Nothing) As List(Of ItemInfo)
+        Optional ByVal autobuildOverride As IxviLor.Globals.gAutoBuild = gAutoBuild.NEVER, Optional ByVal toLocation As String = Nothing, Optional ByVal toBinNo As String = Nothing, Optional ByVal salesItem As String = Nothing, Optional ByVal jobId As String = Nothing) As List(Of ItemInfo)
         ' Returns Nothing, not an empty list, on any logon, gate, permission, flush or processing
         ' failure, so callers must test for Nothing. Otherwise the list comes from
         ' ProcessPreviewResults.
@@ -821,23 +821,23 @@ Partial Public Class MI_IAPI
 
         ' Get format masks for next call to get record check new FLD and get the correct item, loc, and bin numbers based on formatting, and call prevent most problems
         ' If user enters "1" for an item and has leading zeroes turned on then this call will fix it.
-        itemNo = MITblDefManager.GetFormattedStringFromFieldMask("MIXCHK", "itemId", itemNo, False)
+        itemNo = GetFormattedStringFromFieldMask("MIXCHK", "itemId", itemNo, False)
         ' Location, bin, destination location, destination bin and job are each normalized with
         ' their own MIXCHK field mask. The optional ones are normalized only when supplied.
-        location = MITblDefManager.GetFormattedStringFromFieldMask("MIXCHK", "locId", location, False)
-        If binNo IsNot Nothing Then binNo = MITblDefManager.GetFormattedStringFromFieldMask("MIXCHK", "binId", binNo, False)
-        If toLocation IsNot Nothing Then toLocation = MITblDefManager.GetFormattedStringFromFieldMask("MIXCHK", "xvarToLoc", toLocation, False)
-        If toBinNo IsNot Nothing Then toBinNo = MITblDefManager.GetFormattedStringFromFieldMask("MIXCHK", "xvarBinId", toBinNo, False)
-        If jobId IsNot Nothing Then jobId = MITblDefManager.GetFormattedStringFromFieldMask("MIXCHK", "jobId", jobId, False)
+        location = GetFormattedStringFromFieldMask("MIXCHK", "locId", location, False)
+        If binNo IsNot Nothing Then binNo = GetFormattedStringFromFieldMask("MIXCHK", "binId", binNo, False)
+        If toLocation IsNot Nothing Then toLocation = GetFormattedStringFromFieldMask("MIXCHK", "xvarToLoc", toLocation, False)
+        If toBinNo IsNot Nothing Then toBinNo = GetFormattedStringFromFieldMask("MIXCHK", "xvarBinId", toBinNo, False)
+        If jobId IsNot Nothing Then jobId = GetFormattedStringFromFieldMask("MIXCHK", "jobId", jobId, False)
 
         ' Only the accounting interface transfer type needs the sales gate; other transaction
         ' types skip it.
-        If transType = IxviLor.ClientGlobals.gTransTypes.TransferToAccountingInterface AndAlso Not bCanTransferToSales Then
+        If transType = IxviLor.Globals.gTransTypes.TransferToAccountingInterface AndAlso Not bCanTransferToSales Then
             AddError(noTransferToSalesMessage)
             Return Nothing
         End If
         Try
-            Dim msg As String = IxviLor.ClientGlobals.MIPermissions.CheckPermission2(IxviLor.ClientGlobals.ePermissions.accessXCHK)
+            Dim msg As String = IxviLor.ClientGlobals.MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.StockChkDirect)
 
             If msg IsNot Nothing Then
                 AddError(msg)
@@ -874,7 +874,7 @@ Partial Public Class MI_IAPI
                 If CheckForErrors() Then Return Nothing
                 ' For transfers to the accounting interface, the sales item comes from the caller,
                 ' or else from the item's own sales column, as in TransferMOToSales.
-                If transType = IxviLor.ClientGlobals.gTransTypes.TransferToAccountingInterface Then
+                If transType = IxviLor.Globals.gTransTypes.TransferToAccountingInterface Then
                     If salesItem Is Nothing Then
                         row("xvarICId") = row("itemId@MIITEM>sales")
                     Else

@@ -38,32 +38,32 @@ Partial Public Class MI_IAPI
 
     ' A user without the direct-transfer permission always gets an override of 1, whatever the
     ' caller passed.
-    If Not MIPermissions.CheckPermission(gPermissions.performDirectTransfers) Then
+    If Not MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransDirect) Then
       autobuildOverride = 1
     End If
 
     ' Keys are run through the MIXCHK field masks so they match the stored format. Optional keys
     ' are formatted only when supplied, which keeps Nothing as Nothing so the matching row fields
     ' are skipped below.
-    itemNo = MITblDefManager.GetFormattedStringFromFieldMask(gTables.MIXCHK, "itemId", itemNo)
-    location = MITblDefManager.GetFormattedStringFromFieldMask(gTables.MIXCHK, "locId", location)
+    itemNo = GetFormattedStringFromFieldMask(gTables.MIXCHK, "itemId", itemNo)
+    location = GetFormattedStringFromFieldMask(gTables.MIXCHK, "locId", location)
     If binNo IsNot Nothing Then
-      binNo = MITblDefManager.GetFormattedStringFromFieldMask(gTables.MIXCHK, "binId", binNo)
+      binNo = GetFormattedStringFromFieldMask(gTables.MIXCHK, "binId", binNo)
     End If
     If toLocation IsNot Nothing Then
-      toLocation = MITblDefManager.GetFormattedStringFromFieldMask(gTables.MIXCHK, "xVarlocId", toLocation)
+      toLocation = GetFormattedStringFromFieldMask(gTables.MIXCHK, "xVarlocId", toLocation)
     End If
     If bomRev IsNot Nothing Then
-      bomRev = MITblDefManager.GetFormattedStringFromFieldMask(gTables.MIXCHK, "revId", bomRev)
+      bomRev = GetFormattedStringFromFieldMask(gTables.MIXCHK, "revId", bomRev)
     End If
     If toBinNo IsNot Nothing Then
-      toBinNo = MITblDefManager.GetFormattedStringFromFieldMask(gTables.MIXCHK, "xvarBinId", toBinNo)
+      toBinNo = GetFormattedStringFromFieldMask(gTables.MIXCHK, "xvarBinId", toBinNo)
     End If
 
     Try
       ' CheckPermission2 returns a message when access is denied and Nothing when it is allowed;
       ' the message becomes the call's error.
-      Dim sPermMessage As String = MIPermissions.CheckPermission2(gPermissions.performMOAndPTDirectTransfer)
+      Dim sPermMessage As String = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.performMOAndPTDirectTransfer)
       If sPermMessage IsNot Nothing Then
         AddError(sPermMessage)
         Return TransactionResult.HasErrors
@@ -189,7 +189,7 @@ Partial Public Class MI_IAPI
       bLoggedOn = True
     End If
 
-    mfgOrderId = MITblDefManager.GetFormattedStringFromFieldMask(gTables.MIXMOPC, "mohId", mfgOrderId)
+    mfgOrderId = GetFormattedStringFromFieldMask(gTables.MIXMOPC, "mohId", mfgOrderId)
 
     Try
 
@@ -205,7 +205,7 @@ Partial Public Class MI_IAPI
       Dim src As MISourceComponent = srcXMOPC
 
       ' Tested after EnsureSrcXMOPC, so the component exists even when this gate rejects the call.
-      If transType = gMIXMOPCTypes.transferToSales AndAlso Not bCanTransferToSales Then
+      If transType = gMIXMOPCTypes.TRANSFER_TO_SALES AndAlso Not bCanTransferToSales Then
         AddError(noTransferToSalesMessage)
         Return Nothing
       End If
@@ -214,10 +214,10 @@ Partial Public Class MI_IAPI
       ' other type needs the plain ProcessMO permission.
       Select Case transType
         Case gMIXMOPCTypes.deliverToSalesOrder, gMIXMOPCTypes.problemRejectMaterial, _
-          gMIXMOPCTypes.preProduceMaterialIssue, gMIXMOPCTypes.preProduceRejectMaterial, gMIXMOPCTypes.transferToSales
-          msg = MIPermissions.CheckPermission2(gPermissions.ProcessMORejections)
+          gMIXMOPCTypes.preProduceMaterialIssue, gMIXMOPCTypes.preProduceRejectMaterial, gMIXMOPCTypes.TRANSFER_TO_SALES
+          msg = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.MOComplete)
         Case Else
-          msg = MIPermissions.CheckPermission2(gPermissions.ProcessMO)
+          msg = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.MOStart)
       End Select
       If msg IsNot Nothing Then
         AddError(msg)
@@ -282,7 +282,7 @@ Partial Public Class MI_IAPI
         ' instead.
         .Item("date") = MIGlobalUtils.ConvertToISODateString(Date.Today)
         .Item("ovride") = autobuildOverride
-        .Item("mode") = gMIXMOPCMode.Normal
+        .Item("mode") = gMIXMOPCMode.PROCESS
         .Item("dbMode") = gMIXCHKDBMode.preview
         .Item("inverseDir") = reverse
         .Item("qty") = qty
@@ -329,7 +329,7 @@ Partial Public Class MI_IAPI
       Return Nothing
     End If
 
-    workOrderId = MITblDefManager.GetFormattedStringFromFieldMask(gTables.MIXWOPC, "wohId", workOrderId)
+    workOrderId = GetFormattedStringFromFieldMask(gTables.MIXWOPC, "wohId", workOrderId)
 
     ClearErrors()
 
@@ -347,9 +347,9 @@ Partial Public Class MI_IAPI
       ' without a permission test.
       Select Case transType
         Case gTransTypes.item_Used_by_NS_WO, gTransTypes.item_used_by_WO, gTransTypes.xfer_MO_WO
-          msg = MIPermissions.CheckPermission2(gPermissions.ProcessWOUseItems)
+          msg = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.WOStart)
         Case gTransTypes.item_completed_by_WO, gTransTypes.deliver_to_prior_WO, gTransTypes.deliverToSalesOrder
-          msg = MIPermissions.CheckPermission2(gPermissions.ProcessWOCompleteItems)
+          msg = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.WOComplete)
       End Select
 
       If msg IsNot Nothing Then
@@ -477,11 +477,11 @@ Partial Public Class MI_IAPI
     End If
 
     ' Without the direct-transfer permission the override is forced to Autobuild.Never.
-    If Not MIPermissions.CheckPermission(gPermissions.performDirectTransfers) Then
+    If Not MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransDirect) Then
       autobuildOverride = Autobuild.Never
     End If
 
-    mfgOrderId = MITblDefManager.GetFormattedStringFromFieldMask(gTables.MIXMOPC, "mohId", mfgOrderId)
+    mfgOrderId = GetFormattedStringFromFieldMask(gTables.MIXMOPC, "mohId", mfgOrderId)
 
     ' The result is held in ret so a single Return follows the Finally block; the early Returns
     ' inside the Try still run Finally first.
@@ -493,10 +493,10 @@ Partial Public Class MI_IAPI
         Return TransactionResult.HasErrors
       End If
 
-      If type = gMIXMOPCTypes.deliverToSalesOrder OrElse type = gMIXMOPCTypes.transferToSales Then
-        msg = MIPermissions.CheckPermission2(gPermissions.ProcessMORejections)
+      If type = gMIXMOPCTypes.deliverToSalesOrder OrElse type = gMIXMOPCTypes.TRANSFER_TO_SALES Then
+        msg = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.MOComplete)
       Else
-        msg = MIPermissions.CheckPermission2(gPermissions.ProcessMO)
+        msg = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.MOStart)
       End If
       If msg IsNot Nothing Then
         AddError(msg)
@@ -524,7 +524,7 @@ Partial Public Class MI_IAPI
           .Item("comment") = comment
         End If
         .Item("ovride") = autobuildOverride
-        .Item("mode") = gMIXMOPCMode.Normal
+        .Item("mode") = gMIXMOPCMode.PROCESS
         .Item("dbMode") = gMIXCHKDBMode.process
         .Item("inverseDir") = reverse
         .Item("qty") = qty
@@ -595,9 +595,9 @@ Partial Public Class MI_IAPI
     End If
 
     ' Same rule as in ProcessMO, written as an inline If.
-    autobuildOverride = If(MIPermissions.CheckPermission(gPermissions.performDirectTransfers), autobuildOverride, gAutoBuild.Never)
+    autobuildOverride = If(MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransDirect), autobuildOverride, gAutoBuild.Never)
 
-    mfgOrderId = MITblDefManager.GetFormattedStringFromFieldMask(gTables.MIXMOPC, "mohId", mfgOrderId)
+    mfgOrderId = GetFormattedStringFromFieldMask(gTables.MIXMOPC, "mohId", mfgOrderId)
 
     Dim ret As TransactionResult
     Try
@@ -608,7 +608,7 @@ Partial Public Class MI_IAPI
       End If
 
       ' Unlike ProcessMO, the permission is always ProcessMO whatever the type.
-      msg = MIPermissions.CheckPermission2(gPermissions.ProcessMO)
+      msg = MIPermissions.CheckPermission2(IxviLor.Globals.gPermissions.MOStart)
       If msg IsNot Nothing Then
         AddError(msg)
         Return TransactionResult.HasErrors
@@ -670,7 +670,7 @@ Partial Public Class MI_IAPI
           .Item("comment") = comment
         End If
         .Item("ovride") = autobuildOverride
-        .Item("mode") = gMIXMOPCMode.Normal
+        .Item("mode") = gMIXMOPCMode.PROCESS
         .Item("dbMode") = gMIXCHKDBMode.process
         .Item("inverseDir") = reverse
         .Item("qty") = qty

@@ -54,7 +54,7 @@ Partial Public Class MI_IAPI
 
         ' The id is formatted with the MIXWOPC wohId mask. The flushed key, the MIWOH read and the
         ' error messages then all use the same formatted id.
-        WorkOrderId = MITblDefManager.GetFormattedStringFromFieldMask("MIXWOPC", "wohId", WorkOrderId)
+        WorkOrderId = GetFormattedStringFromFieldMask("MIXWOPC", "wohId", WorkOrderId)
 
         Try
             Dim sError As String = MIPermissions.CheckPermission2(56)  ' We already have established we are logged on above, so check if WO functionalities are enabled, and if so, check for WO Prcdss permission
@@ -305,14 +305,14 @@ Partial Public Class MI_IAPI
                 If infoSlot.itemId IsNot Nothing Then
                     Dim slprcrow As DataRow = transSrc.DS.Tables("MISLPRC").NewRow
                     slprcrow("lineNbr") = iSLPRCLine
-                    slprcrow("itemId") = MITblDefManager.GetFormattedStringFromFieldMask("MISLPRC", "itemId", infoSlot.itemId)
+                    slprcrow("itemId") = GetFormattedStringFromFieldMask("MISLPRC", "itemId", infoSlot.itemId)
                     If infoSlot.slId IsNot Nothing Then
                         ' The serial/lot id is formatted with the lot format option for
                         ' lot-tracked items and with the serial format option for anything else.
-                        If infoSlot.trackType = gItemTrack.LotTracking Then
-                            slprcrow("lotId") = MITblDefManager.FormatString(GetStringOption("lotFmt"), infoSlot.slId)
+                        If infoSlot.trackType = gItemTrack.LOT Then
+                            slprcrow("lotId") = MIUtils.FormatString(GetStringOption("lotFmt"), infoSlot.slId)
                         Else
-                            slprcrow("lotId") = MITblDefManager.FormatString(GetStringOption("srlFmt"), infoSlot.slId)
+                            slprcrow("lotId") = MIUtils.FormatString(GetStringOption("srlFmt"), infoSlot.slId)
                         End If
                         slprcrow("xtype") = infoSlot.slTransType
                     Else
@@ -321,9 +321,9 @@ Partial Public Class MI_IAPI
                         slprcrow("lotId") = DBNull.Value
                     End If
                     slprcrow("recQty") = infoSlot.quantity
-                    slprcrow("locId") = MITblDefManager.GetFormattedStringFromFieldMask("MISLPRC", "locId", infoSlot.locId)
+                    slprcrow("locId") = GetFormattedStringFromFieldMask("MISLPRC", "locId", infoSlot.locId)
                     If infoSlot.binNo IsNot Nothing Then
-                        slprcrow("binId") = MITblDefManager.GetFormattedStringFromFieldMask("MISLPRC", "binId", infoSlot.binNo)
+                        slprcrow("binId") = GetFormattedStringFromFieldMask("MISLPRC", "binId", infoSlot.binNo)
                         ' For a bin-only entry, xtype is the bin transaction type. An entry with
                         ' both a bin and a serial/lot keeps the serial/lot transaction type.
                         If infoSlot.slId Is Nothing Then
@@ -333,17 +333,17 @@ Partial Public Class MI_IAPI
                         slprcrow("binId") = DBNull.Value
                     End If
                     If infoSlot.parentItemId IsNot Nothing Then
-                        slprcrow("prntItemId") = MITblDefManager.GetFormattedStringFromFieldMask("MISLPRC", "prntItemId", infoSlot.parentItemId)
+                        slprcrow("prntItemId") = GetFormattedStringFromFieldMask("MISLPRC", "prntItemId", infoSlot.parentItemId)
                     Else
                         slprcrow("prntItemId") = DBNull.Value
                     End If
                     If infoSlot.parentSlId IsNot Nothing Then
                         ' The parent id is formatted by the parent's own tracking type,
                         ' independently of the child's.
-                        If infoSlot.parentTrackType = gItemTrack.LotTracking Then
-                            slprcrow("prntLotId") = MITblDefManager.FormatString(GetStringOption("lotFmt"), infoSlot.parentSlId)
+                        If infoSlot.parentTrackType = gItemTrack.LOT Then
+                            slprcrow("prntLotId") = MIUtils.FormatString(GetStringOption("lotFmt"), infoSlot.parentSlId)
                         Else
-                            slprcrow("prntLotId") = MITblDefManager.FormatString(GetStringOption("srlFmt"), infoSlot.parentSlId)
+                            slprcrow("prntLotId") = MIUtils.FormatString(GetStringOption("srlFmt"), infoSlot.parentSlId)
                         End If
                     Else
                         slprcrow("prntLotId") = DBNull.Value
@@ -392,7 +392,7 @@ Partial Public Class MI_IAPI
     ''' </summary>
     Private Function PerformMOShopOperation(ByVal MfgOrderId As String, ByVal opName As String, ByVal type As ShopOperationTypes,
         ByVal qty As Decimal, ByVal transactionDate As Date, Optional ByVal runtime As Decimal = 0, Optional ByVal itemId As String = Nothing,
-        Optional ByVal comment As String = Nothing, Optional ByVal autobuildOverride As gAutoBuild = gAutoBuild.UseDefaultAutobuild, Optional ByVal slInfoList As List(Of SLTInfo) = Nothing, Optional ByVal binNo As String = Nothing) As TransactionResult
+        Optional ByVal comment As String = Nothing, Optional ByVal autobuildOverride As gAutoBuild = gAutoBuild.AS_SET, Optional ByVal slInfoList As List(Of SLTInfo) = Nothing, Optional ByVal binNo As String = Nothing) As TransactionResult
 
         ClearErrors()
 
@@ -410,15 +410,15 @@ Partial Public Class MI_IAPI
         If Not MIPermissions.CheckPermission(42) Then
             ' Same silent fallback as in ProcessWODetail: without permission 42 the caller's
             ' override is replaced.
-            autobuildOverride = gAutoBuild.NoAutoBuild  '=1
+            autobuildOverride = gAutoBuild.NEVER  '=1
         End If
 
         ' All ids are formatted with the MIXMOPC masks before use. The MIMOH read, the MIMORD
         ' comparison and the stored row then share one form.
-        MfgOrderId = MITblDefManager.GetFormattedStringFromFieldMask("MIXMOPC", "mohId", MfgOrderId)
-        opName = MITblDefManager.GetFormattedStringFromFieldMask("MIXMOPC", "opCode", opName)
+        MfgOrderId = GetFormattedStringFromFieldMask("MIXMOPC", "mohId", MfgOrderId)
+        opName = GetFormattedStringFromFieldMask("MIXMOPC", "opCode", opName)
         If itemId IsNot Nothing Then
-            itemId = MITblDefManager.GetFormattedStringFromFieldMask("MIXMOPC", "itemId", itemId)
+            itemId = GetFormattedStringFromFieldMask("MIXMOPC", "itemId", itemId)
         End If
 
         ' A component scrap needs an item number, because an assembly scrap differs from it only
@@ -510,25 +510,25 @@ Partial Public Class MI_IAPI
                 ' unset.
                 Select Case type
                     Case ShopOperationTypes.Start
-                        procRow("type") = gMIXMOPCTypes.gciMIXMOPCStartOp
+                        procRow("type") = gMIXMOPCTypes.START_OPERATION
                     Case ShopOperationTypes.Complete
                         procRow("runtime") = runtime
-                        procRow("type") = gMIXMOPCTypes.gciMIXMOPCCompleteOp
+                        procRow("type") = gMIXMOPCTypes.COMPLETE_OPERATION
                     Case ShopOperationTypes.LogTime
                         procRow("runtime") = runtime
-                        procRow("type") = gMIXMOPCTypes.gciMIXMOPCLogOpTime
+                        procRow("type") = gMIXMOPCTypes.LOG_TIME
                     Case ShopOperationTypes.LogLabor
                         procRow("itemId") = itemId
                         procRow("runtime") = runtime
-                        procRow("type") = gMIXMOPCTypes.gciMIXMOPCLogLabor
+                        procRow("type") = gMIXMOPCTypes.DISPENSE_LABOR
                     Case ShopOperationTypes.ScrapComponent
                         procRow("itemId") = itemId
-                        procRow("type") = gMIXMOPCTypes.gciMIXMOPCScrap
+                        procRow("type") = gMIXMOPCTypes.SCRAP_OPERATION
                     ' Both scrap kinds share one type code; the empty itemId is what sets an
                     ' assembly scrap apart from a component scrap here.
                     Case ShopOperationTypes.ScrapAssembly
                         procRow("itemId") = ""
-                        procRow("type") = gMIXMOPCTypes.gciMIXMOPCScrap
+                        procRow("type") = gMIXMOPCTypes.SCRAP_OPERATION
                 End Select
                 procRow("qty") = qty
                 .FlushDT("MIXMOPC", Nothing, procRow)
@@ -583,7 +583,7 @@ Partial Public Class MI_IAPI
     ''' </summary>
     Private Function PerformWOShopOperation(ByVal WorkOrderId As String, ByVal WorkOrderLine As Integer, ByVal opName As String,
         ByVal type As ShopOperationTypes, ByVal qty As Decimal, ByVal transactionDate As Date, Optional ByVal runtime As Decimal = 0,
-        Optional ByVal itemId As String = Nothing, Optional ByVal comment As String = Nothing, Optional ByVal autobuildOverride As gAutoBuild = gAutoBuild.UseDefaultAutobuild, Optional ByVal slInfoList As List(Of SLTInfo) = Nothing, Optional ByVal binNo As String = Nothing) As TransactionResult
+        Optional ByVal itemId As String = Nothing, Optional ByVal comment As String = Nothing, Optional ByVal autobuildOverride As gAutoBuild = gAutoBuild.AS_SET, Optional ByVal slInfoList As List(Of SLTInfo) = Nothing, Optional ByVal binNo As String = Nothing) As TransactionResult
 
         ClearErrors()
 
@@ -599,15 +599,15 @@ Partial Public Class MI_IAPI
 
         'Trap for security purposes - but no error message.
         If Not MIPermissions.CheckPermission(42) Then
-            autobuildOverride = gAutoBuild.NoAutoBuild  '=1
+            autobuildOverride = gAutoBuild.NEVER  '=1
         End If
 
         ' The ids use MIXWOPC masks even though the operation is then checked against the
         ' manufacturing order's MIMORD rows.
-        WorkOrderId = MITblDefManager.GetFormattedStringFromFieldMask("MIXWOPC", "wohId", WorkOrderId)
-        opName = MITblDefManager.GetFormattedStringFromFieldMask("MIXWOPC", "opCode", opName)
+        WorkOrderId = GetFormattedStringFromFieldMask("MIXWOPC", "wohId", WorkOrderId)
+        opName = GetFormattedStringFromFieldMask("MIXWOPC", "opCode", opName)
         If itemId IsNot Nothing Then
-            itemId = MITblDefManager.GetFormattedStringFromFieldMask("MIXWOPC", "itemId", itemId)
+            itemId = GetFormattedStringFromFieldMask("MIXWOPC", "itemId", itemId)
         End If
 
         If _
@@ -719,23 +719,23 @@ Partial Public Class MI_IAPI
                 ' Same field rules as the MO mapping, using the MIXWOPC shop-operation type codes.
                 Select Case type
                     Case ShopOperationTypes.Start
-                        procRow("type") = gMIXWOPCShopOps.gciMIXWOPCStartOp
+                        procRow("type") = gMIXWOPCShopOps.START_OPERATION
                     Case ShopOperationTypes.Complete
                         procRow("runtime") = runtime
-                        procRow("type") = gMIXWOPCShopOps.gciMIXWOPCCompleteOp
+                        procRow("type") = gMIXWOPCShopOps.COMPLETE_OPERATION
                     Case ShopOperationTypes.LogTime
                         procRow("runtime") = runtime
-                        procRow("type") = gMIXWOPCShopOps.gciMIXWOPCLogOpTime
+                        procRow("type") = gMIXWOPCShopOps.LOG_TIME
                     Case ShopOperationTypes.LogLabor
                         procRow("runtime") = runtime
                         procRow("itemId") = itemId
-                        procRow("type") = gMIXWOPCShopOps.gciMIXWOPCLogLabor
+                        procRow("type") = gMIXWOPCShopOps.DISPENSE_LABOR
                     Case ShopOperationTypes.ScrapComponent
                         procRow("itemId") = itemId
-                        procRow("type") = gMIXWOPCShopOps.gciMIXWOPCScrap
+                        procRow("type") = gMIXWOPCShopOps.SCRAP_OPERATION
                     Case ShopOperationTypes.ScrapAssembly
                         procRow("itemId") = ""
-                        procRow("type") = gMIXWOPCShopOps.gciMIXWOPCScrap
+                        procRow("type") = gMIXWOPCShopOps.SCRAP_OPERATION
                 End Select
                 procRow("qty") = qty
                 ' The bin override is set after qty here; since the row is flushed once below, the

@@ -132,13 +132,13 @@ Partial Public Class MI_IAPI
         End Get
     End Property
 
-    Friend ReadOnly Property CompanyName as String
+    Public ReadOnly Property CompanyName as String
         Get
             Return connection.CompanyID
         End Get
     End Property
 
-    Friend ReadOnly Property EncryptedPassword As String
+    Public ReadOnly Property EncryptedPassword As String
         Get
             Return connection.EncryptedPassword
         End Get
@@ -220,7 +220,7 @@ Partial Public Class MI_IAPI
             If Not VERSIONS.SameAsCurrentMigrationDBVersion(New System.Version(dbVersion)) Then
                 ' Only the label differs by caller: "EXT" for web apps, "SBM" otherwise. Both
                 ' report the stored database version against the current migration version.
-                Dim errMsg = $"Database version is {dbVersion} and Current {If(isWebApp, "EXT", "SBM")} version is {VERSIONS.GetCurrentMigrationDBVersion(Nothing)}.  Cannot login!"
+                Dim errMsg = $"Database version is {dbVersion} and Current {If(isWebApp, "EXT", "SBM")} version is {VERSIONS.GetCurrentMigrationDBVersion()}.  Cannot login!"
                 AddError(errMsg)
                 ' A web caller stays connected after a mismatch, while any other caller is logged
                 ' off before False is returned. Either way, no option fields are loaded.
@@ -243,13 +243,13 @@ Partial Public Class MI_IAPI
             Dim allowOverride As Boolean = GetBooleanOption("stAutoBldSw")
             ' The company switch must allow override and the signed-on user must also hold
             ' ALLOW_OVERRIDE_AUTOBUILD.
-            bAllowAutoBuildOverride = (allowOverride AndAlso MIPermissions.CheckPermission(Permission.ALLOW_OVERRIDE_AUTOBUILD, False))
+            bAllowAutoBuildOverride = (allowOverride AndAlso MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransAutoBuild, False))
             Dim tempBool As Boolean = GetBooleanOption("lotTrackSw")
-            bSerialLotTracking = tempBool AndAlso MIPermissions.CheckLicense(gLicenseTypes.SerialLotTracking, False, Nothing)
+            bSerialLotTracking = tempBool AndAlso MIPermissions.CheckLicense(gLicenseTypes.SLT, False, Nothing)
             Dim tempBool2 As Boolean = GetBooleanOption("lotTrackWipSw")
             ' WIP tracking is gated by the same SerialLotTracking license as ordinary serial/lot
             ' tracking, but uses its own switch.
-            bSerialLotTrackingWIP = tempBool2 AndAlso MIPermissions.CheckLicense(gLicenseTypes.SerialLotTracking, False, Nothing)
+            bSerialLotTrackingWIP = tempBool2 AndAlso MIPermissions.CheckLicense(gLicenseTypes.SLT, False, Nothing)
             bMultiCurrency = GetBooleanOption("multiCurSw")
             sHomeCurrency = GetStringOption("homeCur")
             sCurrencySymbol = GetCurrencySymbol()
@@ -298,7 +298,7 @@ Partial Public Class MI_IAPI
                             ' AllowedTransactions.
                             bCanTransferToSales = GetBooleanOption("icFeedSw") AndAlso acctInterface.CanTransferToSales
                             bSalesMultiLocation = acctInterface.CanSpecifySalesLocation(isWebApp)
-                            bCanUpdateSalesOrders = MIAccountingInterface.CanDo(gAcctXfcCapability.ACCT_XFC_CAP_DoSalesOrder, acctInterface)
+                            bCanUpdateSalesOrders = MIAccountingInterface.CanDo(gAcctXfcCapability.updateSalesOrders, acctInterface)
                         End If
                     End Using
                 End If
@@ -382,7 +382,7 @@ Partial Public Class MI_IAPI
         For Each licenseRow As DataRow In srcLicenses.DS.Tables("MILICENSE").Rows
             Dim option1 = New OptionInfo()
             option1.licenseType = ConversionUtilities.ConvertToInternalLicenseType(licenseRow("type"))
-            option1.description = MITblDefManager.GetPresentsString("MILICENSE", "type", ConversionUtilities.ConvertToInteger(licenseRow("type")))
+            option1.description = MITblDefManager.GetPresentsString(MITblDefManager.GetFieldDef("MILICENSE", "type", True), ConversionUtilities.ConvertToInteger(licenseRow("type")))
             option1.numberAllowed = ConversionUtilities.ConvertToInteger(licenseRow("count"))
             ' ToShortDateString formats with the current culture, so the expiration text varies by
             ' machine settings.
@@ -395,15 +395,15 @@ Partial Public Class MI_IAPI
             Select Case ConvertToInternalLicenseType(licenseRow("type"))
                 Case gLicenseTypes.ICCIntegration
                     option1.enabled = (CInt(acctModule) = CInt(gAcctModules.SO_Cloud))
-                Case gLicenseTypes.QBIntegration
-                    option1.enabled = (CInt(acctModule) = CInt(gAcctModules.QB))
-                Case gLicenseTypes.SAGALicense
-                    option1.enabled = (CInt(acctModule) = CInt(gAcctModules.Sage))
-                Case gLicenseTypes.SBOIntegration
-                    option1.enabled = (CInt(acctModule) = CInt(gAcctModules.SBO))
+                Case gLicenseTypes.AcctQuickBooks
+                    option1.enabled = (CInt(acctModule) = CInt(gAcctModules.QuickBooks))
+                Case gLicenseTypes.AcctAccpac
+                    option1.enabled = (CInt(acctModule) = CInt(gAcctModules.Accpac))
+                Case gLicenseTypes.AcctSAP
+                    option1.enabled = (CInt(acctModule) = CInt(gAcctModules.SAP))
                 Case gLicenseTypes.BinTracking
                     option1.enabled = GetBooleanOption("binTrackSw")
-                Case gLicenseTypes.SerialLotTracking
+                Case gLicenseTypes.SLT
                     option1.enabled = GetBooleanOption("lotTrackSw")
                 Case Else
                     option1.enabled = True
@@ -615,7 +615,7 @@ Partial Public Class MI_IAPI
         End If
         ' ISSUE_RECEIPT alone unlocks the basic item, assembly and WIP transactions, including
         ' ReceiveItemFromSupplier.
-        If MIPermissions.CheckPermission(Permission.ISSUE_RECEIPT, False) Then
+        If MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransDirect, False) Then
             result.Add(TransactionType.DispenseItem)
             ' issue WO and Special Orders from special obligations
             result.Add(TransactionType.ScrapItem)
@@ -640,7 +640,7 @@ Partial Public Class MI_IAPI
             If MIPermissions.CheckLicense(gLicenseTypes.PurchaseOrders, False, sLicMess) Then
                 ' PO receipts need ISSUE_RECEIPT, the PurchaseOrders license and RECEIVE_ITEMS
                 ' together.
-                If MIPermissions.CheckPermission(Permission.RECEIVE_ITEMS, False) Then
+                If MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.POReceive, False) Then
                     result.Add(TransactionType.ReceiveItemOnPO)
                 End If
             End If
@@ -649,7 +649,7 @@ Partial Public Class MI_IAPI
             If bCanTransferToSales Then result.Add(TransactionType.TransferItemToSales)
         End If
         ' Physical inventory is checked independently of ISSUE_RECEIPT.
-        If MIPermissions.CheckPermission(Permission.PHYSICAL_INVENTORY, False) Then
+        If MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.PhysicalInv, False) Then
             result.Add(TransactionType.RecordPhysicalInventory)
         End If
         ' Work-order transactions are gated by a numeric permission, which differs from the one
@@ -666,7 +666,7 @@ Partial Public Class MI_IAPI
             ' Start and reserve MO types need MANUFACTURING_ORDERS, while the completion block
             ' below needs LBR_MATCOMPLETE_MO. A user can therefore get CompleteMO without StartMO,
             ' or the reverse.
-            If MIPermissions.CheckPermission(Permission.MANUFACTURING_ORDERS, False) Then
+            If MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.MOStart, False) Then
                 result.Add(TransactionType.StartMO)
                 result.Add(TransactionType.StartMODetail)
                 result.Add(TransactionType.ReserveMO)
@@ -675,7 +675,7 @@ Partial Public Class MI_IAPI
             End If
         End If
         If MIPermissions.CheckLicense(gLicenseTypes.ManufacturingOrders, False, sLicMess) Then
-            If MIPermissions.CheckPermission(Permission.LBR_MATCOMPLETE_MO, False) Then
+            If MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.MOComplete, False) Then
                 result.Add(TransactionType.CompleteMO)
 
                 ' for external accounting interface only ...
@@ -687,8 +687,8 @@ Partial Public Class MI_IAPI
         ' permissions.
         If MIPermissions.CheckLicense(gLicenseTypes.ShopFloor, False, sLicMess) Then
             If MIPermissions.CheckLicense(gLicenseTypes.ManufacturingOrders, False, sLicMess) Then
-                If MIPermissions.CheckPermission(Permission.COMPLETE_OPERATION, False) Then
-                    If MIPermissions.CheckPermission(Permission.MANUFACTURING_ORDERS, False) Then
+                If MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.PostShopFloorOps, False) Then
+                    If MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.MOStart, False) Then
                         result.Add(TransactionType.StartWorkOrderOperation)
                         result.Add(TransactionType.LogWorkOrderOperationTime)
                         result.Add(TransactionType.LogWorkOrderOperationLabor)
@@ -710,7 +710,7 @@ Partial Public Class MI_IAPI
         If MIPermissions.CheckLicense(gLicenseTypes.ShopFloor, False, sLicMess) Then
             ' DispenseTool needs only the ShopFloor license and COMPLETE_OPERATION, with no MO
             ' license or permission.
-            If MIPermissions.CheckPermission(Permission.COMPLETE_OPERATION, False) Then
+            If MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.PostShopFloorOps, False) Then
                 result.Add(TransactionType.DispenseTool)
             End If
         End If

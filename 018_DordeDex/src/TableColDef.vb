@@ -15,21 +15,20 @@ Public Class TableColDef
     ''' Column name in database. This value is case insensitive. But it must be the actual column name, or the name
     ''' of SQL synonym that points to the column. Names are not masked, e.g. "part" not "ITEMLOC_PARTNO". 
     ''' </summary>
-    Public ReadOnly DBName As String
+    Public DBName As String
 
     ''' <summary>
-    ''' IsKey, KeySeq and ReadOnlyColumn are ReadOnly, so they are fixed once a constructor runs;
-    ''' KeySeq is 0 unless a sequence is passed.
+    ''' ReadOnlyColumn is ReadOnly, so it is fixed once a constructor runs; IsKey and KeySeq are
+    ''' also set through isKeyCol and KeyOrder. KeySeq is 0 unless a sequence is passed.
     ''' </summary>
-    Public ReadOnly IsKey As Boolean
+    Public IsKey As Boolean
 
-    Public ReadOnly KeySeq As Integer
+    Public KeySeq As Integer
 
     Public ReadOnly ReadOnlyColumn As Boolean
 
     ''' <summary>
-    ''' IsHidden and ColumnPosition are not ReadOnly, so they can change after construction while
-    ''' DBName and the key settings cannot.
+    ''' IsHidden and ColumnPosition are not ReadOnly, so they can change after construction.
     ''' </summary>
     Public IsHidden As Boolean
     Public ColumnPosition As Integer 'This holds the actual position in the grid where this column is placed.
@@ -42,6 +41,46 @@ Public Class TableColDef
     ''' get fed to data grid and gets populated at the MI Grid directly
     ''' </summary>
     Public IsUnbound As Boolean
+
+    ' Flags 004's Mappings.cs sets by initializer
+    Public isBool As Boolean
+    Public isKeyReturnExprCol As Boolean
+    Public isAdvancedSecurity As Boolean
+
+    ' The names 004's Mappings.cs sets by initializer (New TableColDef With {.dbCol = ..., .isKeyCol = ..., .KeyOrder = ...})
+    Public Property dbCol As String
+        Get
+            Return DBName
+        End Get
+        Set(value As String)
+            DBName = value
+        End Set
+    End Property
+
+    Public Property isKeyCol As Boolean
+        Get
+            Return IsKey
+        End Get
+        Set(value As Boolean)
+            IsKey = value
+        End Set
+    End Property
+
+    Public Property KeyOrder As Integer
+        Get
+            Return KeySeq
+        End Get
+        Set(value As Integer)
+            KeySeq = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' For initializers: a visible, editable, bound, non-key column at ColumnPosition -1.
+    ''' </summary>
+    Public Sub New()
+        Me.New(DirectCast(Nothing, String))
+    End Sub
 
     ''' <summary>
     ''' Only dbCol is required, so by default a column is a visible, editable, bound, non-key column

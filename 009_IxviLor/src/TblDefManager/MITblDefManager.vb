@@ -11,6 +11,9 @@ Namespace TblDefManager
         ''' <summary>The definitions, filled when they are loaded (LoadFromXML).</summary>
         Private Shared ReadOnly mTableDefs As New DataSet("TableDefs")
 
+        ''' <summary>The company's options row (MIOPTN) of this thread's session, as set at logon.</summary>
+        <ThreadStatic()> Public Shared Options As DataRow
+
         ''' <summary>
         ''' The definition row of a field, or Nothing when the table or the field has none;
         ''' ignoreCase matches the field name without regard to case.
@@ -122,6 +125,54 @@ Namespace TblDefManager
         End Function
 
         ''' <summary>
+        ''' The stored value of a label in a field's pick list (the reverse of GetPresentsString),
+        ''' matched without regard to case, e.g. 1 for "lot"; a number given as text is its own
+        ''' value, and any other text gives Nothing.
+        ''' </summary>
+        Public Shared Function GetPresentsValue(ByVal tableName As String, ByVal fieldName As String, ByVal label As String) As Object
+            Dim fieldDef As DataRow = GetFieldDef(tableName, fieldName, True)
+            If label Is Nothing Then Return Nothing
+            If fieldDef IsNot Nothing AndAlso Not fieldDef.IsNull("PRESENTS_LIST") AndAlso Not fieldDef.IsNull("PRESENTS_VALUES") Then
+                Dim labels() As String = CStr(fieldDef("PRESENTS_LIST")).Split(","c)
+                Dim values() As String = CStr(fieldDef("PRESENTS_VALUES")).Split(","c)
+                For i As Integer = 0 To Math.Min(labels.Length, values.Length) - 1
+                    If String.Equals(labels(i).Trim().Trim(""""c), label.Trim(), StringComparison.OrdinalIgnoreCase) Then Return CInt(values(i).Trim().Trim(""""c))
+                Next
+            End If
+            Dim number As Integer
+            If Integer.TryParse(label.Trim(), number) Then Return number
+            Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' The stored text of a value laid out by the field's mask (the reverse of
+        ''' GetFormattedStringFromFieldMask): the characters at the mask's placeholders (C A a ? # 9)
+        ''' are kept and its literals ("\" makes the next one literal) dropped where the text holds
+        ''' them; trailing blanks are trimmed. A field without a mask gives the text.
+        ''' </summary>
+        Public Shared Function GetUnmaskedStringFromFieldMask(ByVal tableName As String, ByVal fieldName As String, ByVal text As String) As String
+            Dim mask As String = GetFieldMask(tableName, fieldName, True)
+            If String.IsNullOrEmpty(mask) OrElse text Is Nothing Then Return text
+            Dim result As New System.Text.StringBuilder
+            Dim pos As Integer = 0
+            Dim index As Integer = 0
+            Do While index < mask.Length AndAlso pos < text.Length
+                Dim c As Char = mask(index)
+                If c = "\"c AndAlso index + 1 < mask.Length Then
+                    index += 1
+                    If text(pos) = mask(index) Then pos += 1
+                ElseIf "CAa?#9".IndexOf(c) >= 0 Then
+                    result.Append(text(pos))
+                    pos += 1
+                ElseIf text(pos) = c Then
+                    pos += 1
+                End If
+                index += 1
+            Loop
+            Return result.ToString().TrimEnd()
+        End Function
+
+        ''' <summary>
         ''' The table's description (its extended property DESCRIPTION, e.g. "Items"); sansS asks for
         ''' the singular one (DESCRIPTION_SANSS, e.g. "Item") and falls back to the plural. Nothing
         ''' when the table has none.
@@ -187,6 +238,14 @@ Namespace TblDefManager
         Public Shared Sub SetCustomFieldDefs(ByVal fieldDefs As DataTable)
             mCustomFieldDefs = fieldDefs
         End Sub
+
+        ''' <summary>The custom field definitions in a data set of their own (a copy); Nothing when none were set.</summary>
+        Public Shared Function GetCustomFieldDefsDS() As DataSet
+            If mCustomFieldDefs Is Nothing Then Return Nothing
+            Dim ds As New DataSet("CustomFieldDefs")
+            ds.Tables.Add(mCustomFieldDefs.Copy())
+            Return ds
+        End Function
 
         ''' <summary>
         ''' The custom field definitions of a table: the MIFLDS rows whose tblLoc is the table's
