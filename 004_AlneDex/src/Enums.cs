@@ -4,6 +4,9 @@ using System.Web;
 
 namespace AlneDex
 {
+    // The enums under MI_IAPI_REPEATS repeat DordeDex.MI_IAPI's, which are built (with the
+    // spellings 004 uses) and reach every file through the project's static using of MI_IAPI.
+#if MI_IAPI_REPEATS
     public enum Autobuild
     {
         AsSet,
@@ -13,6 +16,7 @@ namespace AlneDex
         Reorder,
         Always
     }
+#endif
 
     public enum SearchOperand
     {
@@ -20,18 +24,22 @@ namespace AlneDex
         OR
     }
 
+#if MI_IAPI_REPEATS
     public enum CompleteStockUsage
     {
         FromStock,
         FromWIP,
         FromReserve
     }
+#endif
 
+#if MI_IAPI_REPEATS
     public enum DispenseFromUsage
     {
         Stock,
         Reserve
     }
+#endif
 
     public enum PagingType
     {
@@ -42,11 +50,13 @@ namespace AlneDex
         OneRecord
     }
 
+#if MI_IAPI_REPEATS
     public enum StartStockUsage
     {
         StockToWIP,
         ReserveToWIP
     }
+#endif
 
     public enum SLTQueryMode
     {
@@ -54,6 +64,7 @@ namespace AlneDex
         Undo
     }
 
+#if MI_IAPI_REPEATS
     public enum PhysicalInventoryEntryType
     {
         Total,
@@ -61,6 +72,7 @@ namespace AlneDex
         StockOnly,
         WipOnly
     }
+#endif
 
     public enum SearchType
     {
@@ -75,5 +87,21 @@ namespace AlneDex
         LESSTHAN,
         LESSTHANOREQUAL,
         IN
+    }
+}
+
+namespace AlneDex
+{
+    // A dispense to a job draws on the reserve (usage 1); read by DispenseItemStockController.
+    public static class DispenseType
+    {
+        public const DordeDex.MI_IAPI.DispenseFromUsage Job = DordeDex.MI_IAPI.DispenseFromUsage.Reserve;
+    }
+
+    // Tables that TransferWorkOrderToSalesController names by nameof.
+    public enum MI_DIReader
+    {
+        MIWOH,
+        MIWOD
     }
 }

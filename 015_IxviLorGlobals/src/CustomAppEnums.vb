@@ -69,6 +69,14 @@ Public Enum gAcctModules
     acctMSNavision = 13 ' no counterpart: 006 MiAccountingItemFinder (display conversion)
     acctNetSuite = 14 ' no counterpart: 006 MiAccountingItemFinder (display conversion)
     SO_Cloud = 15 ' no counterpart: 018 MI_IAPI (licence list, integration module)
+    ' No counterpart: 004 StartMOControllers (dtcc*), TransferItemToSalesController (AX7),
+    ' TransferWorkOrderToSalesController (WMS, WCS).
+    dtccSoftware = 16
+    dtccSageCRE = 17
+    AX7Integration = 18
+    DynamicsAX7 = 19
+    WMS = 20
+    WCS = 21
 End Enum
 
 ''' <summary>

@@ -278,6 +278,12 @@ Public Enum gMIXSLTTypes
     GeneratePreassignmentProcessTable = 13
     DoPreAssignment = 14
     GeneratePreUndoAssignmentProcessTable = 15
+    ' Query types numbered by their names, no counterpart above: 004 SLTController (SLT lists).
+    TYP23_ASSIGN = 23
+    TYP24_UNDO = 24
+    TYP32_PXY = 32
+    TYP35_MANNINV_PRE = 35
+    TYP37_MANNINV_PRE_UNDO = 37
 End Enum
 
 #End Region

@@ -385,8 +385,15 @@ Partial Public Class MI_IAPI
         Return Logon(isWebApp)
     End Function
 
-    Public Function GetUnformattedColValue(ByVal tableName As String, ByVal colName As String, ByVal formattedValue As String) As Object
-        Return UnformattedColValue(tableName, colName, formattedValue)
+    ''' <summary>
+    ''' Creates a physical-inventory batch header for the session's user (004 RecordPhysicalInventory).
+    ''' </summary>
+    Public Overloads Function CreatePIBH() As MISourceComponent
+        Return CreatePIBH(userID)
+    End Function
+
+    Public Function GetUnformattedColValue(ByVal tableName As String, ByVal colName As String, ByVal formattedValue As String) As String
+        Return Convert.ToString(UnformattedColValue(tableName, colName, formattedValue))
     End Function
 
     ''' <summary>
@@ -459,6 +466,17 @@ Partial Public Class MI_IAPI
     ''' "Failed to generate Keys".
     ''' </summary>
     Public Function GenerateKeys(table As String, mapping As Dictionary(Of String, TableColDef)) As Object()
+        Return GenerateKeys(table, mapping.Values.Where(Function(c) c.IsKey).OrderBy(Function(c) c.KeySeq).Select(Function(c) c.DBName))
+    End Function
+
+    ''' <summary>
+    ''' As above for a generic mapping, which is keyed by column name.
+    ''' </summary>
+    Public Function GenerateKeys(table As String, mapping As Dictionary(Of String, GenericTableColDef)) As Object()
+        Return GenerateKeys(table, mapping.Where(Function(m) m.Value.IsKey).OrderBy(Function(m) m.Value.KeySeq).Select(Function(m) m.Key))
+    End Function
+
+    Private Function GenerateKeys(table As String, keyColumns As IEnumerable(Of String)) As Object()
         ClearErrors()
         Using src As New MISourceComponent
             Try
@@ -472,7 +490,7 @@ Partial Public Class MI_IAPI
                 ConvertErrors(src.ErrorTable)
                 If Not CheckForErrors() AndAlso dt.Rows.Count > 0 Then
                     Dim row As DataRow = dt.Rows(dt.Rows.Count - 1)
-                    Return mapping.Values.Where(Function(c) c.IsKey).OrderBy(Function(c) c.KeySeq).Select(Function(c) row(c.DBName)).ToArray()
+                    Return keyColumns.Select(Function(c) row(c)).ToArray()
                 End If
             Catch ex As Exception
                 AddError(ex.Message)

@@ -739,7 +739,7 @@ Partial Public Class MI_IAPI
     ''' second row with that batchId, the user and the current time is written through Update.
     ''' AcceptChanges runs only if ErrorTable is empty.
     ''' </summary>
-    Public Function CreatePIBH(ByVal userId As String) As IxviLor.Client.MISourceComponent.MISourceComponent
+    Public Overloads Function CreatePIBH(ByVal userId As String) As IxviLor.Client.MISourceComponent.MISourceComponent
 
         Dim src As New IxviLor.Client.MISourceComponent.MISourceComponent
         Dim lst As New IxviLor.Client.MISourceComponent.MyStructureClass

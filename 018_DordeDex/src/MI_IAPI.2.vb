@@ -250,7 +250,7 @@ Partial Public Class MI_IAPI
     ''' Returns Nothing when the table has no grid column definitions or none has DatabaseFieldName
     ''' equal to colName; with duplicates the first match wins.
     ''' </summary>
-    Friend Function GetStandardColDef(ByVal tableName As String, ByVal colName As String) As IxviLor.ClientGlobals.DataGridCtl
+    Public Function GetStandardColDef(ByVal tableName As String, ByVal colName As String) As IxviLor.ClientGlobals.DataGridCtl
 
         ' the input table name is that used in the source UI XML file. For the default config it's guaranteed to equal the physical table name
         ' in the customized/user path, some table names are user-defined and several underlying tables could show up as the same name

@@ -47,5 +47,16 @@ namespace AlneDex.Classes
                 propInfo => propInfo.GetValue(source, null)
             );
         }
+
+        public static System.Dynamic.ExpandoObject ToExpando(this IDictionary<string, object> source)
+        {
+            IDictionary<string, object> expando = new System.Dynamic.ExpandoObject();
+            foreach (var pair in source)
+            {
+                var nested = pair.Value as IDictionary<string, object>;
+                expando[pair.Key] = nested != null && !(nested is System.Dynamic.ExpandoObject) ? nested.ToExpando() : pair.Value;
+            }
+            return (System.Dynamic.ExpandoObject)expando;
+        }
     }
 }

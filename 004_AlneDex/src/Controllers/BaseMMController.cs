@@ -17,6 +17,7 @@ using AlneDex.Models.Errors;
 using AlneDex.Models.Query;
 using IxviLor;
 using IxviLor.ClientGlobals;
+using IxviLor.Globals;
 using DordeDex;
 
 namespace AlneDex.Controllers {
@@ -876,7 +877,7 @@ namespace AlneDex.Controllers {
             using (var src = api?.GenericProcess(tableName, record, mapping, lookup, mapType, sltInfos, op, explicitTables, pageSize)) {               
                 if (src?.ErrorTable.Rows.Count > 0) {
                     var errMessage = "";
-                    var severity = gErrLevels.Information;
+                    var severity = gErrLevels.gInformational;
                     foreach (DataRow errRow in src.ErrorTable.Rows) {
                         var currentSeverity = (gErrLevels) errRow["Priority"];
                         if (currentSeverity < severity) {
@@ -885,7 +886,7 @@ namespace AlneDex.Controllers {
                         errMessage = $"{errMessage}{Environment.NewLine}{errRow["ERRCODE"]} - {errRow["ERRMSG"]} - {errRow["EXCEPTION_MSG"]}";
                     }
                     if (returnErrorObjects) errors = CreateErrorList(src.ErrorTable);
-                    if (severity == gErrLevels.Information || severity == gErrLevels.Warning) {
+                    if (severity == gErrLevels.gInformational || severity == gErrLevels.gWarning) {
                         message = $"Valid (With Messages){errMessage}";
                         code = HttpStatusCode.OK;
                     }

@@ -112,7 +112,7 @@ namespace AlneDex.Controllers {
 			}
 				
 			// The ISO 8601 option governs how any date values in this metadata are written.
-			return Response (code, result, data, serialization: new SerializationOptions() {SerializeISO8601 = true});
+			return Response (code, result, data, serializationOptions: new SerializationOptions() {SerializeISO8601 = true});
 		}
 
 		/// <summary>
@@ -158,7 +158,7 @@ namespace AlneDex.Controllers {
 					
 					// Query fills dt through the ref parameter, which the next line depends on for
 					// the primary key columns.
-					var query = Query(APIsession, tableName, cfInfo.Mapping, BuildFilter(filter), data.QueryOptions, ref dt, userFormattedTable: dtf);
+					var query = Query(APIsession, tableName, cfInfo.Mapping, BuildFilter(filter), data.QueryOptions, ref dt, formatting: dtf);
 				
 					var keys = dt.PrimaryKey.ToList().Select(p => p.ColumnName).ToList();
 					// Each record keeps only primary key columns and custom field columns. For
@@ -182,7 +182,7 @@ namespace AlneDex.Controllers {
 						.ToList();
 						
 					// Dates with no declared kind are serialized as UTC.
-					return Response(HttpStatusCode.OK, QuerySuccessful, query, serialization: new SerializationOptions()
+					return Response(HttpStatusCode.OK, QuerySuccessful, query, serializationOptions: new SerializationOptions()
 						{
 							DefaultDateTimeKind = System.DateTimeKind.Utc
 						});
@@ -258,7 +258,7 @@ namespace AlneDex.Controllers {
 				return Response (HttpStatusCode.BadRequest, ex.Message);
 			}
 	
-			return Response (HttpStatusCode.OK, QuerySuccessful, fields, serialization: new SerializationOptions() {DefaultDateTimeKind = System.DateTimeKind.Utc});
+			return Response (HttpStatusCode.OK, QuerySuccessful, fields, serializationOptions: new SerializationOptions() {DefaultDateTimeKind = System.DateTimeKind.Utc});
 		}
 
 
@@ -324,9 +324,9 @@ namespace AlneDex.Controllers {
 					
 					// No DataTable is requested here; dates are formatted with
 					// MapFormat.MIS_FORMAT instead.
-					var query = Query(APIsession, tableName, resultMapping, info: filter, dtFormat: MapFormat.MIS_FORMAT, queryOptions: data.QueryOptions);
+					var query = Query(APIsession, tableName, resultMapping, null, filters: filter, mapType: MapFormat.MIS_FORMAT, queryOptions: data.QueryOptions);
 
-					return Response(HttpStatusCode.OK, QuerySuccessful, query, serialization: new SerializationOptions()
+					return Response(HttpStatusCode.OK, QuerySuccessful, query, serializationOptions: new SerializationOptions()
 					{
 						DefaultDateTimeKind = System.DateTimeKind.Utc
 					});

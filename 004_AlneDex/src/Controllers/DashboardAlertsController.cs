@@ -833,7 +833,7 @@ namespace AlneDex.Controllers
                     // ordering by informational; OrderBy is stable, so errors with equal values
                     // keep their order. With no errors recorded, the response stays "Failure" with
                     // BadRequest.
-                    if (session.UpdateDashboardAlert(data.ID, data.IncludeInMultiChartView) == APISession.APIResult.Failure)
+                    if (session.UpdateDashboardAlert(data.ID, data.IncludeInMultiChartView) == APISession.APIResult.FAILURE)
                     {
                         if (session.Errors.Count > 0)
                             message = session.Errors.OrderBy(err => err.informational).First().message;
@@ -874,7 +874,7 @@ namespace AlneDex.Controllers
                     // Applies one IncludeInMultiChartView value to every alert in a single session
                     // call. Errors and success are reported the same way as in
                     // UpdateDashboardAlertRecord.
-                    if (session.UpdateAllDashboardAlerts(data.IncludeInMultiChartView) == APISession.APIResult.Failure)
+                    if (session.UpdateAllDashboardAlerts(data.IncludeInMultiChartView) == APISession.APIResult.FAILURE)
                     {
                         if (session.Errors.Count > 0)
                             message = session.Errors.OrderBy(err => err.informational).First().message;

@@ -17,6 +17,7 @@ using System.Net;
 using System.Net.Http;
 using System.Web.Http;
 using IxviLor.ClientGlobals;
+using IxviLor.Globals;
 using AlneDex.Filters;
 using AlneDex.Models;
 using AlneDex.Models.Errors;
@@ -213,7 +214,7 @@ namespace AlneDex.Controllers
             // The sign of the quantity, flipped when inverse is set, picks the expected type: qty
             // 5 with inverse false expects issue to sales, qty 5 with inverse true gives -5 and
             // expects return from sales, and qty 0 counts as issue.
-            gSLTransTypes expectedSLType = ((isReverse ? recordQty * -1 : recordQty) >= 0) ? gSLTransTypes.gSLTransTypesSalesIssueToSales : gSLTransTypes.gSLTransTypesSalesReturnFromSales;
+            gSLTransTypes expectedSLType = ((isReverse ? recordQty * -1 : recordQty) >= 0) ? gSLTransTypes.ItemToSales : gSLTransTypes.ItemFromSales;
 
             foreach (SLTInfo sltInfo in data.SerialLotList)
             {

@@ -11,6 +11,7 @@ using System.Net.Http;
 using System.Text;
 using Zebra.Sdk.Comm;
 using Zebra.Sdk.Printer;
+using MMConnectionDefinition = DordeDex.MMConnectionDefinition;
 using System.Web.Http;
 using System.Text.RegularExpressions;
 
@@ -560,7 +561,7 @@ namespace AlneDex.Controllers
             if (connexiDef != null)
             {
                 string zpl = PrepareZPL(data.LabelDefinition, null, false, true);
-                string url = string.Format("http://api.labelary.com/v1/printers/8dpmm/labels/{0}x{1}/0/", data.Width, data.Height);
+                string url = string.Format(System.Configuration.ConfigurationManager.AppSettings["LabelaryUrl"], data.Width, data.Height);
                 var zplBytes = System.Text.Encoding.UTF8.GetBytes(zpl);
                 using (var client = new HttpClient())
                 {
@@ -630,7 +631,7 @@ namespace AlneDex.Controllers
                 {
                     zpl = PrepareZPL(zpl, data, false, false);
                     var zplBytes = System.Text.Encoding.UTF8.GetBytes(zpl);
-                    string url = string.Format("http://api.labelary.com/v1/printers/8dpmm/labels/{0}x{1}/0/", width, height);
+                    string url = string.Format(System.Configuration.ConfigurationManager.AppSettings["LabelaryUrl"], width, height);
                     using (var client = new HttpClient())
                     {
                         var request = new HttpRequestMessage(HttpMethod.Post, url);

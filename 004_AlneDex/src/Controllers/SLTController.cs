@@ -15,6 +15,7 @@ using AlneDex.Models.Query;
 using AlneDex.Validation;
 using AlneDex.Validation.SLT;
 using IxviLor.ClientGlobals;
+using IxviLor.Globals;
 using DordeDex;
 using System;
 using System.Collections.Generic;
@@ -148,7 +149,7 @@ namespace AlneDex.Controllers
             // type returns an empty list.
             if (data.QueryOptions != null)
             {
-                var pageKey = data.QueryOptions.PageKeys;
+                dynamic pageKey = data.QueryOptions.PageKeys;
                 string id = pageKey != null ? pageKey.LotId : null;
                 response = PageResults(id, data.QueryOptions.PageSize, data.QueryOptions.PagingType, response);
             }
@@ -224,7 +225,7 @@ namespace AlneDex.Controllers
 
             if (data.QueryOptions != null)
             {
-                var pageKey = data.QueryOptions.PageKeys;
+                dynamic pageKey = data.QueryOptions.PageKeys;
                 string id = pageKey != null ? pageKey.LotId : null;
                 response = PageResults(id, data.QueryOptions.PageSize, data.QueryOptions.PagingType, response);
             }
@@ -353,7 +354,7 @@ namespace AlneDex.Controllers
 
             if (data.QueryOptions != null)
             {
-                var pageKey = data.QueryOptions.PageKeys;
+                dynamic pageKey = data.QueryOptions.PageKeys;
                 string id = pageKey != null ? pageKey.LotId : null;
                 response = PageResults(id, data.QueryOptions.PageSize, data.QueryOptions.PagingType, response);
             }

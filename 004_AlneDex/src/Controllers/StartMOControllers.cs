@@ -8,6 +8,7 @@
  * instead.
  */
 using IxviLor;
+using ClientGlobals = IxviLor.Globals;
 using DordeDex;
 using AlneDex.Filters;
 using AlneDex.Models;
@@ -150,7 +151,7 @@ namespace AlneDex.Controllers
                 // For these two accounting interfaces the transfer is not posted in-process. The
                 // request is wrapped as a queue message and sent through the connector, whose out
                 // parameters replace the status, message and bin list.
-                if (new[] { ClientGlobals.gAcctModules.dtccSoftware, ClientGlobals.gAcctModules.dtccSageCRE }.Contains(session.AccountingInterface))
+                if (new[] { ClientGlobals.gAcctModules.dtccSoftware, ClientGlobals.gAcctModules.dtccSageCRE }.Contains(session.AccountingInterface()))
                 {
                     Classes.TransferToSales.SendRequestThroughEXTAppConnector(
                         session,

@@ -68,7 +68,7 @@ namespace AlneDex.Controllers
             {
                 //if we're connected to AX7 then we need to send a request
                 //through the ExtAppConnector to AIF:
-                if(new IxviLor.ClientGlobals.gAcctModules[] { IxviLor.ClientGlobals.gAcctModules.AX7Integration, IxviLor.ClientGlobals.gAcctModules.DynamicsAX7 }.Contains(session.AccountingInterface))
+                if(new IxviLor.Globals.gAcctModules[] { IxviLor.Globals.gAcctModules.AX7Integration, IxviLor.Globals.gAcctModules.DynamicsAX7 }.Contains(session.AccountingInterface()))
                 {
                     // The out parameters overwrite the defaults and the list, so the helper alone
                     // decides the returned status, message and pairs; the definition is wrapped in

@@ -24,6 +24,7 @@ using DordeDex;
 using System.Collections;
 using AlneDex.Auth;
 using IxviLor.ClientGlobals;
+using IxviLor.Globals;
 using AlneDex.Classes;
 using System.Dynamic;
 
@@ -127,7 +128,7 @@ namespace AlneDex.Controllers
                 }
 
                 // The interfaces are listed in an array and tested with Enumerable.Contains.
-                if (System.Linq.Enumerable.Contains(new gAcctModules[] { gAcctModules.WMS, gAcctModules.WCS }, api.AccountingInterface))
+                if (System.Linq.Enumerable.Contains(new gAcctModules[] { gAcctModules.WMS, gAcctModules.WCS }, api.AccountingInterface()))
                 {
                     // The out parameters replace status, message and bin list outright, so
                     // BuildBinSLTResponse is not called on this path.

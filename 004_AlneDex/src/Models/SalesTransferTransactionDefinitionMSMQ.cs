@@ -1,5 +1,5 @@
 using DordeDex;
-using DordeDex.MI_IAPI;
+using static DordeDex.MI_IAPI;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel.DataAnnotations;

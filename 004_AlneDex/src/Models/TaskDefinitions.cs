@@ -9,6 +9,7 @@
  * SLTListDefintion and SLTAssignDefintion alike.
  */
 using IxviLor.ClientGlobals;
+using IxviLor.Globals;
 using DordeDex;
 using AlneDex.Models.Query;
 using Newtonsoft.Json;

@@ -21,7 +21,7 @@ namespace AlneDex.Controllers.MasterFiles
         [Route("api/PI/"), HttpPut()]
         public HttpResponseMessage CreatePIRecord([FromBody] GenericEntityDefinition data)
         {
-            var r = data.Record;
+            var r = (System.Collections.Generic.IDictionary<string, object>)data.Record;
             if(!r.ContainsKey("ID")|| string.IsNullOrWhiteSpace(r["ID"].ToString()))
             {
                 var msg = "Failure";
