@@ -259,7 +259,7 @@ namespace MMWebAppConnector
 
                                         // Execute the requested action
                                         var res = new List<AlneDex.Models.SerializableExpandoObject>();
-                                        APISession.APIResult result = APISession.APIResult.Error;
+                                        APISession.APIResult result = APISession.APIResult.ERROR;
                                         string transactionJob;
                                         // The first non-null identifier decides the transfer kind,
                                         // checked in the order item, work order, manufacturing
@@ -290,7 +290,7 @@ namespace MMWebAppConnector
                                         }
                                         
                                         string strBinSLTResponse = "";
-                                        if (result == APISession.APIResult.Error)
+                                        if (result == APISession.APIResult.ERROR)
                                         {
                                             if (api.Errors.Count > 0)
                                             {
