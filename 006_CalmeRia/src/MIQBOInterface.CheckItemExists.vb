@@ -1,4 +1,4 @@
-' CheckItemExists, which the base class declares MustOverride and the QBO connector lacked.
+' CheckItemExists, which the base class declares MustOverride.
 Partial Public Class MIQBOInterface
     Inherits MIAccountingInterface
 

@@ -1,5 +1,5 @@
-' AddLedgerEntriesFromDS, which the base class declares MustOverride and the Accpac connector
-' lacked. Like this connector's AddLedgerEntry, it posts nothing and returns the error table.
+' AddLedgerEntriesFromDS, which the base class declares MustOverride. Like this connector's
+' AddLedgerEntry, it posts nothing and returns the error table.
 Partial Public Class MISAEInterface
     Inherits MIAccountingInterface
 

@@ -11,7 +11,6 @@ End Enum
 
 Public Enum MISPTFileTypes
     eTextFormat = 0
-    eXMLFormat = 1
 End Enum
 
 Public Enum PeachtreeXMLExportType

@@ -3,12 +3,10 @@
 Partial Class MIAccountingItemFinder
 
     Public Enum FinderMODE
-        fmSelectItem = 0
         fmPickItems = 1
     End Enum
 
     Public Enum ItemFinderMode
-        [Select] = 0
         Import = 1
     End Enum
 

@@ -325,7 +325,7 @@ Public Class APISession
 End Class
 
 ''' <summary>
-''' The members of the later revision that 004 and 012 call and this class lacked: the result
+''' The members of the later revision that 004 and 012 call: the result
 ''' enum, the bin and serial/lot prompts, and the generic table calls on a mapping.
 ''' </summary>
 Partial Public Class MI_IAPI

@@ -3,17 +3,15 @@
 // writes it into the wsse:Security header.
 using System;
 using System.Security.Cryptography;
-using System.Text;
 using System.Xml;
 using Microsoft.Web.Services3.Design;
 
 namespace Microsoft.Web.Services3.Security.Tokens
 {
-    /// <summary>How the password travels: not at all, as a digest, or as plain text.</summary>
+    /// <summary>How the password travels: not at all, or as plain text.</summary>
     public enum PasswordOption
     {
         SendNone,
-        SendHashed,
         SendPlainText,
     }
 
@@ -59,8 +57,8 @@ namespace Microsoft.Web.Services3.Security.Tokens
         public DateTime Created { get; private set; }
 
         /// <summary>
-        /// wsse:UsernameToken with Username, the Password as the option says (PasswordDigest is
-        /// Base64(SHA-1(nonce + created + password))), Nonce and wsu:Created.
+        /// wsse:UsernameToken with Username, the Password in plain text unless the option is
+        /// SendNone, Nonce and wsu:Created.
         /// </summary>
         public override XmlElement GetXml(XmlDocument document)
         {
@@ -73,22 +71,8 @@ namespace Microsoft.Web.Services3.Security.Tokens
             AppendText(token, "wsse", "Username", wsse, Username);
             if (PasswordOption != PasswordOption.SendNone)
             {
-                string value = Password;
-                string type = "#PasswordText";
-                if (PasswordOption == PasswordOption.SendHashed)
-                {
-                    byte[] text = Encoding.UTF8.GetBytes(created + Password);
-                    byte[] input = new byte[nonce.Length + text.Length];
-                    nonce.CopyTo(input, 0);
-                    text.CopyTo(input, nonce.Length);
-                    using (var sha1 = SHA1.Create())
-                    {
-                        value = Convert.ToBase64String(sha1.ComputeHash(input));
-                    }
-                    type = "#PasswordDigest";
-                }
-                XmlElement password = AppendText(token, "wsse", "Password", wsse, value);
-                password.SetAttribute("Type", ProfileNamespace + type);
+                XmlElement password = AppendText(token, "wsse", "Password", wsse, Password);
+                password.SetAttribute("Type", ProfileNamespace + "#PasswordText");
             }
             AppendText(token, "wsse", "Nonce", wsse, Convert.ToBase64String(nonce));
             AppendText(token, "wsu", "Created", UtilityNamespace, created);

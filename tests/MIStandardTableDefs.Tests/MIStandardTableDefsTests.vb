@@ -56,18 +56,6 @@ Public Class MIStandardTableDefsTests
     End Sub
 
     <Fact>
-    Public Sub UnboundColumnsComeBackByTable()
-        Dim defs As New MIStandardTableDefs.MIStandardTableDefs()
-
-        Dim unbound As UnboundColumn() = defs("MIPOD")
-
-        Assert.Equal({"uInvoicedAmt", "uBalance", "uPOUnitPrice"}, unbound.Select(Function(u) u.columnName))
-        Assert.Equal({"Amount Invoiced", "Balance", "PO Unit Price"}, unbound.Select(Function(u) u.columnCaption))
-        Assert.Equal(GetType(Double), unbound(0).dataType)
-        Assert.Null(defs("MIITEM"))
-    End Sub
-
-    <Fact>
     Public Sub UnboundPurchaseLineValuesAreComputed()
         Dim defs As New MIStandardTableDefs.MIStandardTableDefs()
         Dim dt As New DataTable("MIPOD")

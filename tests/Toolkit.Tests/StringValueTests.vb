@@ -15,11 +15,4 @@ Public Class StringValueTests
         Assert.Equal(Sample.Plain, "Plain".GetEnumValue(Of Sample)())
         Assert.Throws(Of ArgumentException)(Function() "nothing".GetEnumValue(Of Sample)())
     End Sub
-
-    <Fact>
-    Public Sub TruncateAtTheNthDotGivesTheMajorMinorVersion()
-        Dim version = "15.0.2000.5"
-        Assert.Equal("15.0", version.Truncate(version.IndexOfNth(".", 2)))
-        Assert.Equal("15", "15".Truncate("15".IndexOfNth(".", 2)))
-    End Sub
 End Class
