@@ -1,16 +1,15 @@
 Imports System.Xml.Linq
 
 ''' <summary>
-''' The item warehouse rows that match a query, pageSize at a time; ReadMore("ITEMWAREHOUSEINFO")
-''' fetches the next page.
+''' A readByQuery that asks for pageSize rows at a time; ReadMore fetches the next page.
 ''' </summary>
-Public Class ReadItemWarehouseInfoByQuery
+Public MustInherit Class ReadObjectByQueryPaged
     Inherits ReadObjectByQuery
 
     Private _pageSize As Integer
 
-    Public Sub New(ByVal query As String, ByVal pageSize As Integer)
-        MyBase.New("ITEMWAREHOUSEINFO", query)
+    Protected Sub New(ByVal objectName As String, ByVal query As String, ByVal pageSize As Integer)
+        MyBase.New(objectName, query)
         _pageSize = pageSize
     End Sub
 
@@ -22,24 +21,27 @@ Public Class ReadItemWarehouseInfoByQuery
 End Class
 
 ''' <summary>
+''' The item warehouse rows that match a query, pageSize at a time; ReadMore("ITEMWAREHOUSEINFO")
+''' fetches the next page.
+''' </summary>
+Public Class ReadItemWarehouseInfoByQuery
+    Inherits ReadObjectByQueryPaged
+
+    Public Sub New(ByVal query As String, ByVal pageSize As Integer)
+        MyBase.New("ITEMWAREHOUSEINFO", query, pageSize)
+    End Sub
+End Class
+
+''' <summary>
 ''' The order entry document lines that match a query, pageSize at a time;
 ''' ReadMore("SODOCUMENTENTRY") fetches the next page.
 ''' </summary>
 Public Class ReadOrderEntryTransactionLinesByQuery
-    Inherits ReadObjectByQuery
-
-    Private _pageSize As Integer
+    Inherits ReadObjectByQueryPaged
 
     Public Sub New(ByVal query As String, ByVal pageSize As Integer)
-        MyBase.New("SODOCUMENTENTRY", query)
-        _pageSize = pageSize
+        MyBase.New("SODOCUMENTENTRY", query, pageSize)
     End Sub
-
-    Public Overrides Function GetFunction() As XElement
-        Dim request = MyBase.GetFunction()
-        request.Add(<pagesize><%= _pageSize %></pagesize>)
-        Return request
-    End Function
 End Class
 
 ''' <summary>
