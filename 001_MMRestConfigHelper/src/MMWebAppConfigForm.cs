@@ -1,8 +1,9 @@
 /*
  * Settings form of the configuration helper. It edits the IxviLor server address (appSettings key
  * MMUrl, read by AlneDex.Helper.GetMMUrl and by GarviRex) in the web.config that stands in this
- * program's folder, the extension's root, and in bin\MMWebAppConnector.exe.config when the
- * connector is installed there, as the connector reads the key from its own config.
+ * program's folder, the extension's root, and in bin\MMWebAppConnector.exe.config and
+ * bin\AlneDex.exe.config when the connector and the self-hosted REST service are installed there,
+ * as each reads the key from its own config.
  * Save writes the value and closes the form; Cancel closes it unchanged.
  */
 using System;
@@ -17,6 +18,7 @@ namespace MMRestConfigHelper
         private const string MMUrlKey = "MMUrl";
         private readonly string configPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "web.config");
         private readonly string connectorConfigPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "bin", "MMWebAppConnector.exe.config");
+        private readonly string serviceConfigPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "bin", "AlneDex.exe.config");
         private readonly TextBox mmUrlTextBox = new TextBox { Left = 12, Top = 30, Width = 360 };
 
         // The tray menu opens the form beside the notify icon with showInTaskbar false.
@@ -55,6 +57,8 @@ namespace MMRestConfigHelper
                 SaveMMUrl(configPath);
                 if (File.Exists(connectorConfigPath))
                     SaveMMUrl(connectorConfigPath);
+                if (File.Exists(serviceConfigPath))
+                    SaveMMUrl(serviceConfigPath);
             }
             catch (Exception ex)
             {

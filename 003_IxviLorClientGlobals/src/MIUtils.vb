@@ -709,7 +709,7 @@ Public Class MIUtils
                 Throw New FormatException()
             End If
 
-        ElseIf Not Regex.IsMatch(filePath, "([\\.]{1,2})([^/:\*\?<>\|]+\.\w{2,6})|([A-Za-z]:\\[^/:\*\?<>\|]+\.\w{2,6})|(\\{2}[^/:\*\?<>\|]+\.\w{2,6})") Then
+        ElseIf Not Regex.IsMatch(filePath, "([\\.]{1,2})([^/:\*\?<>\|]+\.\w{2,6})|([A-Za-z]:\\[^/:\*\?<>\|]+\.\w{2,6})|(\\{2}[^/:\*\?<>\|]+\.\w{2,6})") AndAlso Not (Path.DirectorySeparatorChar = "/"c AndAlso Path.IsPathRooted(filePath)) Then
             Throw New FormatException()
         End If
 

@@ -10,8 +10,8 @@ namespace MMRestConfigHelper.Tests
     public class ConfigurationMenuTests
     {
         // The tray's Configuration item opens the form on the web.config beside the program; Save
-        // writes the edited server URL back, keeps the file's other sections, and adds the key to
-        // the connector's config in bin.
+        // writes the edited server URL back, keeps the file's other sections, adds the key to the
+        // connector's config in bin and sets it in the self-hosted REST service's config there.
         [Fact]
         public void ConfigurationMenuEditsMMUrlInWebConfig()
         {
@@ -23,6 +23,9 @@ namespace MMRestConfigHelper.Tests
             string connectorPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "bin", "MMWebAppConnector.exe.config");
             Directory.CreateDirectory(Path.GetDirectoryName(connectorPath));
             File.WriteAllText(connectorPath, "<?xml version=\"1.0\" encoding=\"utf-8\"?><configuration />");
+            string servicePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "bin", "AlneDex.exe.config");
+            File.WriteAllText(servicePath, "<?xml version=\"1.0\" encoding=\"utf-8\"?><configuration>" +
+                "<appSettings><add key=\"MMUrl\" value=\"http://old/\" /></appSettings></configuration>");
             var context = new MyCustomApplicationContext();
             var trayIcon = (NotifyIcon)typeof(MyCustomApplicationContext)
                 .GetField("trayIcon", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(context);
@@ -47,6 +50,7 @@ namespace MMRestConfigHelper.Tests
             Assert.Contains("value=\"http://localhost:8080/\"", saved);
             Assert.Contains("<handlers />", saved);
             Assert.Contains("key=\"MMUrl\" value=\"http://localhost:8080/\"", File.ReadAllText(connectorPath));
+            Assert.Contains("key=\"MMUrl\" value=\"http://localhost:8080/\"", File.ReadAllText(servicePath));
         }
     }
 }

@@ -58,9 +58,11 @@ namespace MMWebAppConnector
 
         /// <summary>
         /// Lives under the shared Common Documents folder, so every Windows user of the machine
-        /// writes to the same log files.
+        /// writes to the same log files; where the platform has no such folder (Mono), under the
+        /// shared application data folder.
         /// </summary>
-        private string _logFolderPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), @"IxviLor\IxviLorWebApp\MMEXTAppConnector\Logs");
+        private string _logFolderPath = Path.Combine(new[] { Environment.SpecialFolder.CommonDocuments, Environment.SpecialFolder.CommonApplicationData }
+            .Select(f => Environment.GetFolderPath(f)).First(f => f != ""), @"IxviLor\IxviLorWebApp\MMEXTAppConnector\Logs");
 
         /// <summary>
         /// isMinimized is kept until Form1_Shown, because minimizing before the form is shown would
@@ -216,8 +218,10 @@ namespace MMWebAppConnector
             string jobResult = "Failure";
             HttpStatusCode httpStatus = HttpStatusCode.BadRequest;
             // Null when no installed service is named MSMQ, which leads to the not-installed
-            // branch below.
-            using (ServiceController serviceController = ServiceController.GetServices().ToList().Find(o => o.ServiceName == "MSMQ"))
+            // branch below; a platform without a service manager (Mono) has no such service.
+            ServiceController[] services;
+            try { services = ServiceController.GetServices(); } catch (NotImplementedException) { services = new ServiceController[0]; }
+            using (ServiceController serviceController = services.ToList().Find(o => o.ServiceName == "MSMQ"))
             {
                 if (serviceController != null)
                 {
@@ -543,8 +547,8 @@ namespace MMWebAppConnector
                         // Ignore optional ("-autoStart") parameter - located at the end of the key's value
                         int optionalParamLocation = keyvalue.LastIndexOf("-autoStart");
                         // The stored value is the executable path followed by " -autoStart", so
-                        // cutting at that suffix leaves the path to check.
-                        keyvalue = keyvalue.Substring(0, optionalParamLocation);
+                        // cutting at that suffix and the space before it leaves the path to check.
+                        keyvalue = keyvalue.Substring(0, optionalParamLocation).Trim();
                         // Reported as enabled only if the registered executable still exists, so a
                         // moved or removed install shows as off; any error also leaves it false.
                         enabled = File.Exists(keyvalue);    // Check if the application still exists in the same location as the registry key
