@@ -82,9 +82,13 @@ Public Class MISettings
                 If Not String.IsNullOrWhiteSpace(configPath) AndAlso File.Exists(configPath) Then
                     ' Adds an allow rule giving the local Users group FullControl so that accounts
                     ' other than the one that created the file can rewrite it.
-                    Dim IxviLorFileSecurity As FileSecurity = File.GetAccessControl(configPath)
-                    IxviLorFileSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule("Users", FileSystemRights.FullControl, AccessControlType.Allow))
-                    File.SetAccessControl(configPath, IxviLorFileSecurity)
+                    ' Where the platform has no file ACLs (Mono) the rule is skipped and the file still loads.
+                    Try
+                        Dim IxviLorFileSecurity As FileSecurity = File.GetAccessControl(configPath)
+                        IxviLorFileSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule("Users", FileSystemRights.FullControl, AccessControlType.Allow))
+                        File.SetAccessControl(configPath, IxviLorFileSecurity)
+                    Catch ex As PlatformNotSupportedException
+                    End Try
                 Else
                     ' Reached only if the file just written cannot be found; the method then ends
                     ' without loading anything.

@@ -39,6 +39,7 @@ Public Class MIProcessManager
                     objInfo.ProcessCanceled = False     ' now we can add him again as being a new process
                     objInfo.Percents = 0
                     objInfo.InfoMsg = ""
+                    objInfo.Result = Nothing
                     ProcessList.Add(strName, objInfo)
                     Return True
                 End If
@@ -168,6 +169,18 @@ Public Class MIProcessManager
             Return CType(ProcessList(strName), AsynHolder).Result
         End SyncLock
     End Function
+
+    ''' <summary>
+    ''' Keeps the DataSet a job left when it ended (011 Source.SrcLocalProcess) for GetProcessResult.
+    ''' The entry counts as ended, like a cancelled one, so AddName can start the name again.
+    ''' </summary>
+    Public Shared Sub SetProcessResult(ByVal strName As String, ByVal result As System.Data.DataSet)
+        If String.IsNullOrEmpty(strName) Then Exit Sub
+        If ProcessList Is Nothing Then ProcessList = New Hashtable
+        SyncLock ProcessList
+            ProcessList(strName) = New AsynHolder With {.ProcessCanceled = True, .InfoMsg = "", .Result = result}
+        End SyncLock
+    End Sub
 
     Public Shared Function GetInfoMsg(ByVal strName As String) As String
         If String.IsNullOrEmpty(strName) Then

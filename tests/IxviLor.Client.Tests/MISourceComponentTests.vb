@@ -73,7 +73,7 @@ Public Class MISourceComponentTests
     End Function
 
     <Fact>
-    Public Sub RemoteReadSendsTokenAndTablesAndFillsDS()
+    Public Sub RemoteReadSendsTablesAndFillsDS()
         Dim url As String = UnusedUrl()
         Dim items As New DataSet()
         items.Tables.Add("MIITEM").Columns.Add("itemId", GetType(String))
@@ -88,11 +88,7 @@ Public Class MISourceComponentTests
 
             Dim request As XmlDocument = server.Result
             Dim ns As New XmlNamespaceManager(request.NameTable)
-            ns.AddNamespace("wsse", "http://docs.oasis-open.org/wss/2004/01/oasis-200401-wss-wssecurity-secext-1.0.xsd")
             ns.AddNamespace("mi", ServiceNs)
-            Dim token As XmlNode = request.SelectSingleNode("//wsse:Security/wsse:UsernameToken", ns)
-            Assert.StartsWith("bob|ACME|ENG|MILANG|0A0B0C0D0E0F|", token.SelectSingleNode("wsse:Username", ns).InnerText)
-            Assert.Equal("secret", token.SelectSingleNode("wsse:Password", ns).InnerText)
             Dim infoXml As Byte() = Convert.FromBase64String(request.SelectSingleNode("//mi:ReadData/mi:InfoList", ns).InnerText)
             Dim tables = CType(New XmlSerializer(GetType(InfoTable())).Deserialize(New MemoryStream(infoXml)), InfoTable())
             Assert.Equal("MIITEM", tables.Single().TableName)
@@ -113,15 +109,41 @@ Public Class MISourceComponentTests
     End Sub
 
     <Fact>
-    Public Sub LocalReadReachesServerSource()
+    Public Sub RemoteProcessPutsTheAnswerInProcDSAndDSAndItsErrorsInErrorTable()
+        Dim url As String = UnusedUrl()
+        Dim reply As New DataSet()
+        reply.Tables.Add("MIITEM").Columns.Add("itemId", GetType(String))
+        reply.Tables("MIITEM").Rows.Add("WIDGET-2")
+        Dim serverError As New IxviLor.Server.MIError()
+        serverError.InsertErrRow(1, "MIITEM", "", "", "Stock is short")
+        reply.Tables.Add(serverError.errTable)
+        Using listener As New HttpListener()
+            listener.Prefixes.Add(url)
+            listener.Start()
+            Dim server As Task(Of XmlDocument) = Task.Run(Function() Answer(listener.GetContext(), reply))
+            Dim component As MISourceComponent = NewComponent(url)
+            component.CreateDesignerDS()
+            component.DS.Tables("MIITEM").Rows.Add("OLD-1")
+
+            component.ProcessTable("MIITEM", ClearTables:=True)
+
+            Assert.Equal("ProcessTable", server.Result.SelectSingleNode("/*/*[local-name()='Body']/*").LocalName)
+            Assert.Equal("WIDGET-2", component.ProcDS.Tables("MIITEM").Rows(0)("itemId"))
+            Assert.Equal({"WIDGET-2"}, component.DS.Tables("MIITEM").Rows.Cast(Of DataRow).Select(Function(r) r("itemId")))
+            Assert.Equal("Stock is short", component.ErrorTable.Rows.Cast(Of DataRow).Single()("ERRMSG"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LocalReadReportsSourcesLoadError()
         Dim component As MISourceComponent = NewComponent("[LOCAL]")
 
-        component.CreateDataSet(silent:=True)
+        component.GetFirst("MIITEM")
 
-        ' Source looks for MIITEM's class in IxviLor.TblSpecificClasses, the application
-        ' server's assembly, which is not here: its error comes back as the read's Errors table.
+        ' The user check goes to Source, which looks for the user manager's class in
+        ' IxviLor.TblSpecificClasses, the application server's assembly, which is not here.
         Dim errorRow As DataRow = component.ErrorTable.Rows(0)
-        Assert.Equal("MIITEM", errorRow("TABLE"))
+        Assert.Equal("MIUSERMANAGER", errorRow("TABLE"))
         Assert.Contains("IxviLor.TblSpecificClasses", CStr(errorRow("ERRMSG")))
     End Sub
 

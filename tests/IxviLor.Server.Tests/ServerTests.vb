@@ -67,7 +67,7 @@ Public Class ServerTests
     End Sub
 
     <Fact>
-    Public Sub SourceReadOfATableWhoseClassCannotBeLoadedReturnsTheLoadError()
+    Public Sub SourceCallsOnATableWhoseClassCannotBeLoadedReturnTheLoadError()
         LogIn("CO1")
         Dim info As New gInfoTable With {.TableName = "miitem"}
         Dim source As New Source(New Object() {info})
@@ -80,6 +80,11 @@ Public Class ServerTests
 
         Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Function() source.SrcGetRowCount("MIITEM", Nothing))
         Assert.Equal("Problem accessing MIITEM", ex.Message)
+
+        ' A background job adds the class error to the load error and leaves its result for the client.
+        Dim job As DataSet = source.SrcLocalProcess(New DataSet(), "MIITEM", 2, Nothing, Token("CO1"))
+        Assert.Contains("Problem accessing table MIITEM: its class could not be created. ", ErrorMessages(job))
+        Assert.Same(job, MIProcessManager.GetProcessResult("CO1|ADMIN|MIITEM2"))
     End Sub
 
 End Class

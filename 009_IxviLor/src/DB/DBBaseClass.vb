@@ -514,7 +514,7 @@ Public Class DBBaseClass
 					Dim args(0) As String
 					args(0) = e.Row.Table.TableName
 					' The message template is filled with the table name as its only argument.
-					sBuf = error1.BuildErrMsg(sBuf, args)
+					sBuf = error1.BuildErrMsg(sBuf, args, False)
 
 					'insert error code
 					error1.InsertErrRow(0, e.Row.Table.TableName, "", _
@@ -542,7 +542,7 @@ Public Class DBBaseClass
 
 				Dim iBuf As String
 
-				iBuf = error1.BuildErrMsg(sBuf, Nothing)
+				iBuf = error1.BuildErrMsg(sBuf, Nothing, False)
 				s = GetTableFriendlyNm(e.Row.Table.TableName)
 
 				error1.InsertErrRow(3, e.Row.Table.TableName, s, _

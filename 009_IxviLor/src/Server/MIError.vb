@@ -62,17 +62,19 @@ Namespace Server
         ''' As above, with the message given as a key and its arguments (see BuildErrMsg).
         ''' </summary>
         Public Sub InsertErrRow(ByVal priority As Integer, ByVal table As String, ByVal friendlyName As String, ByVal friendlyKey As String, ByVal msgKey As String, ByVal args() As String, Optional ByVal errCode As Integer = 0, Optional ByVal exceptionMsg As String = Nothing)
-            InsertErrRow(priority, table, friendlyName, friendlyKey, BuildErrMsg(msgKey, args), errCode, exceptionMsg)
+            InsertErrRow(priority, table, friendlyName, friendlyKey, BuildErrMsg(msgKey, args, False), errCode, exceptionMsg)
         End Sub
 
         ''' <summary>
         ''' The message for a key such as "err.delete" from this class's resources, its {0}.. places
-        ''' filled with args; a key without a message is returned as given.
+        ''' filled with args; a key without a message is returned as given. With addRow (011 Source
+        ''' calls it so) the message is also added as an error row of priority 0.
         ''' </summary>
-        Public Function BuildErrMsg(ByVal msgKey As String, ByVal args() As String) As String
-            Dim template As String = If(mMessages.GetString(If(msgKey, "")), msgKey)
-            If args Is Nothing OrElse template Is Nothing Then Return template
-            Return String.Format(template, args)
+        Public Function BuildErrMsg(ByVal msgKey As String, ByVal args() As String, Optional ByVal addRow As Boolean = True) As String
+            Dim msg As String = If(mMessages.GetString(If(msgKey, "")), msgKey)
+            If args IsNot Nothing AndAlso msg IsNot Nothing Then msg = String.Format(msg, args)
+            If addRow Then InsertErrRow(0, "", "", "", msg)
+            Return msg
         End Function
 
     End Class

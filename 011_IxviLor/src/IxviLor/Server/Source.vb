@@ -429,6 +429,8 @@ Namespace IxviLor.Server
 
             Dim retDs As DataSet
             retDs = SrcProcess(ds, tblname, op, rowKey)
+            'a background job (strInfo given) leaves its result for the client's GetProcessResults
+            If Not (strInfo Is Nothing) Then MIProcessManager.SetProcessResult(mSession.sOrgId.Trim & "|" & mSession.sUserId.Trim & "|" & tblname & op, retDs)
             Return retDs
 
         End Function

@@ -646,8 +646,8 @@ Partial Public Class MISourceComponent
                 Dim ser As Byte() = SerializeParam(GetArray)
                 tCount = SProxy.GetRowsCount(ser, TableName, filter)
             Else
-                ' In local mode a non-empty active-user error returns 0 without recording any
-                ' error row.
+                ' In local mode a non-empty active-user error returns 0; ErrorTable gets Source's
+                ' error rows when Source could not answer.
                 Dim err As String = CheckActiveUser()
                 If Not err = "" Then
                     Return tCount

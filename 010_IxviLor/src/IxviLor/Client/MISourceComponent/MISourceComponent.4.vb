@@ -89,8 +89,8 @@ Namespace IxviLor.Client.MISourceComponent
           ser = SerializeParam(tableArray)
           DS = SProxy.ReadData(ser, False)
         Else
-          ' A non-empty result from CheckActiveUser ends the call quietly: nothing is sent, no
-          ' error row is inserted and the datasets are untouched.
+          ' A non-empty result from CheckActiveUser ends the call: nothing is sent, the datasets
+          ' are untouched, and ErrorTable gets Source's error rows when Source could not answer.
           If CheckActiveUser() <> "" Then Exit Sub
           DS = (New Server.Source(tableArray)).SrcRead(False)
         End If

@@ -171,7 +171,7 @@ Partial Public Class MISourceComponent
 					Dim mySource As New IxviLor.Server.Source(Me.GetArray)
 					Dim holdAcc As Integer
 					holdAcc = MISession.getCurrentSession().SysAccess
-					MISession.getCurrentSession().SysAccess = IxviLor.Globals.gSysAccess.SPECIAL ' msPrivileged
+					MISession.getCurrentSession().SysAccess = IxviLor.Globals.gSysAccess.INTEGRITY ' msPrivileged: 101, DBBaseClass's data-import logging
 					retDs = mySource.SrcUpdate(DS.Copy, True)
 					MISession.getCurrentSession().SysAccess = holdAcc
 				End If
@@ -484,9 +484,11 @@ Partial Public Class MISourceComponent
 
 	''' <summary>
 	''' Used for both waiting and background results. It clears row errors in the returned set,
-	''' logging any failure instead of throwing it. Then, whatever happened, it marks the job
-	''' complete, turns AllowEvents back on and raises ProcessFinalized. If splitDs is Nothing, the
-	''' loop fails and is logged as a code 0 error row, and the event still fires.
+	''' which becomes ProcDS; its "Errors" table becomes ErrorTable and its other tables are merged
+	''' into DS (each cleared first when ProcessTable was asked to clear tables). A failure is
+	''' logged instead of thrown. Then, whatever happened, it marks the job complete, turns
+	''' AllowEvents back on and raises ProcessFinalized. If splitDs is Nothing, the loop fails and
+	''' is logged as a code 0 error row, and the event still fires.
 	''' </summary>
 	Public Sub FinalizeProcess(ByVal splitDs As DataSet, ByVal isRemoteAsync As Boolean)
 
@@ -498,6 +500,12 @@ Partial Public Class MISourceComponent
 
 
 				Dim RowsInError() As DataRow
+				ProcDS = splitDs
+				ErrorTable.Clear()
+				If splitDs.Tables.Contains("Errors") Then
+					ErrorTable = splitDs.Tables("Errors")
+					splitDs.Tables.Remove("Errors")
+				End If
 				For Each dt As DataTable In splitDs.Tables
 					If dt.HasErrors Then
 						RowsInError = dt.GetErrors
@@ -505,7 +513,9 @@ Partial Public Class MISourceComponent
 							RowsInError(ctr).ClearErrors()
 						Next
 					End If
+					If UpdateOnForm AndAlso mClearTables AndAlso DS.Tables.Contains(dt.TableName) Then DS.Tables(dt.TableName).Clear()
 				Next
+				If UpdateOnForm Then DS.Merge(splitDs)
 			End Sub)
 
 		RemoteProcessIsCompleted = True

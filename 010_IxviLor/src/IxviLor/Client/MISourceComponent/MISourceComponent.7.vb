@@ -207,7 +207,7 @@ Namespace IxviLor.Client.MISourceComponent
         ''' <summary>
         ''' Returns True only when the lock call reports success. In local mode the lock is
         ''' attempted only when CheckActiveUser returns "", and any other reply returns False
-        ''' without adding an error row.
+        ''' (with Source's error rows in ErrorTable when Source could not answer).
         ''' </summary>
         Public Function LockDB(ByVal strOrgId As String, ByVal strUserId As String) As Boolean
             Dim bResult As Boolean = False
@@ -408,8 +408,9 @@ Namespace IxviLor.Client.MISourceComponent
                     ' directly invoke Server DLL here
                     ' if ProcessUserResource returns an empty string then no process is using the DB
                     If (CheckActiveUser() <> "") Then
-                        ' Another user or process is active: nothing runs, no error row is added,
-                        ' and RemoteProcessIsCompleted keeps its previous value.
+                        ' Another user or process is active: nothing runs (Source's error rows go to
+                        ' ErrorTable when Source could not answer), and RemoteProcessIsCompleted keeps
+                        ' its previous value.
                         Return
                     End If
 

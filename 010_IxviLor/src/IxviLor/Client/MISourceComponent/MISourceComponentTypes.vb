@@ -33,14 +33,16 @@ Namespace IxviLor.Client.MISourceComponent
         ''' Local mode's check, before each call, that the session's user is still logged on (as
         ''' the web service checks the token of each call): "" when the call may go on, else the
         ''' error code text. The user manager's operation is the one the login uses: 0 for the
-        ''' system database, 8 for a company.
+        ''' system database, 8 for a company. When Source cannot answer, its error rows go to ErrorTable.
         ''' </summary>
         Private Function CheckActiveUser() As String
             Dim session As IxviLor.Globals.MISession = IxviLor.Globals.MISession.getCurrentSession()
             If session Is Nothing Then Return "MISYSer" & CStr(IxviLor.Globals.gSrcCompErrors.unauthorizedUser)
             Dim orgId As String = session.sOrgId.Trim
             Dim argMac() As Object = {orgId & "|" & session.sUserId.Trim, If(session.ClientMAC, "")}
-            If CBool(SrcProcessUserResource("MIUSERMANAGER", If(orgId = "MISBMM64", 0, 8), argMac)) Then Return ""
+            Dim active As Object = SrcProcessUserResource("MIUSERMANAGER", If(orgId = "MISBMM64", 0, 8), argMac)
+            If active Is Nothing Then ErrorTable.Merge(IxviLor.Server.MIError.getmError().errTable)
+            If CBool(active) Then Return ""
             Return "MISYSer" & CStr(IxviLor.Globals.gSrcCompErrors.inactiveUser)
         End Function
 
