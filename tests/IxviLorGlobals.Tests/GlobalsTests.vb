@@ -5,23 +5,34 @@ Imports Xunit
 
 Public Class GlobalsTests
 
+    ''' <summary>Runs in an application domain of its own, where MISettings starts afresh.</summary>
+    Private Shared Sub SetReadAndRemoveOnAFirstRun()
+        MISettings.SetValue(MISettings.SettingName.Value98, "first")
+        MISettings.SetValue(MISettings.SettingName.Value98, "second")
+        AppDomain.CurrentDomain.SetData("read", MISettings.GetValue(MISettings.SettingName.Value98))
+        AppDomain.CurrentDomain.SetData("saved", File.ReadAllText(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "MIConfig", "MIConfig_6.4.xml")))
+        MISettings.RemoveSetting(MISettings.SettingName.Value98)
+        AppDomain.CurrentDomain.SetData("removed", MISettings.GetValue(MISettings.SettingName.Value98))
+    End Sub
+
     <Fact>
-    Public Sub MISettingsWritesASettingToItsConfigFileAndReadsItBack()
-        ' The versioned read reloads MIConfig_6.4.xml: on a first run under Mono the Users rule
-        ' that the created file gets is not supported, and the first load is skipped.
-        MISettings.GetValue(MISettings.SettingName.Value98, "6.4")
+    Public Sub MISettingsWritesASettingToTheConfigFileItCreatesAndReadsItBack()
+        ' The run that finds no MIConfig_6.4.xml creates it; the file of this machine is put back.
         Dim configPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "MIConfig", "MIConfig_6.4.xml")
+        Dim kept As Byte() = If(File.Exists(configPath), File.ReadAllBytes(configPath), Nothing)
+        File.Delete(configPath)
+        Dim firstRun As AppDomain = AppDomain.CreateDomain("FirstRun", Nothing, AppDomain.CurrentDomain.SetupInformation)
         Try
-            MISettings.SetValue(MISettings.SettingName.Value98, "first")
-            MISettings.SetValue(MISettings.SettingName.Value98, "second")
-            Assert.Equal("second", MISettings.GetValue(MISettings.SettingName.Value98))
-            Dim saved = XDocument.Load(configPath).Descendants("Setting").Single(Function(s) s.Element("name").Value = "Value98")
+            firstRun.DoCallBack(AddressOf SetReadAndRemoveOnAFirstRun)
+            Assert.Equal("second", firstRun.GetData("read"))
+            Dim saved = XDocument.Parse(CStr(firstRun.GetData("saved"))).Descendants("Setting").Single(Function(s) s.Element("name").Value = "Value98")
             Assert.Equal("second", saved.Element("value").Value)
             Assert.EndsWith("previous value: first", saved.Element("lastUpdated").Value)
+            Assert.Null(firstRun.GetData("removed"))
         Finally
-            MISettings.RemoveSetting(MISettings.SettingName.Value98)
+            AppDomain.Unload(firstRun)
+            If kept IsNot Nothing Then File.WriteAllBytes(configPath, kept)
         End Try
-        Assert.Null(MISettings.GetValue(MISettings.SettingName.Value98))
     End Sub
 
     <Fact>
