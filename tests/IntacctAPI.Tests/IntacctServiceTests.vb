@@ -124,7 +124,7 @@ Public Class IntacctServiceTests
                              </sodocumententry></SODOCUMENTENTRIES>
                          </SODOCUMENT></data>),
             Result(items, <data count="1" totalcount="3" numremaining="2"><item>
-                              <RECORDNO>12</RECORDNO><ITEMID>A</ITEMID><NAME>Widget</NAME><ITEMTYPE>Inventory</ITEMTYPE>
+                              <RECORDNO>12</RECORDNO><ITEMID>A</ITEMID><NAME>Widget</NAME><ITEMTYPE>Stockable Kit</ITEMTYPE>
                               <COST_METHOD>Standard</COST_METHOD><STANDARD_COST>2.5</STANDARD_COST><UOM.INVUOMDETAIL.UNIT>Each</UOM.INVUOMDETAIL.UNIT>
                               <ENABLE_LOT_CATEGORY>true</ENABLE_LOT_CATEGORY>
                           </item></data>))
@@ -140,6 +140,7 @@ Public Class IntacctServiceTests
         Assert.Equal(2, itemResp.NumberRemaining)
         Dim item = itemResp.Items.Single()
         Assert.Equal({"12", "A", "Widget", "Each"}, {item.RecordNo, item.ID, item.Name, item.Unit})
+        Assert.Equal(Item.ItemType.Stockable_Kit, item.Type)
         Assert.Equal(2.5D, item.Cost)
         Assert.True(item.LotTracked)
         Assert.False(item.SerialTracked)
