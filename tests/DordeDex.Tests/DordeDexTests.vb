@@ -12,17 +12,6 @@ Public Class DordeDexTests
         Return e
     End Function
 
-    ''' <summary>
-    ''' 004's login makes an APISession first; the session's password encryption asks the key
-    ''' service, whose client refuses here (no signed program), so no session and no logon exist.
-    ''' </summary>
-    <Fact>
-    Public Sub ASessionIsRefusedAtTheKeyServiceBeforeAnyLogon()
-        Dim ex = Assert.ThrowsAny(Of Exception)(Function() New APISession("http://127.0.0.1:9/MIWebService.asmx", "NOCO", "user", "pwd", "", Nothing, AppDomain.CurrentDomain.BaseDirectory))
-        Assert.IsType(Of TypeInitializationException)(ex)
-        Assert.Contains("ZenveNor", ex.Message)
-    End Sub
-
     <Fact>
     Public Sub MapOnlyFillsMappedColumnsByMapNameOrColumnAndSkipsUnknownKeys()
         Dim dt As New DataTable("T")

@@ -67,9 +67,10 @@ Public Class DBTests
         Dim ex = Assert.Throws(Of LicenseException)(Function() New POLicenseValidate())
         Assert.Contains("9777License error -1-27779", ex.Message)
 
-        ' A company with no readable MILICENSE row gets no licence either.
+        ' A company whose MILICENSE table cannot be read gets no licence either.
         MISession.setCurrentSession(New MISession("C1", "u1", "", "ENG", "MILANG"))
-        Assert.ThrowsAny(Of Exception)(Function() New POLicenseValidate())
+        ex = Assert.Throws(Of LicenseException)(Function() New POLicenseValidate())
+        Assert.Contains("9777License error - -37779", ex.Message)
     End Sub
 
     <Fact>

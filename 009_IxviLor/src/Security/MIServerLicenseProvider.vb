@@ -71,6 +71,8 @@ Public Class MIServerLicenseProvider
         Dim ds As DataSet
         Try
             ds = ldr.ExecuteQuery(gReturnType.DataSet, strCmd, CommandType.Text, "MILICENSE", Nothing, True, 2, 360, Nothing, Nothing, Nothing)
+            ' A failed query is logged by ExecuteQuery and gives Nothing, as GetUserNumber expects.
+            If ds Is Nothing Then Throw New DataException("MILICENSE could not be read.")
         Catch ex As Exception
             strMsg = "License error - -3"    'SQL Server error
             Return Nothing
