@@ -1,3 +1,6 @@
+Imports System.Globalization
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports CalmeRia
 Imports CalmeRia.CalvoVan
 Imports IxviLor.Globals
@@ -10,11 +13,32 @@ Public Class CalmeRiaTests
     End Sub
 
     <Fact>
-    Public Sub FactoryRefusesEveryConnectorWithoutItsLicence()
-        For Each accountingModule In {gAcctModules.QuickBooks, gAcctModules.Intacct, gAcctModules.Sisters, gAcctModules.Solution,
-                                      gAcctModules.SolutionAc, gAcctModules.FORTEG5, gAcctModules.QuickBooksOnline}
-            Assert.Null(MIAccountingInterface.CreateAccountingInterface(accountingModule))
-        Next
+    Public Sub FactoryRefusesEachConnectorWithoutItsOwnLicenceAndNamesIt()
+        ' The refusal is shown in a message box, which would wait for a click: the timer reads its
+        ' text (Mono's box keeps it in msgbox_text) and closes it. The texts are English (ResENG).
+        Application.CurrentCulture = New CultureInfo("en-US")
+        Dim licences As New Dictionary(Of gAcctModules, gLicenseTypes) From {
+            {gAcctModules.QuickBooks, gLicenseTypes.AcctQuickBooks}, {gAcctModules.Intacct, gLicenseTypes.AcctIntacct},
+            {gAcctModules.Sisters, gLicenseTypes.AcctMicrosoft}, {gAcctModules.Solution, gLicenseTypes.AcctAccpac},
+            {gAcctModules.SolutionAc, gLicenseTypes.AcctSimply}, {gAcctModules.FORTEG5, gLicenseTypes.AcctPeachTree},
+            {gAcctModules.QuickBooksOnline, gLicenseTypes.AcctQBO}}
+        Dim shown As String = Nothing
+        Using closer As New System.Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
+            AddHandler closer.Tick, Sub()
+                                        For Each box As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                            shown = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                                            box.Close()
+                                        Next
+                                    End Sub
+            For Each connector In licences
+                ' The session holds every other connector's licence.
+                Dim held = licences.Values.Where(Function(l) l <> connector.Value).Select(Function(l) New LicenseInfo(l, False, 5, Date.Today))
+                MISession.setCurrentSession(New MISession("ACME", "USER1", "pw", "ENG", "MILANG", Nothing, "", New ArrayList(held.ToList())))
+                shown = Nothing
+                Assert.Null(MIAccountingInterface.CreateAccountingInterface(connector.Key))
+                Assert.Equal("This requires a " & CInt(connector.Value) & " license.", shown)
+            Next
+        End Using
     End Sub
 
     <Fact>
