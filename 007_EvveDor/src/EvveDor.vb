@@ -536,7 +536,7 @@ Public Class EvveDor
                     Dim indexOfFileName As Integer = fileWithParams.LastIndexOf("-")
                     Dim fileParams As String = fileWithParams.Substring(indexOfFileName)
                     Process.Start(New ProcessStartInfo With {
-                                            .FileName = fileWithParams.Substring(0, indexOfFileName),
+                                            .FileName = fileWithParams.Substring(0, indexOfFileName).Trim(),
                                             .Arguments = fileParams
                                         }
                         )

@@ -44,6 +44,9 @@ Public Class SharedConfigEdits
                 Dim wcm As WebConfigurationFileMap = New WebConfigurationFileMap()
                 wcm.VirtualDirectories.Add("/", vdm)
                 configFile = WebConfigurationManager.OpenMappedWebConfiguration(wcm, "/")
+                ' Outside a web host Mono's web configuration opens machine.config: the named file
+                ' is then opened on its own.
+                If configFile.FilePath <> fi.FullName Then configFile = ConfigurationManager.OpenMappedExeConfiguration(New ExeConfigurationFileMap With {.ExeConfigFilename = fi.FullName}, ConfigurationUserLevel.None)
             Else
                 ' OpenExeConfiguration takes the program's path and opens the .config beside it.
                 configFile = ConfigurationManager.OpenExeConfiguration(filepath)
@@ -70,7 +73,10 @@ Public Class SharedConfigEdits
         Dim rt As ConfigurationSection = appConfig.Sections("runtime")
         ' The section is edited as raw XML because binding redirects are not exposed as typed
         ' configuration properties.
-        Dim doc As XElement = XElement.Parse(rt.SectionInformation.GetRawXml)
+        ' Mono keeps no raw XML for the runtime section: the config file's own runtime element is
+        ' then edited and saved.
+        Dim configDoc As XDocument = If(rt.SectionInformation.GetRawXml Is Nothing, XDocument.Load(appConfig.FilePath), Nothing)
+        Dim doc As XElement = If(configDoc?.Root.Element("runtime"), XElement.Parse(rt.SectionInformation.GetRawXml))
         ' Each top-level assemblyBinding element gets its own new entry; if there is none, nothing
         ' is added, but the section is still saved.
         For Each assemblyBinding As XElement In doc.Elements()
@@ -139,6 +145,10 @@ Public Class SharedConfigEdits
 
         Next
 
+        If configDoc IsNot Nothing Then
+            configDoc.Save(appConfig.FilePath)
+            Return
+        End If
         ' The modified XML replaces the whole runtime section, and Save then writes it to the file
         ' the configuration was opened from.
         rt.SectionInformation.SetRawXml(doc.ToString)

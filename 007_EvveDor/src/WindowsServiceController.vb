@@ -49,7 +49,14 @@ Public Class WindowsServiceController
     ''' first match is returned, or Nothing if no service has that name.
     ''' </summary>
     Public Shared Function GetService(ByVal serviceName As String) As ServiceController
-        For Each service As ServiceController In ServiceController.GetServices
+        Dim services As ServiceController()
+        Try
+            services = ServiceController.GetServices
+        Catch ex As NotImplementedException
+            ' Mono has no Windows service manager: the service is taken as not installed.
+            Return Nothing
+        End Try
+        For Each service As ServiceController In services
             If service.ServiceName.ToUpper = serviceName.ToUpper Then
                 Return service
             End If

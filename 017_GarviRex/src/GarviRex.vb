@@ -1211,7 +1211,11 @@ Optional ByRef fileList As List(Of String) = Nothing, Optional updateConfigFiles
             Dim vDir As New VirtualDirectoryMapping(webConfigFileInfo.DirectoryName, True, webConfigFileInfo.Name)
             Dim fileMap As New WebConfigurationFileMap()
             fileMap.VirtualDirectories.Add("/", vDir)
-            Return WebConfigurationManager.OpenMappedWebConfiguration(fileMap, "/")
+            Dim webConfig As Configuration = WebConfigurationManager.OpenMappedWebConfiguration(fileMap, "/")
+            ' Outside a web host Mono's web configuration opens machine.config: the named file is
+            ' then opened on its own.
+            If webConfig.FilePath <> webConfigFileInfo.FullName Then Return ConfigurationManager.OpenMappedExeConfiguration(New ExeConfigurationFileMap With {.ExeConfigFilename = webConfigFileInfo.FullName}, ConfigurationUserLevel.None)
+            Return webConfig
         Else
             Return Nothing
         End If
@@ -1693,11 +1697,11 @@ Optional ByRef fileList As List(Of String) = Nothing, Optional updateConfigFiles
 
             If fileList.Count > 0 Then
                 ' Each entry is split at its last hyphen into program and arguments;
-                ' "C:\E\setup.exe -i" gives "C:\E\setup.exe " and "-i". An entry with no hyphen
+                ' "C:\E\setup.exe -i" gives "C:\E\setup.exe" (trimmed) and "-i". An entry with no hyphen
                 ' makes Substring throw, and that exception leaves this method after the Finally.
                 For Each pFile In fileList
                     hyphenIndex = pFile.LastIndexOf("-")
-                    Start(pFile.Substring(0, hyphenIndex), pFile.Substring(hyphenIndex))
+                    Start(pFile.Substring(0, hyphenIndex).Trim(), pFile.Substring(hyphenIndex))
                 Next
             End If
 
@@ -1819,6 +1823,12 @@ Optional ByRef fileList As List(Of String) = Nothing, Optional updateConfigFiles
 
         Dim targetRuntimeXML As String = targetRuntimeSection.SectionInformation.GetRawXml()
         Dim sourceRuntimeXML As String = sourceRuntimeSection.SectionInformation.GetRawXml()
+        ' Mono keeps no raw XML for the runtime section: the runtime element of the config file
+        ' itself is then read, and the target's is written back to its file below.
+        Dim targetDocument As XDocument = If(targetRuntimeXML Is Nothing, XDocument.Load(targetConfig.FilePath), Nothing)
+        Dim targetFileRuntime As XElement = targetDocument?.Root.Element("runtime")
+        targetRuntimeXML = If(targetFileRuntime?.ToString(), targetRuntimeXML)
+        sourceRuntimeXML = If(sourceRuntimeXML, XDocument.Load(sourceConfig.FilePath).Root.Element("runtime")?.ToString())
 
         ' there may not be a "runtime" element in the target or source file's
         ' "configuration" element. If this is the case, replace the "null"
@@ -1869,6 +1879,13 @@ Optional ByRef fileList As List(Of String) = Nothing, Optional updateConfigFiles
             End If
         Next
 
+        If targetFileRuntime IsNot Nothing Then
+            targetFileRuntime.ReplaceWith(xDocTarget)
+            targetDocument.Save(targetConfig.FilePath)
+            ' Reopened, so that the later saves of this configuration keep the edited element.
+            targetConfig = OpenConfigFile(targetConfig.FilePath)
+            Return
+        End If
         targetRuntimeSection.SectionInformation.SetRawXml(xDocTarget.ToString())
         ' Modified mode writes only the settings that changed.
         targetConfig.Save(ConfigurationSaveMode.Modified)
@@ -1924,15 +1941,16 @@ Optional ByRef fileList As List(Of String) = Nothing, Optional updateConfigFiles
     ''' <summary>
     ''' Runs a program and waits for it to exit. The path must be non-blank and exist, and must
     ''' match a drive-letter or UNC path ending in an extension of two to six word characters, such
-    ''' as "C:\Tools\x.exe". Any failure, launch errors included, shows a message box instead of
-    ''' throwing. The returned Process has already been closed and disposed.
+    ''' as "C:\Tools\x.exe", or be rooted where the separator is "/". Any failure, launch errors
+    ''' included, shows a message box instead of throwing. The returned Process has already been
+    ''' closed and disposed.
     ''' </summary>
     Private Shared Function Start(Optional filePath As String = Nothing, Optional args As String = Nothing) As Process
         Dim p As New Process
         Try
             If String.IsNullOrWhiteSpace(filePath) Then Throw New ArgumentNullException
             If Not File.Exists(filePath) Then Throw New FileNotFoundException
-            If Not Regex.IsMatch(filePath, "([A-Z]:\\[^/:\*\?<>\|]+\.\w{2,6})|(\\{2}[^/:\*\?<>\|]+\.\w{2,6})") Then Throw New FormatException
+            If Not Regex.IsMatch(filePath, "([A-Z]:\\[^/:\*\?<>\|]+\.\w{2,6})|(\\{2}[^/:\*\?<>\|]+\.\w{2,6})") AndAlso Not (Path.DirectorySeparatorChar = "/"c AndAlso Path.IsPathRooted(filePath)) Then Throw New FormatException
             'start a new process
             p.StartInfo.FileName = filePath
             p.StartInfo.Arguments = args

@@ -53,6 +53,9 @@ Public Class SharedConfigEdits
    wcfm.VirtualDirectories.Add("/", vdm)
 
    appConfig = WebConfigurationManager.OpenMappedWebConfiguration(wcfm, "/")
+   ' Outside a web host Mono's web configuration opens machine.config: the named file is then
+   ' opened on its own.
+   If appConfig.FilePath <> fi.FullName Then appConfig = ConfigurationManager.OpenMappedExeConfiguration(New ExeConfigurationFileMap With {.ExeConfigFilename = fi.FullName}, ConfigurationUserLevel.None)
   Else
    appConfig = ConfigurationManager.OpenExeConfiguration(filepath)
   End If
@@ -99,7 +102,10 @@ Public Class SharedConfigEdits
 
   Dim runtimeSection As ConfigurationSection = appConfig.Sections("runtime")
 
-  Dim runtimeElement As XElement = XElement.Parse(runtimeSection.SectionInformation.GetRawXml())
+  ' Mono keeps no raw XML for the runtime section: the config file's own runtime element is then
+  ' edited and saved.
+  Dim configDocument As XDocument = If(runtimeSection.SectionInformation.GetRawXml() Is Nothing, XDocument.Load(appConfig.FilePath), Nothing)
+  Dim runtimeElement As XElement = If(configDocument?.Root.Element("runtime"), XElement.Parse(runtimeSection.SectionInformation.GetRawXml()))
 
   For Each element In runtimeElement.Elements()
 
@@ -149,6 +155,11 @@ Public Class SharedConfigEdits
    End If
 
   Next
+
+  If configDocument IsNot Nothing Then
+   configDocument.Save(appConfig.FilePath)
+   Return
+  End If
 
   ' The rebuilt XML replaces the whole section before Save writes the file.
   runtimeSection.SectionInformation.SetRawXml(runtimeElement.ToString())

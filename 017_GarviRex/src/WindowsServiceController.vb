@@ -57,7 +57,15 @@ Public Class WindowsServiceController
  ''' </summary>
  Public Overloads Shared Function GetService(ByVal serviceName As String) As ServiceController
 
-  For Each svcInstance As ServiceController In ServiceController.GetServices()
+  Dim services As ServiceController()
+  Try
+   services = ServiceController.GetServices()
+  Catch ex As NotImplementedException
+   ' Mono has no Windows service manager: the service is taken as not installed.
+   Return Nothing
+  End Try
+
+  For Each svcInstance As ServiceController In services
 
    If svcInstance.ServiceName.ToUpper = serviceName.ToUpper Then
 

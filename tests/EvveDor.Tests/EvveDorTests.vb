@@ -99,4 +99,60 @@ Public Class EvveDorTests
         Assert.Equal({ext & "setup1.sh -first", ext & "setup2.sh -second"}, fileList)
     End Sub
 
+    ' Started by the main program (NOWAIT, install root): with no Windows service manager here, stopping
+    ' IIS finds no service, and the patch copies its files and starts its post-install program.
+    <Fact>
+    Public Sub IntegratedPatchStartsItsPostInstallProgram()
+        Call <manifest>
+                 <destinationRootSubdirectory>EXT</destinationRootSubdirectory>
+                 <fileSet><file runOrder="1" runParameters="-installed">setup.sh</file></fileSet>
+             </manifest>.Save(pkg & Global.EvveDor.EvveDor.ExtManifestName)
+        File.WriteAllText(pkg & "MMEXTVersion.xml", "<version>1.0.1.0</version>")
+        File.WriteAllText(pkg & "setup.sh", "#!/bin/sh" & vbLf & "echo ""$@"" > ""$0.ran""" & vbLf)
+        Process.Start("chmod", "+x """ & pkg & "setup.sh""").WaitForExit()
+        For Each name As String In {"EvveDor.exe", "DotNetZip.dll"}
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name), pkg & name)
+        Next
+        Directory.CreateDirectory(Path.Combine(install, "EXT"))
+
+        Dim ran As String = Path.Combine(install, "EXT", "setup.sh.ran")
+        Using p As Process = Process.Start(New ProcessStartInfo("mono", "EvveDor.exe NOWAIT """ & install & """") With {.WorkingDirectory = pkg, .UseShellExecute = False})
+            Try
+                Dim deadline As DateTime = DateTime.Now.AddSeconds(60)
+                While Not File.Exists(ran) AndAlso DateTime.Now < deadline
+                    Threading.Thread.Sleep(100)
+                End While
+                Assert.Equal("-installed", File.ReadAllText(ran).Trim())
+            Finally
+                ' The updater ends on its completion message, which waits for a click.
+                If Not p.HasExited Then p.Kill()
+            End Try
+        End Using
+    End Sub
+
+    ' ConfigOnly: the site's web.config and the program's config get the redirect and keep their own.
+    <Fact>
+    Public Sub ConfigOnlyAddsTheRedirectAndKeepsTheOthers()
+        Dim asm As XNamespace = "urn:schemas-microsoft-com:asm.v1"
+        Directory.CreateDirectory(Path.Combine(install, "bin"))
+        File.WriteAllText(Path.Combine(install, "bin", "MMWebAppConnector.exe"), "")
+        Dim configs As String() = {Path.Combine(install, "web.config"), Path.Combine(install, "bin", "MMWebAppConnector.exe.config")}
+        For Each config As String In configs
+            Call <configuration><runtime><assemblyBinding xmlns="urn:schemas-microsoft-com:asm.v1">
+                                              <dependentAssembly><assemblyIdentity name="Site.Plugin"/><bindingRedirect newVersion="2.0.0.0"/></dependentAssembly>
+                                              <dependentAssembly><assemblyIdentity name="Newtonsoft.Json"/><bindingRedirect newVersion="11.0.0.0"/></dependentAssembly>
+                                          </assemblyBinding></runtime></configuration>.Save(config)
+        Next
+
+        Global.EvveDor.SharedConfigEdits.DoConfigFileUpdates(install)
+
+        For Each config As String In configs
+            ' ToDictionary also fails if the old Newtonsoft.Json entry was kept beside the new one.
+            Dim redirects = XElement.Load(config).Descendants(asm + "dependentAssembly").ToDictionary(
+                Function(d) d.Element(asm + "assemblyIdentity").Attribute("name").Value, Function(d) d.Element(asm + "bindingRedirect").Attribute("newVersion").Value)
+            Assert.Equal("2.0.0.0", redirects("Site.Plugin"))
+            Assert.Equal("12.0.0.0", redirects("Newtonsoft.Json"))
+        Next
+    End Sub
+
 End Class

@@ -115,8 +115,6 @@ Public Class GarviRexTests
         End Using
     End Sub
 
-    ' Mono's System.Configuration keeps no raw XML for the runtime section, so the binding
-    ' redirect half of this merge cannot run here; the listed appSettings keys are checked.
     <Fact>
     Public Sub InstalledConfigTakesTheListedSettingsFromThePatch()
         Dim patchFolder As String = Path.Combine(work, "patch")
@@ -131,12 +129,17 @@ Public Class GarviRexTests
                                 <add key="ServerURL" value="http://installed/"/>
                                 <add key="SPTVersionString" value="old"/>
                                 <add key="scopes" value="old scope"/>
-                            </appSettings></configuration>.Save(configPath)
+                            </appSettings><runtime><assemblyBinding xmlns="urn:schemas-microsoft-com:asm.v1">
+                                <dependentAssembly><assemblyIdentity name="Site.Plugin"/><bindingRedirect newVersion="2.0.0.0"/></dependentAssembly>
+                                <dependentAssembly><assemblyIdentity name="Newtonsoft.Json"/><bindingRedirect newVersion="12.0.0.0"/></dependentAssembly>
+                            </assemblyBinding></runtime></configuration>.Save(configPath)
         Call <configuration><appSettings>
                                 <add key="ServerURL" value="http://patch/"/>
                                 <add key="scopes" value="new scope"/>
                                 <add key="apiBase" value="https://management.azure.com/"/>
-                            </appSettings></configuration>.Save(Path.Combine(patchFolder, exeName & ".config"))
+                            </appSettings><runtime><assemblyBinding xmlns="urn:schemas-microsoft-com:asm.v1">
+                                <dependentAssembly><assemblyIdentity name="Newtonsoft.Json"/><bindingRedirect newVersion="13.0.0.0"/></dependentAssembly>
+                            </assemblyBinding></runtime></configuration>.Save(Path.Combine(patchFolder, exeName & ".config"))
         File.WriteAllText(Path.Combine(patchFolder, "ClientManifest.xml"),
             <manifest>
                 <destinationRootSubdirectory>Client</destinationRootSubdirectory>
@@ -150,6 +153,58 @@ Public Class GarviRexTests
         Assert.Equal("new scope", settings("scopes"))
         Assert.Equal("https://management.azure.com/", settings("apiBase"))
         Assert.False(settings.ContainsKey("SPTVersionString"))
+        ' The patch's redirect replaces the installed one for a listed assembly; the site's own stays.
+        Dim asm As XNamespace = "urn:schemas-microsoft-com:asm.v1"
+        Dim redirects = XElement.Load(configPath).Descendants(asm + "dependentAssembly").ToDictionary(
+            Function(d) d.Element(asm + "assemblyIdentity").Attribute("name").Value, Function(d) d.Element(asm + "bindingRedirect").Attribute("newVersion").Value)
+        Assert.Equal("13.0.0.0", redirects("Newtonsoft.Json"))
+        Assert.Equal("2.0.0.0", redirects("Site.Plugin"))
+    End Sub
+
+    ' With no Windows service manager here, stopping IIS finds no service; the extension's files are
+    ' copied and its post-install program, at a path rooted the way this platform roots it, is run.
+    <Fact>
+    Public Sub ExtensionPatchRunsItsPostInstallProgram()
+        Dim patchFolder As String = Path.Combine(work, "patch")
+        Directory.CreateDirectory(patchFolder)
+        File.WriteAllText(Path.Combine(patchFolder, "ExtManifest.xml"),
+            <manifest>
+                <destinationRootSubdirectory>EXT</destinationRootSubdirectory>
+                <fileSet><subDirectory></subDirectory><file runOrder="1" runParameters="-installed">setup.sh</file></fileSet>
+            </manifest>.ToString())
+        File.WriteAllText(Path.Combine(patchFolder, "setup.sh"), "#!/bin/sh" & vbLf & "echo ""$@"" > ""$0.ran""" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(patchFolder, "setup.sh") & """").WaitForExit()
+
+        CallStep(patchFolder, "DoEXTPatch", install)
+
+        Assert.Equal("-installed", File.ReadAllText(Path.Combine(install, "EXT", "setup.sh.ran")).Trim())
+    End Sub
+
+    ' ConfigOnly: the site's web.config (not machine.config) and the program's config get the
+    ' redirects and keep their own.
+    <Fact>
+    Public Sub ConfigOnlyAddsTheRedirectsAndKeepsTheOthers()
+        Dim asm As XNamespace = "urn:schemas-microsoft-com:asm.v1"
+        Directory.CreateDirectory(Path.Combine(install, "bin"))
+        File.WriteAllText(Path.Combine(install, "bin", "MMWebAppConnector.exe"), "")
+        Dim configs As String() = {Path.Combine(install, "web.config"), Path.Combine(install, "bin", "MMWebAppConnector.exe.config")}
+        For Each config As String In configs
+            Call <configuration><runtime><assemblyBinding xmlns="urn:schemas-microsoft-com:asm.v1">
+                                              <dependentAssembly><assemblyIdentity name="Site.Plugin"/><bindingRedirect newVersion="2.0.0.0"/></dependentAssembly>
+                                              <dependentAssembly><assemblyIdentity name="Newtonsoft.Json"/><bindingRedirect newVersion="11.0.0.0"/></dependentAssembly>
+                                          </assemblyBinding></runtime></configuration>.Save(config)
+        Next
+
+        Global.GarviRex.SharedConfigEdits.DoConfigFileUpdates(install)
+
+        For Each config As String In configs
+            ' ToDictionary also fails if the old Newtonsoft.Json entry was kept beside the new one.
+            Dim redirects = XElement.Load(config).Descendants(asm + "dependentAssembly").ToDictionary(
+                Function(d) d.Element(asm + "assemblyIdentity").Attribute("name").Value, Function(d) d.Element(asm + "bindingRedirect").Attribute("newVersion").Value)
+            Assert.Equal("2.0.0.0", redirects("Site.Plugin"))
+            Assert.Equal("13.0.0.0", redirects("Newtonsoft.Json"))
+            Assert.Equal("4.2.2.0", redirects("Microsoft.Owin"))
+        Next
     End Sub
 
 End Class
