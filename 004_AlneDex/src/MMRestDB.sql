@@ -1,5 +1,5 @@
 -- Printer data of PrinterController, an SQLite file at
--- <CommonApplicationData>\IxviLor\IxviLorWebApp\MMRestDB (made with: sqlite3 <that file> < MMRestDB.sql).
+-- <CommonApplicationData>\IxviLor\IxviLorWebApp\MMRestDB, created from this file by the self-host Main when missing.
 CREATE TABLE IF NOT EXISTS MMPrinter (
     Id INTEGER PRIMARY KEY AUTOINCREMENT,
     Name TEXT,

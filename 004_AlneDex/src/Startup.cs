@@ -1,4 +1,6 @@
 using System;
+using System.Data.SQLite;
+using System.IO;
 using System.Threading;
 using System.Web.Http;
 using System.Web.Http.Controllers;
@@ -32,9 +34,19 @@ namespace AlneDex
 
     public static class Program
     {
-        /// <summary>Self-hosts the service on the URL given on the command line.</summary>
+        /// <summary>
+        /// Self-hosts the service on the URL given on the command line. A missing printer database
+        /// (PrinterController's MMRestDB) is first created from the shipped MMRestDB.sql.
+        /// </summary>
         public static void Main(string[] args)
         {
+            string db = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "IxviLor", "IxviLorWebApp", "MMRestDB");
+            if (!File.Exists(db))
+            {
+                Directory.CreateDirectory(Path.GetDirectoryName(db));
+                using (var connection = new SQLiteConnection("DataSource=" + db + ";Version=3;"))
+                    new SQLiteCommand(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MMRestDB.sql")), connection.OpenAndReturn()).ExecuteNonQuery();
+            }
             string url = args.Length > 0 ? args[0] : "http://localhost:5000/";
             using (WebApp.Start<Startup>(url))
             {

@@ -38,15 +38,20 @@ Public Class APISession
         Return MyBase.ReadOne(tableName, keyValue, "", joinFields, formatting)
     End Function
 
-    ''' <summary>The dashboard updates as 004 calls them; a failure throws, as before.</summary>
+    ''' <summary>
+    ''' The dashboard updates as 004 calls them: FAILURE when the update reported an error (no alert
+    ''' of that ID, the user config not loaded or not saved).
+    ''' </summary>
     Public Shadows Function UpdateDashboardAlert(alertID As String, includeInMultiChartView As Boolean) As APIResult
+        Errors.Clear()
         MyBase.UpdateDashboardAlert(alertID, includeInMultiChartView)
-        Return APIResult.Success
+        Return If(AnyErrors, APIResult.FAILURE, APIResult.Success)
     End Function
 
     Public Shadows Function UpdateAllDashboardAlerts(includeInMultiChartView As Boolean) As APIResult
+        Errors.Clear()
         MyBase.UpdateAllDashboardAlerts(includeInMultiChartView)
-        Return APIResult.Success
+        Return If(AnyErrors, APIResult.FAILURE, APIResult.Success)
     End Function
 
     ''' <summary>A check passes when it returns its lines (Nothing on failure).</summary>

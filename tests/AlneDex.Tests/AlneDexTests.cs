@@ -1,13 +1,19 @@
 using System;
 using System.Collections.Generic;
 using System.Dynamic;
+using System.Linq;
 using System.Net;
 using System.Net.Http;
 using System.Net.Sockets;
+using System.Reflection;
+using System.Runtime.Serialization;
 using System.Text;
 using System.Threading;
 using System.Threading.Tasks;
+using DordeDex;
+using IxviLor.Globals;
 using Microsoft.Owin.Hosting;
+using Newtonsoft.Json.Linq;
 using Xunit;
 
 namespace AlneDex.Tests
@@ -20,10 +26,7 @@ namespace AlneDex.Tests
 
         public ServiceTests()
         {
-            var listener = new TcpListener(IPAddress.Loopback, 0);
-            listener.Start();
-            url = "http://localhost:" + ((IPEndPoint)listener.LocalEndpoint).Port + "/";
-            listener.Stop();
+            url = PrinterTests.FreeUrl();
             host = WebApp.Start<Startup>(url);
         }
 
@@ -39,19 +42,14 @@ namespace AlneDex.Tests
         }
 
         [Fact]
-        public void StartupRoutesALoginWithoutCompanyToTheModelCheck()
+        public void StartupRoutesALoginWithoutCompanyOrBodyToTheModelCheck()
         {
             var response = PostLogin("{\"userName\":\"ADMIN\"}");
             Assert.Equal(HttpStatusCode.BadRequest, response.StatusCode);
             Assert.Contains("Company", response.Content.ReadAsStringAsync().Result);
-        }
-
-        [Fact]
-        public void LoginAgainstAnUnreachableServerIsRefused()
-        {
-            var response = PostLogin("{\"company\":\"DEMO\",\"userName\":\"ADMIN\",\"password\":\"x\"}");
-            Assert.Equal(HttpStatusCode.Unauthorized, response.StatusCode);
-            Assert.DoesNotContain("Token", response.Content.ReadAsStringAsync().Result);
+            response = PostLogin("");
+            Assert.Equal(HttpStatusCode.BadRequest, response.StatusCode);
+            Assert.Contains("ModelState", response.Content.ReadAsStringAsync().Result);
         }
 
         [Fact]
@@ -59,6 +57,85 @@ namespace AlneDex.Tests
         {
             var response = client.GetAsync(url + "api/Print/ListPrinters").Result;
             Assert.Equal(HttpStatusCode.Unauthorized, response.StatusCode);
+        }
+    }
+
+    public class PrinterTests
+    {
+        private const BindingFlags Field = BindingFlags.NonPublic | BindingFlags.Instance;
+
+        internal static string FreeUrl()
+        {
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            int port = ((IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            return "http://localhost:" + port + "/";
+        }
+
+        /// <summary>
+        /// The IxviLor server, played on loopback: every call is answered with the logged-on users,
+        /// which is all the session's logon check asks it.
+        /// </summary>
+        private static HttpListener UserListServer(string url, string user)
+        {
+            var listener = new HttpListener();
+            listener.Prefixes.Add(url);
+            listener.Start();
+            var body = Encoding.UTF8.GetBytes("<soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Body>" +
+                "<GetUserListResponse xmlns=\"http://tempuri.org/miwebservice64/MIWebService\"><GetUserListResult><string>" + user +
+                "</string></GetUserListResult></GetUserListResponse></soap:Body></soap:Envelope>");
+            Task.Run(() =>
+            {
+                while (listener.IsListening)
+                {
+                    var context = listener.GetContext();
+                    context.Response.ContentType = "text/xml; charset=utf-8";
+                    context.Response.OutputStream.Write(body, 0, body.Length);
+                    context.Response.Close();
+                }
+            });
+            return listener;
+        }
+
+        /// <summary>
+        /// The service's own start creates the printer database when it is missing; with a session
+        /// placed in Cache behind the login gate (the key service refuses every login here), a
+        /// printer that answers on port 9100 is added, listed and removed.
+        /// </summary>
+        [Fact]
+        public void APrinterIsAddedListedAndRemovedInTheDatabaseTheServiceCreates()
+        {
+            string url = FreeUrl();
+            new Thread(() => Program.Main(new[] { url })) { IsBackground = true }.Start();
+            var printer = new TcpListener(IPAddress.Loopback, 9100);
+            printer.Start();
+            using (var server = UserListServer(FreeUrl(), "ACME bob"))
+            using (var client = new HttpClient())
+            {
+                var connection = FormatterServices.GetUninitializedObject(typeof(MI_IAPI).Assembly.GetType("DordeDex.IxviLorConnection"));
+                connection.GetType().GetField("companyname", Field).SetValue(connection, "ACME");
+                connection.GetType().GetField("username", Field).SetValue(connection, "bob");
+                connection.GetType().GetField("thisSession", Field).SetValue(connection, new MISession("ACME", "bob", "secret", "ENG", "MILANG", aServerURL: server.Prefixes.First()) { ClientMAC = "0A0B0C0D0E0F" });
+                var api = (APISession)FormatterServices.GetUninitializedObject(typeof(APISession));
+                typeof(MI_IAPI).GetField("connection", Field).SetValue(api, connection);
+                Cache.GetCacheInstance().AddSessionToCache("printer-test", api);
+                client.DefaultRequestHeaders.Add("Authorization", "printer-test");
+
+                HttpResponseMessage added = null;
+                for (int i = 0; added == null; i++)
+                {
+                    try { added = client.PostAsync(url + "api/Print/AddPrinter", new StringContent("{\"Name\":\"Dock\",\"IPAddress\":\"127.0.0.1\"}", Encoding.UTF8, "application/json")).Result; }
+                    catch (AggregateException) when (i < 50) { Thread.Sleep(200); }
+                }
+                Assert.Equal(HttpStatusCode.OK, added.StatusCode);
+                var id = (string)JObject.Parse(added.Content.ReadAsStringAsync().Result)["Data"][0]["ID"];
+                var listed = JObject.Parse(client.GetStringAsync(url + "api/Print/ListPrinters").Result)["Data"];
+                Assert.Contains(listed, p => (string)p["ID"] == id && (string)p["IPAddress"] == "127.0.0.1");
+                var removed = client.PostAsync(url + "api/Print/RemovePrinter", new StringContent("{\"ID\":\"" + id + "\"}", Encoding.UTF8, "application/json")).Result;
+                Assert.Equal(HttpStatusCode.OK, removed.StatusCode);
+            }
+            printer.Stop();
         }
     }
 

@@ -27,6 +27,12 @@ namespace AlneDex.Controllers
         [HttpPost]
         public HttpResponseMessage Login([FromBody] MMAuthorization cmd)
         {
+            if (cmd == null)
+            {
+                // An empty body binds no model to validate: answer as a missing field is answered.
+                ModelState.AddModelError(nameof(cmd), "The request body is required.");
+                return Request.CreateErrorResponse(HttpStatusCode.BadRequest, ModelState);
+            }
             string mac = getMacByIp(GetIp(Request));
             string token = Helper.GetToken(cmd.Company + "-" + cmd.UserName + "-" + mac);
             try
