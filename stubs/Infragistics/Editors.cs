@@ -88,7 +88,7 @@ namespace Infragistics.Win.UltraWinEditors
     /// A combo box of ValueListItems: Value is the selected item's DataValue (or, for a
     /// DropDown style, the typed text), and setting Value selects the item holding it.
     /// </summary>
-    public class UltraComboEditor : ComboBox, IValueControl
+    public class UltraComboEditor : ComboBox, ISupportInitialize, IValueControl
     {
         private readonly ValueListItemsCollection _items = new ValueListItemsCollection();
         private Appearance _appearance;
@@ -101,6 +101,7 @@ namespace Infragistics.Win.UltraWinEditors
 
         public UltraComboEditor()
         {
+            SetStyle(ControlStyles.SupportsTransparentBackColor, true);
             base.DropDownStyle = ComboBoxStyle.DropDown;
             _items.ListChanged += (s, e) => SyncItems();
         }
@@ -151,6 +152,9 @@ namespace Infragistics.Win.UltraWinEditors
         }
 
         private EventHandler AppearanceHandler { get { return _appearanceHandler ?? (_appearanceHandler = (s, e) => Look.Colors(this, (Appearance)s)); } }
+
+        public void BeginInit() { }
+        public void EndInit() { }
 
         /// <summary>Opens the list.</summary>
         public new void DropDown() { DroppedDown = true; }
@@ -215,7 +219,7 @@ namespace Infragistics.Win.UltraWinEditors
     /// when the box is not being edited. Keys other than digits, the sign and the decimal
     /// separator are refused.
     /// </summary>
-    public class UltraNumericEditor : TextBox, IProvidesEmbeddableEditor, IValueControl
+    public class UltraNumericEditor : TextBox, ISupportInitialize, IProvidesEmbeddableEditor, IValueControl
     {
         private object _value = 0;
         private bool _settingText;
@@ -250,6 +254,9 @@ namespace Infragistics.Win.UltraWinEditors
         public DefaultableBoolean UseFlatMode { get; set; }
         public MaskedEditTabNavigation TabNavigation { get; set; }
         public EmbeddableEditorBase Editor { get { return _editor; } }
+
+        public void BeginInit() { }
+        public void EndInit() { }
 
         public Appearance Appearance
         {
@@ -355,7 +362,7 @@ namespace Infragistics.Win.UltraWinEditors
     /// A date picker whose Value may also be empty (Nothing or DBNull, kept as given); an empty
     /// editor shows no date until one is picked.
     /// </summary>
-    public class UltraDateTimeEditor : DateTimePicker, IProvidesEmbeddableEditor, IValueControl
+    public class UltraDateTimeEditor : DateTimePicker, ISupportInitialize, IProvidesEmbeddableEditor, IValueControl
     {
         private object _value;
         private string _maskInput, _formatString;
@@ -415,6 +422,9 @@ namespace Infragistics.Win.UltraWinEditors
         public Appearance ButtonAppearance { get; set; } = new Appearance();
         public bool UseAppStyling { get; set; }
         public MaskedEditTabNavigation TabNavigation { get; set; }
+
+        public void BeginInit() { }
+        public void EndInit() { }
 
         public Appearance Appearance
         {

@@ -93,6 +93,13 @@ namespace Infragistics.Win.Misc
 
         public Panel ClientArea { get; private set; }
 
+        /// <summary>The client area takes the panel's size at once, before docking lays it out, so anchored children keep their places.</summary>
+        protected override void OnSizeChanged(EventArgs e)
+        {
+            ClientArea.Size = ClientSize;
+            base.OnSizeChanged(e);
+        }
+
         public Appearance Appearance
         {
             get { return _appearance ?? (_appearance = Look.Swap(null, new Appearance(), Handler)); }

@@ -276,6 +276,7 @@ namespace Infragistics.Win.UltraWinToolbars
 
         public int Count { get { return _list.Count; } }
         public UltraToolbar this[int index] { get { return _list[index]; } }
+        public UltraToolbar this[string key] { get { return _list.First(t => string.Equals(t.Key, key, StringComparison.OrdinalIgnoreCase)); } }
 
         public void AddRange(UltraToolbar[] toolbars)
         {
