@@ -90,16 +90,24 @@ Public Class FindToolbar
         Dim parts As New List(Of String)
         If Not String.IsNullOrEmpty(_baseFilter) Then parts.Add("(" & _baseFilter & ")")
         If Not String.IsNullOrEmpty(_zoomFilter) Then parts.Add("(" & _zoomFilter & ")")
-        If Not String.IsNullOrEmpty(_findText) AndAlso Source IsNot Nothing Then
+        If Not String.IsNullOrEmpty(_findText) Then
             Dim text As String = _findText.Replace("'", "''").Replace("[", "[[]").Replace("%", "[%]").Replace("_", "[_]")
             Dim ors As New List(Of String)
-            For Each key As String In Source.GetKeyIndexFields(table)
+            For Each key As String In KeyFields(table)
                 ors.Add("[" & key & "] LIKE '" & text & "%'")
             Next
             If ors.Count > 0 Then parts.Add("(" & String.Join(" OR ", ors) & ")")
         End If
         If parts.Count = 0 Then Return Nothing
         Return String.Join(" AND ", parts)
+    End Function
+
+    ''' <summary>The fields the find text is searched in: the source's key, or the primary key of the bound DataSet's table.</summary>
+    Private Function KeyFields(ByVal table As String) As String()
+        If Source IsNot Nothing Then Return Source.GetKeyIndexFields(table)
+        Dim ds As DataSet = TryCast(DataSource, DataSet)
+        If ds Is Nothing OrElse Not ds.Tables.Contains(table) Then Return New String() {}
+        Return ds.Tables(table).PrimaryKey.Select(Function(c) c.ColumnName).ToArray()
     End Function
 
     Public Function GetCurrentPage() As Integer
@@ -124,10 +132,18 @@ Public Class FindToolbar
     End Sub
 
     Private Sub ReadFirst()
-        If Source Is Nothing OrElse String.IsNullOrEmpty(TableName) Then Exit Sub
+        If String.IsNullOrEmpty(TableName) Then Exit Sub
         Dim filter As String = GetFilter(TableName)
-        Source.GetFirst(TableName, 0, filter)
-        Count = Source.GetRowCount(TableName, filter)
+        If Source Is Nothing Then
+            ' A grid bound straight to a DataSet: the grid's own view of the table takes the filter.
+            Dim view As DataView = TryCast(DirectCast(_grid.BindingContext(DataSource, TableName), CurrencyManager).List, DataView)
+            If view Is Nothing Then Exit Sub
+            view.RowFilter = filter
+            Count = view.Count
+        Else
+            Source.GetFirst(TableName, Source.GetPageSize(TableName), filter)
+            Count = Source.GetRowCount(TableName, filter)
+        End If
         _page = 1
         RaiseEvent RecCountChanged()
     End Sub
@@ -143,7 +159,7 @@ Public Class FindToolbar
         If Source Is Nothing OrElse String.IsNullOrEmpty(TableName) Then Exit Sub
         Dim key As Object() = EdgeKey(True)
         If key Is Nothing OrElse _page >= GetPageCount(Source.GetPageSize(TableName)) Then Exit Sub
-        Source.GetNext(TableName, key, 0, GetFilter(TableName))
+        Source.GetNext(TableName, key, Source.GetPageSize(TableName), GetFilter(TableName))
         _page += 1
         RaiseEvent RecCountChanged()
     End Sub
@@ -152,7 +168,7 @@ Public Class FindToolbar
         If Source Is Nothing OrElse String.IsNullOrEmpty(TableName) OrElse _page <= 1 Then Exit Sub
         Dim key As Object() = EdgeKey(False)
         If key Is Nothing Then Exit Sub
-        Source.GetPrevious(TableName, key, 0, GetFilter(TableName))
+        Source.GetPrevious(TableName, key, Source.GetPageSize(TableName), GetFilter(TableName))
         _page -= 1
         RaiseEvent RecCountChanged()
     End Sub

@@ -180,7 +180,7 @@ Partial Public Class MIUltraDataGrid
 
                     For Each colFromLayout As System.Xml.XmlElement In colsFromLayout
                         Dim isBound As Boolean = Not colNamesFromLayout.Contains(colFromLayout.Name)
-                        Dim columnName As String = colFromLayout.Attributes.Item("name").Value
+                        Dim columnName As String = colFromLayout.Attributes("name").Value
                         ' SingleOrDefault needs column names to be unique within a table; two
                         ' matching definitions would throw here.
                         Dim exisitingColDef As IxviLor.ClientGlobals.DataGridCtl = (From d In existingColsInDefs _
