@@ -448,7 +448,7 @@ Partial Public Class MIQBOInterface
         ' Collect the transaction type. Starting with PR-1818, multiple transaction types
         ' from the same QBO record type can be linked, so we need to know exactly which
         ' sales transaction type this was linked to.
-        Dim transactionType As Enums.SalesTransactionTypeEnum = Enums.SalesTransactionTypeEnum.Estimate
+        Dim transactionType As Enums.SalesTransactionTypeEnum = QBOMIONMap.getDefaultTransTypeFromQBORecType(Enums.RecTypeEnum.Estimate)
         ' Without a valid third part the default type for estimates is kept.
         If soIdVals.Length > 2 Then
             Dim tTypeStr As String = soIdVals(2)

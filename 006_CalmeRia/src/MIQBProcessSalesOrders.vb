@@ -433,7 +433,7 @@ Public Class MIQBProcessSalesOrders
 
     Private Sub SalesOrdersGrid_ClickCellButton(sender As Object, e As Infragistics.Win.UltraWinGrid.CellEventArgs) Handles SalesOrdersGrid.ClickCellButton
         If e.Cell.Column.Key = "OrderRef" Then
-            ' Clicking the OrderRef cell opens the transaction by its TxnId in view mode.
+            ' Clicking the OrderRef cell opens the transaction by its TxnId.
             acctXfc.DisplaySalesOrder(CStr(e.Cell.Row.Cells("TxnId").Value))
         End If
     End Sub

@@ -675,7 +675,7 @@ Partial Public Class MISPTProcessSalesOrders
             ' Failures are both shown in a dialog and logged, and the caller's loop then moves on
             ' to ProcessSIXML.
             MessageBox.Show(" text: " & ex.ToString, ex.ToString, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            InsertErrRow(acctXfc.errTable, 0, "", rmLocal.GetString("spterrprefix") & ex.Message)
+            InsertErrRow(acctXfc.errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message)
         End Try
 
     End Sub
