@@ -202,6 +202,12 @@ namespace Infragistics.Win.UltraWinEditors
             if (!_settingValue && base.DropDownStyle != ComboBoxStyle.DropDownList) RaiseValueChanged();
         }
 
+        /// <summary>A see-through colour stays on the combo: Mono's ComboBox would hand it on to its inner text box, which refuses it.</summary>
+        protected override void OnBackColorChanged(EventArgs e)
+        {
+            if (BackColor.A == 255) base.OnBackColorChanged(e);
+        }
+
         protected override void OnValidating(CancelEventArgs e)
         {
             if (LimitToList && base.DropDownStyle != ComboBoxStyle.DropDownList && !(SelectedItem is ValueListItem))
