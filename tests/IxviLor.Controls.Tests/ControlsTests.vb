@@ -2,6 +2,8 @@ Imports System.Data
 Imports System.Globalization
 Imports System.Windows.Forms
 Imports IxviLor.ClientGlobals
+Imports IxviLor.Client.MIEditControl
+Imports IxviLor.Client.MISourceComponent
 Imports IxviLor.Client.MIUltraDataGrid
 Imports IxviLor.Globals
 Imports IxviLor.NetControlLibrary
@@ -42,10 +44,35 @@ Public Class ControlsTests
         Using f As New Form, grid As New MIUltraDataGrid
             f.Controls.Add(grid)
             f.Show()
+            grid.SetContext(Items(), "MIITEM", {Col("qty"), Col("itemId"), Col("descr")})
+            Application.DoEvents()
+            Assert.Equal({"qty", "itemId", "descr"}, VisibleColumns(grid))
+            Assert.True(grid.DisplayLayout.Bands(0).Columns("extra").Hidden)
+        End Using
+    End Sub
+
+    Private Shared Function VisibleColumns(grid As MIUltraDataGrid) As String()
+        Return grid.DisplayLayout.Bands(0).Columns.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridColumn)().Where(Function(c) Not c.Hidden).OrderBy(Function(c) c.Header.VisiblePosition).Select(Function(c) c.Key).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub MIUltraDataGridRestoresTheColumnOrderTheUserSaved()
+        Using f As New Form With {.Name = "ItemsForm"}, grid As New MIUltraDataGrid With {.Name = "ItemsGrid"}
+            f.Controls.Add(grid)
+            f.Show()
+            grid.SetContext(Items(), "MIITEM", {Col("itemId"), Col("descr"), Col("qty")})
+            ' The user drags qty to the first place; the grid saves its layout.
+            Dim view As DataGridView = grid.Controls.OfType(Of DataGridView)().Single()
+            view.Columns("qty").DisplayIndex = view.Columns("itemId").DisplayIndex
+            Application.DoEvents()
+            Assert.Equal({"itemId", "qty", "descr"}, VisibleColumns(grid))
+        End Using
+        Using f As New Form With {.Name = "ItemsForm"}, grid As New MIUltraDataGrid With {.Name = "ItemsGrid"}
+            f.Controls.Add(grid)
+            f.Show()
             grid.SetContext(Items(), "MIITEM", {Col("itemId"), Col("descr"), Col("qty")})
             Application.DoEvents()
-            Assert.Equal(4, grid.Rows.Count)
-            Assert.Equal("Bolt cutter", CStr(grid.Rows(1).Cells("descr").Value))
+            Assert.Equal({"itemId", "qty", "descr"}, VisibleColumns(grid))
         End Using
     End Sub
 
@@ -152,6 +179,114 @@ Public Class ControlsTests
             Assert.True(findBar.Items("FindComboBox").Visible)
             bar.Count = 45
             Assert.Equal(3, bar.GetPageCount(20))
+        End Using
+    End Sub
+
+    ''' <summary>MIITEM's field definitions (names shown to the user, types, the key).</summary>
+    Private Shared Sub LoadItemDefs()
+        Dim defs As New DataSet("TableDefs")
+        Dim def As DataTable = defs.Tables.Add("MIITEM")
+        For Each c In {"COLUMN_NAME", "TYPE_NAME", "LENGTH", "SCALE", "ATTRIBUTES", "IXVILOR_NAME", "NULLABLE", "MASK", "PRESENTS_LIST", "PRESENTS_VALUES"}
+            def.Columns.Add(c)
+        Next
+        def.Rows.Add("itemId", "char", "20", "0", "K", "Item", "0")
+        def.Rows.Add("descr", "char", "60", "0", "", "Description", "1")
+        def.Rows.Add("qty", "numeric", "18", "4", "", "Stock Qty", "1")
+        def.Rows.Add("extra", "numeric", "18", "4", "H", "Extra", "1")
+        def.ExtendedProperties("DESCRIPTION") = "Items"
+        Dim file As String = IO.Path.GetTempFileName()
+        defs.WriteXml(file, XmlWriteMode.WriteSchema)
+        MITblDefManager.LoadFromXML(file)
+        IO.File.Delete(file)
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(parent As Control, name As String) As T
+        Return CType(parent.Controls.Find(name, True).Single(), T)
+    End Function
+
+    <Fact>
+    Public Sub FinderShowsTheCallersRowsFindsByKeyAndReturnsTheSelectedKey()
+        LoadItemDefs()
+        Dim ds As DataSet = Items()
+        ds.Tables("MIITEM").PrimaryKey = {ds.Tables("MIITEM").Columns("itemId")}
+        Dim info As New IxviLor.ClientGlobals.ClassInfoFinder With {.FinderDataTable = "MIITEM", .DisplayFields = {"itemId", "descr"}}
+        Using finder As New IxviLor.Finder("", info, ds)
+            finder.Show()
+            Application.DoEvents()
+            Dim grid As MIUltraDataGrid = Find(Of MIUltraDataGrid)(finder, "MiUltraDataGrid1")
+            Assert.Equal(4, grid.Rows.Count)
+            Dim selectButton As Button = Find(Of Button)(finder, "btnSelect")
+            Assert.True(selectButton.Parent.ClientRectangle.Contains(selectButton.Bounds))
+            Assert.Equal(finder.ClientSize, selectButton.Parent.Size)
+
+            ' Typing "A" in the find box and clicking Find narrows the rows to the keys starting with A.
+            Dim bar As ToolStrip = Find(Of ToolStrip)(finder, "FindToolBar")
+            bar.Items("FindComboBox").Text = "A"
+            bar.Items("FindButton").PerformClick()
+            Assert.Equal({"A100", "A200"}, grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Select(Function(r) CStr(r.Cells("itemId").Value)))
+
+            grid.ActiveRow = grid.Rows(1)
+            selectButton.PerformClick()
+            Assert.Equal(DialogResult.OK, finder.DialogResult)
+            Assert.Equal({"A200"}, finder.FoundValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QueryBuilderBuildsTheFilterOfTheCriteriaAddedAndRefusesNone()
+        LoadItemDefs()
+        ' The list is thread-static: the program's UI thread has it, the test's thread gets its own.
+        ContextManager.ManagedForms = New ArrayList
+        ' Message boxes (the source component's, with no application server here, and the
+        ' builder's own) are counted and closed.
+        Dim shown As Integer = 0
+        Using closer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler closer.Tick, Sub()
+                                        For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
+                                            shown += 1
+                                            box.Close()
+                                        Next
+                                    End Sub
+            closer.Start()
+            Dim source As New MISourceComponent With {.ListCollection = New MyColClass}
+            source.ListCollection.Add(New MyStructureClass With {.TableName = "MIITEM"})
+            source.DS = Items()
+            Using qb As New GallaLio.MIQueryBuilder("MIITEM")
+                qb.SetContext(source, "MIITEM", Nothing, "Filter", True, Nothing, True)
+                qb.Show()
+                ' Nothing added yet: Done says why and leaves the builder open.
+                Dim before As Integer = shown
+                Find(Of Button)(qb, "btnDone").PerformClick()
+                Assert.Equal(before + 1, shown)
+                Assert.NotEqual(DialogResult.OK, qb.DialogResult)
+
+                Dim field As Infragistics.Win.UltraWinEditors.UltraComboEditor = Find(Of Infragistics.Win.UltraWinEditors.UltraComboEditor)(qb, "cmbFieldName")
+                field.Value = "descr"
+                Find(Of Infragistics.Win.UltraWinEditors.UltraComboEditor)(qb, "cmbStringOperator").Value = "Contains"
+                Find(Of Control)(qb, "testValue").Text = "bolt"
+                Find(Of Button)(qb, "btnAdd").PerformClick()
+                Find(Of Button)(qb, "btnAND").PerformClick()
+                field.Value = "qty"
+                Find(Of Infragistics.Win.UltraWinEditors.UltraComboEditor)(qb, "cmbNumOperator").Value = ">"
+                Find(Of Infragistics.Win.UltraWinEditors.UltraNumericEditor)(qb, "testNumValue").Value = 5
+                Find(Of Button)(qb, "btnAdd").PerformClick()
+                Find(Of Button)(qb, "btnDone").PerformClick()
+
+                Assert.Equal(DialogResult.OK, qb.DialogResult)
+                Assert.Equal("[descr] LIKE '%bolt%' AND [qty] > 5", qb.queryString)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditControlShowsAndReturnsItsValue()
+        Using f As New Form, edit As New MIEditControl
+            edit.ControlInfo.controlType = ControlType.TextBox
+            f.Controls.Add(edit)
+            f.Show()
+            edit.ValueData = "Hex bolt"
+            Assert.Equal("Hex bolt", CStr(edit.ValueData))
+            Assert.Contains(edit.Controls.Cast(Of Control)(), Function(c) c.Visible AndAlso c.Text = "Hex bolt")
         End Using
     End Sub
 
