@@ -14,7 +14,7 @@ Public Module Extensions
                 {GetType(DateTimeOffset), SqlDbType.DateTimeOffset},
                 {GetType(Decimal), SqlDbType.Decimal},
                 {GetType(Double), SqlDbType.Float},
-                {GetType(Guid), SqlDbType.Variant},
+                {GetType(Guid), SqlDbType.UniqueIdentifier},
                 {GetType(Int16), SqlDbType.SmallInt},
                 {GetType(Int32), SqlDbType.Int},
                 {GetType(Int64), SqlDbType.BigInt},
