@@ -70,8 +70,12 @@ Public Class MIEncoding
             idx2 = inStr.IndexOfAny(sQLCommonCharsToEncode.ToCharArray, idx1)
             If idx2 >= 0 Then
                 If idx2 > idx1 Then ReturnStr &= inStr.Substring(idx1, idx2 - idx1)
-                ' Each of ' [ ] * % _ is wrapped in brackets, so "50%" becomes "50[%]".
-                ReturnStr &= "[" & inStr.Chars(idx2) & "]"
+                ' Each of [ ] * % _ is wrapped in brackets, so "50%" becomes "50[%]"; a ' is doubled.
+                If inStr.Chars(idx2) = "'"c Then
+                    ReturnStr &= "''"
+                Else
+                    ReturnStr &= "[" & inStr.Chars(idx2) & "]"
+                End If
                 idx1 = idx2 + 1
             Else
                 ReturnStr &= inStr.Substring(idx1)
