@@ -76,6 +76,19 @@ Public Class MIMemoryCacheKey
     Return String.Empty
   End Function
 
+  ''' <summary>
+  ''' Writes a parameter value for the key; byte arrays and tables are written by their contents.
+  ''' </summary>
+  Private Shared Function FormatParameterValue(value As Object) As String
+    Dim bytes As Byte() = TryCast(value, Byte())
+    If bytes IsNot Nothing Then Return Convert.ToBase64String(bytes)
+    Dim table As DataTable = TryCast(value, DataTable)
+    If table IsNot Nothing Then
+      Return String.Join(";", table.Rows.Cast(Of DataRow)().Where(Function(row) row.RowState <> DataRowState.Deleted).Select(Function(row) String.Join("|", row.ItemArray.Select(AddressOf FormatParameterValue))))
+    End If
+    Return $"{value}"
+  End Function
+
 #End Region
 
 
@@ -120,7 +133,7 @@ Public Class MIMemoryCacheKey
       Dim params As String = ""
       If commandParameters IsNot Nothing Then
         ' Two parameters @id=5 and @name=x give "@id=5,@name=x"; no parameters still emit "[]".
-        params = String.Join(",", commandParameters.Select(Function(param) $"{param.ParameterName}={param.Value}"))
+        params = String.Join(",", commandParameters.Select(Function(param) $"{param.ParameterName}={FormatParameterValue(param.Value)}"))
       End If
       actions.Append(GetToken(TokenType.CommandParameters, params, asArray:=True))
     End If
