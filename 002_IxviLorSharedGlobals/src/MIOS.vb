@@ -39,7 +39,7 @@ Public Class MIOS
         Case 0
           result = WindowsVersion.Windows95
         Case 10
-          If VerInfo.Revision.ToString = "2222A" Then
+          If VerInfo.Build = 2222 Then
             result = WindowsVersion.Windows98SE
           Else
             result = WindowsVersion.Windows98
