@@ -363,6 +363,9 @@ Public Class UpdaterUtility
                     Continue For
                 End If
                 EnsureDirectory(IO.Path.GetDirectoryName(entryFilePath))
+                If String.IsNullOrEmpty(entry.Name) Then
+                    Continue For
+                End If
                 entry.ExtractToFile(entryFilePath, True)
             Next
         End Using
