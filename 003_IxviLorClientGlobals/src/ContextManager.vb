@@ -18,8 +18,28 @@ Public Class ContextManager
     'MISS-745: Changed to thread specific
     <ThreadStatic()> Public Shared DesktopContext As ContextManager
 
-    <ThreadStatic()> Public Shared ManagedForms As New Collections.ArrayList
-    <ThreadStatic()> Public Shared TempSettings As New Collections.Hashtable
+    <ThreadStatic()> Private Shared _managedForms As Collections.ArrayList
+    <ThreadStatic()> Private Shared _tempSettings As Collections.Hashtable
+
+    Public Shared Property ManagedForms() As Collections.ArrayList
+        Get
+            If _managedForms Is Nothing Then _managedForms = New Collections.ArrayList
+            Return _managedForms
+        End Get
+        Set(ByVal value As Collections.ArrayList)
+            _managedForms = value
+        End Set
+    End Property
+
+    Public Shared Property TempSettings() As Collections.Hashtable
+        Get
+            If _tempSettings Is Nothing Then _tempSettings = New Collections.Hashtable
+            Return _tempSettings
+        End Get
+        Set(ByVal value As Collections.Hashtable)
+            _tempSettings = value
+        End Set
+    End Property
 
     ''' <summary>
     ''' Only CloseSBMDesktop sets this, and nothing in this class clears it, so record-change events
