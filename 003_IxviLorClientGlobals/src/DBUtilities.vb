@@ -6,12 +6,12 @@ Public Module DBUtilities
         Try
             ' Appends the database name to the connection string MIGlobalUtils returns for setting
             ' Value1, e.g. "server=S;" becomes "server=S;database=Org1;". Any exception here
-            ' yields Nothing.
+            ' is passed on to the caller.
             Dim connectionString As String = MIGlobalUtils.GetDecryptedConnectionString(MISettings.GetValue(MISettings.SettingName.Value1, Nothing))
             connectionString += $"database={databaseName};"
             Return connectionString
         Catch
-            Return Nothing
+            Throw
         End Try
     End Function
     ''' <summary>
@@ -22,8 +22,6 @@ Public Module DBUtilities
         Dim optxml As String = Nothing
         Dim conString As String = GetConnectionInfo(databaseName)
         Using conn As New SqlClient.SqlConnection(conString)
-            ' If GetConnectionInfo returned Nothing, Open throws here, before the Try, and the
-            ' exception reaches the caller.
             conn.Open()
             Try
                 ' execute some SQL
