@@ -305,7 +305,7 @@ Public Class HelpIndex
     Public Shared MIJobDetails_purchaseOrdersTab As String = 714005
     Public Shared MIJobDetails_workOrdersTab As String = 714006
     Public Shared MIJobDetails_mfgOrdersTab As String = 714007
-    Public Shared MIJobDetails_historyTab As String = 7144008
+    Public Shared MIJobDetails_historyTab As String = 714008
 
     'Locations (IXVILOR_LOCATION)
     Public Shared MILocationDetails_base As String = 715000
