@@ -39,8 +39,12 @@ Public Class LoginAbortedException
 	Public Overrides ReadOnly Property Message() As String
 		Get
 			' The text is looked up under "loginReset" on every read, replacing the base
-			' exception's message.
-			Return rmlocal.GetString("loginReset")
+			' exception's message when a resource set exists for the language.
+			Try
+				Return rmlocal.GetString("loginReset")
+			Catch ex As System.Resources.MissingManifestResourceException
+				Return MyBase.Message
+			End Try
 		End Get
 	End Property
 
