@@ -103,7 +103,7 @@ Public Class MIAppSettings
         Dim setting As String = str
         If setting.Contains("|") Then
             ' The session org id is read only when the string is actually packed.
-            Dim orgId As String = DirectCast(MISession.getCurrentSession(), MISession).sOrgId
+            Dim orgId As String = If(IsNothing(MISession.getCurrentSession()), Nothing, DirectCast(MISession.getCurrentSession(), MISession).sOrgId)
             Dim tries = setting.Split("|")
             ' Even indexes are taken as org ids and odd indexes as their values.
             For i = 0 To tries.Length - 1 Step 2
@@ -349,7 +349,11 @@ Public Class MIAppSettings
         Dim xmlSettingsFile As New XmlDocument
 
         ' Load the machine specific .config file.
-        xmlSettingsFile.Load(configFile.FullName)
+        If configFile.Exists Then
+            xmlSettingsFile.Load(configFile.FullName)
+        Else
+            xmlSettingsFile.AppendChild(xmlSettingsFile.CreateElement("configuration"))
+        End If
 
         ' Look for <configuration>...</configuration> 
         ' within that we need <appSettings>...</appSettings>
@@ -357,6 +361,10 @@ Public Class MIAppSettings
         ' which are what we want. name="key", value="value"
 
         Dim bFound As Boolean = False
+
+        If xmlSettingsFile("configuration")("appSettings") Is Nothing Then
+            xmlSettingsFile("configuration").AppendChild(xmlSettingsFile.CreateElement("appSettings"))
+        End If
 
         ' Only the first add element whose key matches is changed.
         For Each xmlLine As Xml.XmlNode In xmlSettingsFile("configuration")("appSettings")
