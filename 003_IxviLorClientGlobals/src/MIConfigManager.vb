@@ -24,7 +24,17 @@ Public Class MIConfigManager
     ''' Each thread has its own copy of these fields, so settings loaded on one thread are not
     ''' visible on another.
     ''' </summary>
-    <ThreadStatic()> Public Shared AppSettings As New MIAppSettings
+    <ThreadStatic()> Private Shared _appSettings As MIAppSettings
+
+    Public Shared Property AppSettings() As MIAppSettings
+        Get
+            If _appSettings Is Nothing Then _appSettings = New MIAppSettings
+            Return _appSettings
+        End Get
+        Set(ByVal value As MIAppSettings)
+            _appSettings = value
+        End Set
+    End Property
 
     ''' <summary>
     ''' This is the per-user document, with one child element per setting under the userConfig
@@ -486,7 +496,7 @@ Public Class MIConfigManager
             node.InnerText = CStr(AppSettings.GetAppSetting("MyShortcuts", Nothing))
             UserConfig("userConfig").AppendChild(node)
             SaveUserConfig()
-            Return ""
+            Return node.InnerText
         End If
         Return UserConfig("userConfig")("shortcuts").InnerText
     End Function
