@@ -16,7 +16,7 @@ Public Class MIEmailForm
     ''' </summary>
     Public emailReadReceipt As String
     ''' <summary>
-    ''' The caller's own list, which Send clears and refills in place.
+    ''' The caller's own list, which Send clears and refills in place; a new list if none was given.
     ''' </summary>
     Public attachments As ArrayList
 
@@ -98,6 +98,9 @@ Public Class MIEmailForm
             Me.emailBody += aLine
         Next
         Me.emailReadReceipt = CStr(Me.chkReadReceipt.Checked)
+        If Me.attachments Is Nothing Then
+            Me.attachments = New ArrayList()
+        End If
         Me.attachments.Clear()
         For Each attachment As String In Me.attachmentsList.Items
             Me.attachments.Add(attachment)
