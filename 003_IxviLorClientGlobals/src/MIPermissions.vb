@@ -159,9 +159,10 @@ Public Class MIPermissions
 
                 Return MessageReplace(perm.rmlocal, "MIPermissions.RequiresPermission", perms)
             Catch ex As Exception
+                Return ex.Message
             End Try
         End If
-        ' Reached only when building the localized message threw inside the Try above.
+        ' Not reached: every path above returns either Nothing or a message text.
         Return permGranted
     End Function
 
