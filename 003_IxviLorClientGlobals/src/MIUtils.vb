@@ -125,10 +125,12 @@ Public Class MIUtils
         Dim ACE16 As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\Microsoft.ACE.OLEDB.16.0")
         If ACE16 IsNot Nothing Then
             officeVersion = "16.0"
+            ACE16.Dispose()
         Else
             Dim ACE12 As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\Microsoft.ACE.OLEDB.12.0")
             If ACE12 IsNot Nothing Then
                 officeVersion = "12.0"
+                ACE12.Dispose()
             Else
                 officeVersion = Nothing
             End If
@@ -334,7 +336,7 @@ Public Class MIUtils
             request.Timeout = TimeSpan.FromSeconds(requestTimeoutSeconds).TotalMilliseconds ' 60 Sec is the default
 
             If content IsNot Nothing Then
-                Dim bytes = New ASCIIEncoding().GetBytes(content)
+                Dim bytes = New UTF8Encoding(False).GetBytes(content)
                 request.ContentLength = bytes.Length
                 request.AllowAutoRedirect = True
 
@@ -705,7 +707,8 @@ Public Class MIUtils
 
         ElseIf Not String.IsNullOrWhiteSpace(ext) Then
             ext = ext.Replace(".", "").Trim
-            If Not Regex.IsMatch(filePath, "([\\.]{1,2})([^/:\*\?<>\|]+\.\w{2,6})|([A-Za-z]:\\[^/:\*\?<>\|]+\.\w{2,6})|(\\{2}[^/:\*\?<>\|]+\.\w{2,6})?." + ext) Then
+            If Not Regex.IsMatch(filePath, "([\\.]{1,2})([^/:\*\?<>\|]+\.\w{2,6})|([A-Za-z]:\\[^/:\*\?<>\|]+\.\w{2,6})|(\\{2}[^/:\*\?<>\|]+\.\w{2,6})") AndAlso Not (Path.DirectorySeparatorChar = "/"c AndAlso Path.IsPathRooted(filePath)) OrElse
+               Not Regex.IsMatch(filePath, "\.(?:" + ext + ")$", RegexOptions.IgnoreCase) Then
                 Throw New FormatException()
             End If
 
@@ -822,7 +825,7 @@ Public Class MIUtils
                 If Not IsDBNull(drError("EXCEPTION_MSG")) Then
                     sText = CType(drError("EXCEPTION_MSG"), String)
                     If sText.Length > 0 Then
-                        If CType(drError("ERRMSG"), String).Length > 0 Then sMsg &= rm.GetString("MIShowErrors.exception") & vbCrLf
+                        If Not IsDBNull(drError("ERRMSG")) AndAlso CType(drError("ERRMSG"), String).Length > 0 Then sMsg &= rm.GetString("MIShowErrors.exception") & vbCrLf
                         sMsg &= sText
                     End If
                 End If
@@ -1563,7 +1566,7 @@ Public Class MIUtils
             If colorName.ToUpper.StartsWith("A=") Then
                 Dim xaColorParts As String() = colorName.Split(New String() {","}, StringSplitOptions.None)
 
-                Dim aVal As Integer = 255
+                Dim aVal As Integer = CInt(xaColorParts(0).Split(New String() {"="}, StringSplitOptions.None)(1))
                 Dim rVal As Integer = CInt(xaColorParts(1).Split(New String() {"="}, StringSplitOptions.None)(1))
                 Dim gVal As Integer = CInt(xaColorParts(2).Split(New String() {"="}, StringSplitOptions.None)(1))
                 Dim bVal As Integer = CInt(xaColorParts(3).Split(New String() {"="}, StringSplitOptions.None)(1))
@@ -2162,7 +2165,7 @@ Public Class MIUtils
 
                     '' Send the mail from the current user of the system
                     '' Don't do this because many servers don't allow it (thus the From = sSmtpFrom above
-                    MyMailMessage.From = New MailAddress(mailFrom)
+                    MyMailMessage.From = New MailAddress(If(String.IsNullOrWhiteSpace(sSmtpFrom), mailFrom, sSmtpFrom))
 
                     ' Provide reply-to email if different from default from email
                     ' [MM-6561]
@@ -2385,7 +2388,14 @@ Public Class MIUtils
         Dim qboToken As String = MIConfigManager.GetOptionXML(qboTokenName)
         Dim tokenText As String = String.Empty
 
-        ' First check if tokens are encrypted using legacy DES/3DES method and decrypt it
+        ' Tokens already encrypted with AES are returned directly
+        Try
+            Return DecryptDataAES(qboToken, qboSecurityKey)
+        Catch ex As Exception
+
+        End Try
+
+        ' Otherwise check if tokens are encrypted using legacy DES/3DES method and decrypt it
         ' It will throw exception if tokens are encrypted using AES method. We'll hide it.
         Try
             tokenText = DecryptData(qboToken, qboSecurityKey)
