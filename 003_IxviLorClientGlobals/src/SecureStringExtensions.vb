@@ -18,8 +18,8 @@ Public Module SecureStringExtensions
             Return str
         End If
 
-        ' Any exception while building is swallowed, so the returned SecureString may hold only
-        ' the characters appended before it.
+        ' Any exception while building disposes the partial SecureString and is rethrown to the
+        ' caller.
         Try
             str = New SecureString()
             Dim chars() As Char = param.ToCharArray()
@@ -28,6 +28,8 @@ Public Module SecureStringExtensions
                 str.AppendChar(c)
             Next
         Catch
+            If str IsNot Nothing Then str.Dispose()
+            Throw
         End Try
 
         Return str
