@@ -103,7 +103,7 @@ Public Class UILayoutInfo
                 ' node, so the first user to load such a layout inherits it. The originals stay at
                 ' the root until Clear removes them.
                 For Each childrenElement As XmlElement In xmlDoc.DocumentElement.ChildNodes
-                    If childrenElement.Name = "forms" Then
+                    If childrenElement.Name = "forms" AndAlso userNode IsNot Nothing Then
                         Dim cln As XmlElement = CType(childrenElement.Clone, XmlElement)
 
                         userNode.AppendChild(cln)
@@ -136,9 +136,9 @@ Public Class UILayoutInfo
                 MIConfigManager.UserConfig.Item("userConfig").RemoveChild(MIConfigManager.UserConfig.Item("userConfig").Item("SBMLayoutInfo"))
             End If
             If xmlDoc IsNot Nothing Then
-                ' ImportNode with deep set to True copies the first child and all its descendants
+                ' ImportNode with deep set to True copies the root element and all its descendants
                 ' into the config document, so later edits to xmlDoc need another Save.
-                Dim newNode As XmlNode = MIConfigManager.UserConfig.ImportNode(xmlDoc.FirstChild, True)
+                Dim newNode As XmlNode = MIConfigManager.UserConfig.ImportNode(xmlDoc.DocumentElement, True)
                 MIConfigManager.UserConfig.Item("userConfig").AppendChild(newNode)
                 MIConfigManager.SaveUserConfig()
             End If
@@ -337,7 +337,7 @@ Public Class UILayoutInfo
         If userNode Is Nothing Then
             Return Nothing
         End If
-        Return userNode.SelectNodes(String.Format("//grids/grid[@table='{0}']", tablename))
+        Return userNode.SelectNodes(String.Format(".//grids/grid[@table='{0}']", tablename))
     End Function
 
 	''' <summary>
