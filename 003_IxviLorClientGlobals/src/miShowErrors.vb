@@ -34,7 +34,7 @@ Public Class MIShowErrors
         ' the first has ERRCODE 751. An empty table and a one-row table with alwaysShowList set
         ' both fall to the grid branch.
         If errorTable.Rows.Count = 1 AndAlso alwaysShowList = False OrElse _
-            errorTable.Rows.Count > 1 AndAlso errorTable.Rows(0)("ERRCODE") = 751 Then
+            errorTable.Rows.Count > 1 AndAlso Not IsDBNull(errorTable.Rows(0)("ERRCODE")) AndAlso errorTable.Rows(0)("ERRCODE") = 751 Then
             'Perform single error handling if multiple table returned contained same message
             ErrorsGrid.Hide()
             btnDetails.Hide()
@@ -202,6 +202,7 @@ Public Class MIShowErrors
         Dim errText As Graphics = Me.errorText.CreateGraphics
         Dim textwidth As Int32 = Math.Round(errText.MeasureString(Me.errorText.Text, Me.errorText.Font).Width, 0)
         Dim textheight As Int32 = Math.Round(errText.MeasureString(Me.errorText.Text, Me.errorText.Font).Height, 0)
+        errText.Dispose()
         ' The slack between the label and the text, less a margin, is how much the form shrinks.
         ' For example, a 560-wide label holding 200-pixel-wide text gives 560 - 200 - 20 = 340. A
         ' negative result, when the text is larger than the label, grows the form instead.
