@@ -264,7 +264,7 @@ Partial Public Class MISAEInterface
                     ' including rows left by earlier checks.
                     If errTable.Rows.Count Then Exit Try
                     dbCmpLnk.TransactionBegin()
-                    If CreateICReceiptHeader(transDate, refVal, progId, reverse) = False Then Exit Try
+                    If CreateICReceiptHeader(transDate, refVal, progId, reverse) = False Then dbCmpLnk.TransactionRollback() : Exit Try
                     Dim detailOk As Boolean = CreateICReceiptDetail(baseItem, salesLoc, quantity, cost, transDate, refVal, reverse, dtslprc)
                     If detailOk Then 'post it
                         ' STATUS 2 posts the receipt when the header is inserted, and the commit
@@ -296,6 +296,8 @@ Partial Public Class MISAEInterface
                 Else
                     dbCmpLnk.TransactionRollback()
                 End If
+            Else
+                dbCmpLnk.TransactionRollback()
             End If
         Catch e As Exception
             ReportSAEError(e)
