@@ -71,6 +71,10 @@ Partial Public Class LorsaNix
         ' The vendor is looked up by name only. Its currency, tax code, discount terms and address
         ' feed almost every record written below.
         Dim vRow As DataRow = ReadRecord("tVendor", vendorC, 1)
+        If vRow Is Nothing Then
+            InsertErrRow(errTable, 0, "", "Vendor not found!", 0, "", "", False)
+            Exit Sub
+        End If
 
         ''read the tax code record referred by the vendor record
         Dim taxRevision As Integer = GetLastTaxCodeRev(CInt(vRow("lTaxCode")))
@@ -189,11 +193,12 @@ Partial Public Class LorsaNix
             ''deduct the included tax from the payableAmount, but also track the raw amount to be allocated to project.
             If Not (dtTaxDist Is Nothing) AndAlso dtTaxDist.Rows.Count > 0 Then
                 For Each dr As DataRow In dtTaxDist.Rows
-                    ' Included tax comes out of the expense portion, and excluded tax is added to
-                    ' what is owed. For example, an amount of 100 with 5 of included tax and 13 of
-                    ' excluded tax gives a taxableAmt of 95 and a payableAmount of 113.
+                    ' Included refundable tax comes out of the expense portion, and excluded tax is
+                    ' added to what is owed. For example, an amount of 100 with 5 of included
+                    ' refundable tax and 13 of excluded tax gives a taxableAmt of 95 and a
+                    ' payableAmount of 113. Included non-refundable tax stays in the expense portion.
                     If dr("taxIncld") Then
-                        taxableAmt -= dr("taxAmt")
+                        If dr("taxRefundbl") Then taxableAmt -= dr("taxAmt")
                     Else
                         payableAmount += dr("taxAmt")
                     End If
@@ -205,6 +210,7 @@ Partial Public Class LorsaNix
             ' From this point, every failure path must call wSDBTransRollback before leaving, so
             ' that no partial journal or bill remains.
             wSDBTransBegin(iDBLink)
+            Try
 
             ''insert the journal entry header
             Dim jeTable As String = TransformJournalEntryTable("tJourEnt", txnDate)
@@ -358,9 +364,9 @@ Partial Public Class LorsaNix
                         If Not jobRow Is Nothing Then
 
                             ' The allocation flag comes from the purchase tax account if one
-                            ' exists, otherwise from the distribution account's bAllocate. Because
-                            ' this check runs before the refundable check, included non-refundable
-                            ' tax is still added to distributedAmt.
+                            ' exists, otherwise from the distribution account's bAllocate. Included
+                            ' non-refundable tax is already part of taxableAmt, so it is not added
+                            ' here.
                             Dim distributedCostBasedOnAmount As Boolean = False
 
                             If Not tmpRow Is Nothing Then
@@ -369,7 +375,7 @@ Partial Public Class LorsaNix
                                 distributedCostBasedOnAmount = distributedCostBasedOnAmount2
                             End If
 
-                            If distributedCostBasedOnAmount Then
+                            If distributedCostBasedOnAmount AndAlso (dr2("taxRefundbl") OrElse Not dr2("taxIncld")) Then
                                 distributedAmt += dr2("taxAmt")
                             End If
 
@@ -785,6 +791,11 @@ Partial Public Class LorsaNix
                 Exit Sub
             End If
 
+
+            Catch
+                wSDBTransRollback(iDBLink)
+                Throw
+            End Try
 
             ' The commit is reached only when every insert and update above has succeeded.
             wSDBTransCommit(iDBLink)
