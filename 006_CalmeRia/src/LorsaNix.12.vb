@@ -76,7 +76,7 @@ Partial Public Class LorsaNix
         ' the end, so a caller that was already logged on stays logged on.
         Dim blnDidLogon As Boolean = False
         If Not Me.IsLoggedOn Then
-            If Not Me.LogOn(False, False) Then Exit Function
+            If Not Me.LogOn(False, False) Then Return retVal
             blnDidLogon = True
         End If
         Try
@@ -616,7 +616,7 @@ Partial Public Class LorsaNix
     'called in ImportItems and ImportVendors.
     Friend Function ReadAndUpdateRecord(ByVal tableName As String, ByVal keys() As Integer, ByVal fieldVals As Hashtable) As Boolean
 
-        ' retVal becomes False only when the lock-read or the update fails. The method returns
+        ' retVal becomes False when the open, the lock-read or the update fails. The method returns
         ' whatever it holds once the table is closed.
         Dim retVal As Boolean = True
         Dim bufferSize As Integer = 4000
@@ -674,6 +674,9 @@ Partial Public Class LorsaNix
 
             'close DB (but maybe not DBLink)
             wSDBCloseTable(iDBLink, wTableType)
+        Else
+            InsertErrRow(errTable, 0, "", "Error " & wRet.ToString & " opening " & tableName & " in Simply!", 0, "", "", False)
+            retVal = False
         End If
         ' Returns True when the record was locked and rewritten.
         Return retVal
@@ -879,7 +882,7 @@ Partial Public Class LorsaNix
     Public Function GetAccountTypeDisplayName(ByVal accountNum As Integer, ByVal type As Char, ByVal acctClass As Integer) As String
         ' Numbers above 10000 are scaled down by 10000 before the range tests. For example,
         ' 15000000 becomes 1500 and so falls in the asset range.
-        If accountNum > 10000 Then accountNum = CInt(accountNum / 10000)
+        If accountNum > 10000 Then accountNum = accountNum \ 10000
         ' The 1000 range is read as assets, with the class picking the subtype. Unlisted
         ' classes become "OtherAsset".
         If (accountNum >= 1000 And accountNum < 2000) Then
