@@ -55,12 +55,19 @@ Partial Public Class LorsaNix
                     End If
                     Item.String2Byte(bytes, value, fieldOffset, size)
                 ' The value is typed Object, so the GetBytes overload is chosen at run time.
-                ' GetBytes has no Decimal overload, which is why Decimal is turned into Double
-                ' first. For example, an Integer 42 gives the little-endian bytes 2A 00 00 00, and
+                ' GetBytes has no Decimal overload, which is why Decimal is turned into Integer,
+                ' Short or Double first, matching the field type. For example, an Integer 42 gives the little-endian bytes 2A 00 00 00, and
                 ' SetBytes then places them using the field size.
                 Case "Char", "Long", "Short", "Real"
                     If TypeOf value Is Decimal Then
-                        value = CType(value, Double)
+                        Select Case fieldInfo.type
+                            Case "Long"
+                                value = CType(value, Integer)
+                            Case "Short"
+                                value = CType(value, Short)
+                            Case Else
+                                value = CType(value, Double)
+                        End Select
                     End If
                     Item.SetBytes(bytes, BitConverter.GetBytes(value), fieldOffset, size)
                 ' A Boolean takes two bytes: 1 or 0, then a forced zero. GetBufValue reads only
