@@ -45,6 +45,7 @@ Partial Public Class LorsaNix
             ' always dispose it. Only the non-silent branch shows the window.
             Dim Status As MIConnectStatus = New MIConnectStatus
             If Not silent Then
+                Status.Dispose()
                 Status = New MIConnectStatus(InterfaceDisplayName)
                 Status.Show()
             End If
@@ -149,6 +150,7 @@ Partial Public Class LorsaNix
         Try
             Dim curProc As Integer = 0
             Dim NumProc As Double
+            Dim aborted As Boolean = False
 
             'build an arraylist of sales numbers (items)
             Dim items As New ArrayList
@@ -293,11 +295,12 @@ Partial Public Class LorsaNix
                         End If
                     End If
 
-                    ' Cancelling exits only this row loop. The outer item loop still moves on to
-                    ' the next item.
+                    ' Cancelling exits this row loop, and the outer item loop stops after this
+                    ' item.
                     If Not Status.Visible Then
                         ' User has hit the cancel button.
                         UserAbort()
+                        aborted = True
                         Exit For
                     End If
                 Next
@@ -310,6 +313,12 @@ Partial Public Class LorsaNix
                     rw("qty") += quantity
                 End If
 
+                If Not Status.Visible Then
+                    If Not aborted Then
+                        UserAbort()
+                    End If
+                    Exit For
+                End If
             Next
 
         Catch ex As Exception
@@ -339,6 +348,7 @@ Partial Public Class LorsaNix
             ByVal cost As Decimal, ByVal unitOfMeasure As String, ByVal templateItem As String, _
             ByVal modifyExisting As Boolean, Optional ByVal extendedDescription As String = "") As String
         Dim LoggedOn As Boolean = False
+        Dim inTrans As Boolean = False
 
         If Not IsLoggedOn Then
             If Not LogOn(False, False) Then
@@ -400,6 +410,7 @@ Partial Public Class LorsaNix
                 ' All inserts for the new item run in one Simply transaction. Every failure below
                 ' rolls back and returns Nothing, so no partial item is left behind.
                 wSDBTransBegin(iDBLink)
+                inTrans = True
 
                 Dim table As String = "tInvent"
                 iPartNumber = GetNextRecId(iDBLink, table)
@@ -535,6 +546,7 @@ Partial Public Class LorsaNix
                 Return itemName
             Else
                 wSDBTransBegin(iDBLink)
+                inTrans = True
                 ' A rename changes only sName and sNameF, keyed by the existing lId. Cost, unit
                 ' and accounts are not updated.
                 Dim keys(0) As Integer
@@ -558,6 +570,9 @@ Partial Public Class LorsaNix
             End If
 NextItem:
         Catch ex As Exception
+            If inTrans Then
+                wSDBTransRollback(iDBLink)
+            End If
             ' Any exception is recorded as one error, and the method returns Nothing after the
             ' Finally block logs off any session it opened.
             InsertErrRow(errTable, 0, "", rmLocal.GetString("ssaErrPrefix") & ex.Message, 0, "", "", False)
