@@ -171,7 +171,7 @@ Partial Public Class LorsaNix
                 newJGRow.Item("nType") = 0
                 newJGRow.Item("lCurrncyId") = 1
                 newJGRow.Item("dExchRate") = 0
-                newJGRow.Item("lRecId") = 0
+                If IsDBNull(newJGRow.Item("lRecId")) Then newJGRow.Item("lRecId") = 0
                 newJGRow.Item("nPymtClass") = 0
                 ' jrnlNo must convert to Integer; a failed conversion throws into the Catch, which
                 ' rolls back the whole batch.
@@ -253,7 +253,7 @@ Partial Public Class LorsaNix
                         amnt = creditSum
                         creditDone = True
                     ElseIf actRow.Item("AcctType") = gGLAcctTypes.ssGLDebitAcct AndAlso debitExists <> False Then
-                        amnt = debitSum
+                        amnt = actRow.Item("Amnt")
                     Else
                         amnt = actRow.Item("Amnt")
                     End If
@@ -291,9 +291,10 @@ Partial Public Class LorsaNix
 
                     Try
                         ' If AcctId does not parse or the mapping throws, the exception is
-                        ' swallowed and myArr(0) stays 0.
+                        ' passed on and the whole batch is rolled back.
                         myArr(0) = GetSSAAccountId(Integer.Parse(actRow.Item("AcctId")))
                     Catch ex As Exception
+                        Throw
                     End Try
                     ' The amount before sign correction is kept for the project allocation, whose
                     ' sign depends only on iFileVer.
