@@ -369,6 +369,7 @@ Partial Public Class LorsaNix
                             ' headers already read stay in dataDS, but nothing reaches soTable.
                             If iStatusForm.Visible = False Then
                                 UserAbort()
+                                wSDBCloseTable(iDBLink, winCritDSS)
                                 If didLogon Then LogOff(False)
                                 iStatusForm.Close()
                                 ' Check for errors before closing
