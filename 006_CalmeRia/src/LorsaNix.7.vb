@@ -81,7 +81,8 @@ Partial Public Class LorsaNix
                     End If
                     ' prefix is set by the open call and must be passed to every fetch and to
                     ' the close.
-                    If wSDBOpenTable(iDBLink, tableName, 1, prefix) = 0 Then
+                    r = wSDBOpenTable(iDBLink, tableName, 1, prefix)
+                    If r = 0 Then
                         For i = 0 To totCw - 1
                             ' The buffer is cleared on each pass so bytes from a longer
                             ' previous record cannot leak into the fields of the next one.
@@ -260,7 +261,8 @@ Partial Public Class LorsaNix
                     If dataDS.Tables(tableName) Is Nothing Then
                         CreateDataTable(tableName)
                     End If
-                    If wSDBOpenTable(iDBLink, tableName, 1, prefix) = 0 Then
+                    r = wSDBOpenTable(iDBLink, tableName, 1, prefix)
+                    If r = 0 Then
                         For i = 0 To totCw - 1
                             Array.Clear(tempBuf, 0, 4000)
                             If bFromFirstRec Then
@@ -501,7 +503,10 @@ Partial Public Class LorsaNix
         ' anything is written.
         Call checkDates(transDate, transDate)
 
-        If errTable.Rows.Count > 0 Then Return errTable
+        If errTable.Rows.Count > 0 Then
+            If bLogOff Then LogOff(False)
+            Return errTable
+        End If
 
         ' GL account matching is skipped in silent mode, but the existence check below still
         ' runs.
@@ -615,7 +620,7 @@ Partial Public Class LorsaNix
                 percentDone = CDbl(i / procTable.Rows.Count) * 100
                 connectH.UpdateStatus(status, CInt(percentDone))
                 ' The rollback undoes every row posted so far in this call.
-                If Not TransferToSales(tfr_Row("sales"), tfr_Row("qty"), tfr_Row("cost"), transDate, False, tfr_Row("acctId"), tfr_Row("salesLoc"), tfr_Row("jobId"), tfr_Row("jobName")) Then
+                If Not TransferToSales(tfr_Row("sales"), tfr_Row("qty"), tfr_Row("cost"), transDate, reverse, tfr_Row("acctId"), tfr_Row("salesLoc"), tfr_Row("jobId"), tfr_Row("jobName")) Then
                     wSDBTransRollback(iDBLink)
                     If bLogOff Then LogOff(False)
                     Return errTable
