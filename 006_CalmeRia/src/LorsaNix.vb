@@ -405,6 +405,7 @@ Partial Public Class LorsaNix
             ' Fills server and port through its ByRef arguments; any result other than
             ' Connection_Error_Success leads to the noDbConnect error below.
             Dim connErr As Simply.ConnectionManagerService.ConnectionManagerError = connMgr.GetConnectionInfo(ajhFileName, server, port)
+            CType(connMgr, IDisposable).Dispose()
             ' 0 is the same value as FLG_SHARED.
             Dim iDBOpenMode As Short = 0
             If connErr = Simply.ConnectionManagerService.ConnectionManagerError.Connection_Error_Success Then

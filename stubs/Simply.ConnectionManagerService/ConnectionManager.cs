@@ -16,8 +16,11 @@ namespace Simply.ConnectionManagerServiceClient
 {
     using Simply.ConnectionManagerService;
 
-    public class ConnectionManagerServiceClient
+    public class ConnectionManagerServiceClient : System.IDisposable
     {
+        /// <summary>Closes the client's channel (a generated service client is disposable).</summary>
+        void System.IDisposable.Dispose() { }
+
         /// <summary>Finds the server and port of the database behind a company's .saj file.</summary>
         public ConnectionManagerError GetConnectionInfo(string fileName, ref string server, ref string port)
         {
