@@ -188,7 +188,7 @@ Public Class MIAccountingAccountFinder
             For Each currAcct As UltraGridRow In accountsGrid.Selected.Rows
                 foundAccount = False
                 'check to see if it already exists
-                MyComp.ReadOne("MIGLACCT", New Object() {CType(currAcct.Cells("AcctNum").Value, String)}, False, 5)
+                MyComp.ReadOne("MIGLACCT", New Object() {Convert.ToString(currAcct.Cells("AcctNum").Value)}, False, 5)
                 ' Any row in MIGLACCT after ReadOne is treated as an existing account with
                 ' that number.
                 If MyComp.DS.Tables("MIGLACCT").Rows.Count > 0 Then
