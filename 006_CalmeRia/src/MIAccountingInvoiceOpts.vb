@@ -123,14 +123,16 @@ Public Class MIAccountingInvoiceOpts
     Else
       invoiceNum.RequiredField = False
     End If
-    ' The option is rewritten only when it differs, but the options row is still saved on every
-    ' change.
+    ' The option is rewritten only when it differs, but the options row, once loaded, is still
+    ' saved on every change.
     If MIConfigManager.GetOptionXML("poInvoiceBillRefType") <> cmbBillRefIdType.Value.ToString() Then
       IxviLor.ClientGlobals.MIConfigManager.SetOptionXml("poInvoiceBillRefType", cmbBillRefIdType.Value.ToString)
     End If
     ' Capture new value to the database table
-    Me.optionsSourceComponent.DS.Tables("MIOPTN").Rows(0).Item("optXml") = MIConfigManager.Options("optXml")
-    Me.optionsSourceComponent.Update()
+    If Me.optionsSourceComponent.DS.Tables("MIOPTN") IsNot Nothing AndAlso Me.optionsSourceComponent.DS.Tables("MIOPTN").Rows.Count > 0 Then
+      Me.optionsSourceComponent.DS.Tables("MIOPTN").Rows(0).Item("optXml") = MIConfigManager.Options("optXml")
+      Me.optionsSourceComponent.Update()
+    End If
     invoiceNum.ResetControl()
   End Sub
 
