@@ -356,7 +356,7 @@ Public Class MIAccountingOptions
         If i.Length = 0
             poBillRefIdType.Value = 0
         Else
-            poBillRefIdType.Value = Integer.Parse(IxviLor.ClientGlobals.MIConfigManager.GetOptionXML("poInvoiceBillRefType"))
+            poBillRefIdType.Value = Integer.Parse(i)
         End If
 
         ' Must run after the controls are filled, because it may replace a blank vendor and set
@@ -379,7 +379,7 @@ Public Class MIAccountingOptions
             If i.Length = 0
                 poBillRefIdType.Value = 0
             Else
-                poBillRefIdType.Value = Integer.Parse(IxviLor.ClientGlobals.MIConfigManager.GetOptionXML("poInvoiceBillRefType"))
+                poBillRefIdType.Value = Integer.Parse(i)
             End If
         end if
     End Sub
