@@ -328,20 +328,20 @@ Public Class MIAccountingVendorFinder
                         Else
                             active = 1
                         End If
-                        suplRow!supStatus = active
-                        If suplRow!adr1 <> row.Cells("Address1").Value Then suplRow!adr1 = row.Cells("Address1").Value
-                        If suplRow!adr2 <> row.Cells("Address2").Value Then suplRow!adr2 = row.Cells("Address2").Value
-                        If suplRow!adr3 <> row.Cells("Address3").Value Then suplRow!adr3 = row.Cells("Address3").Value
-                        If suplRow!adr4 <> row.Cells("Address4").Value Then suplRow!adr4 = row.Cells("Address4").Value
-                        If suplRow!city <> row.Cells("City").Value Then suplRow!city = row.Cells("City").Value
-                        If suplRow!state <> row.Cells("State").Value Then suplRow!state = row.Cells("State").Value
-                        If suplRow!zip <> row.Cells("Zip").Value Then suplRow!zip = row.Cells("Zip").Value
-                        If suplRow!country <> row.Cells("Country").Value Then suplRow!country = row.Cells("Country").Value
-                        If suplRow!phone <> row.Cells("Phone").Value Then suplRow!phone = row.Cells("Phone").Value
-                        If suplRow!fax <> row.Cells("Fax").Value Then suplRow!fax = row.Cells("Fax").Value
-                        If suplRow!contact <> row.Cells("Contact").Value Then suplRow!contact = row.Cells("Contact").Value
-                        If suplRow!email1 <> row.Cells("Email").Value Then suplRow!email1 = row.Cells("Email").Value
-                        If suplRow!website <> row.Cells("Website").Value Then suplRow!website = row.Cells("Website").Value
+                        If IsDBNull(suplRow!supStatus) OrElse CInt(suplRow!supStatus) <> active Then suplRow!supStatus = active
+                        If Not Object.Equals(suplRow!adr1, row.Cells("Address1").Value) Then suplRow!adr1 = row.Cells("Address1").Value
+                        If Not Object.Equals(suplRow!adr2, row.Cells("Address2").Value) Then suplRow!adr2 = row.Cells("Address2").Value
+                        If Not Object.Equals(suplRow!adr3, row.Cells("Address3").Value) Then suplRow!adr3 = row.Cells("Address3").Value
+                        If Not Object.Equals(suplRow!adr4, row.Cells("Address4").Value) Then suplRow!adr4 = row.Cells("Address4").Value
+                        If Not Object.Equals(suplRow!city, row.Cells("City").Value) Then suplRow!city = row.Cells("City").Value
+                        If Not Object.Equals(suplRow!state, row.Cells("State").Value) Then suplRow!state = row.Cells("State").Value
+                        If Not Object.Equals(suplRow!zip, row.Cells("Zip").Value) Then suplRow!zip = row.Cells("Zip").Value
+                        If Not Object.Equals(suplRow!country, row.Cells("Country").Value) Then suplRow!country = row.Cells("Country").Value
+                        If Not Object.Equals(suplRow!phone, row.Cells("Phone").Value) Then suplRow!phone = row.Cells("Phone").Value
+                        If Not Object.Equals(suplRow!fax, row.Cells("Fax").Value) Then suplRow!fax = row.Cells("Fax").Value
+                        If Not Object.Equals(suplRow!contact, row.Cells("Contact").Value) Then suplRow!contact = row.Cells("Contact").Value
+                        If Not Object.Equals(suplRow!email1, row.Cells("Email").Value) Then suplRow!email1 = row.Cells("Email").Value
+                        If Not Object.Equals(suplRow!website, row.Cells("Website").Value) Then suplRow!website = row.Cells("Website").Value
 
                         If suplRow.RowState = DataRowState.Modified Then
                             mySource.Update()
