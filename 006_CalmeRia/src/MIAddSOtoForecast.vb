@@ -115,9 +115,9 @@ Public Class MIAddSOtoForecast
                 For i As Integer = 0 To locIds.Length - 1
                     locIds(i) = locIds(i).Trim
                     If xfcCriteria.Length = 0 Then
-                        xfcCriteria = String.Format("icLoc IN ('{0}'", locIds(i))
+                        xfcCriteria = String.Format("icLoc IN ('{0}'", Replace(locIds(i), "'", "''"))
                     Else
-                        xfcCriteria &= (String.Format(", '{0}'", locIds(i)))
+                        xfcCriteria &= (String.Format(", '{0}'", Replace(locIds(i), "'", "''")))
                     End If
                 Next
                 xfcCriteria &= ")"
