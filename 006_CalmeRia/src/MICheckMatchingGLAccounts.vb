@@ -275,6 +275,7 @@ Public Class MICheckMatchingGLAccounts
                         col.CellActivation = Infragistics.Win.UltraWinGrid.Activation.Disabled
                 End Select
             Next c
+            g.Dispose()
         End If
     End Sub
 
@@ -457,7 +458,7 @@ Public Class MICheckMatchingGLAccounts
             IxviLor.ClientGlobals.MIShowErrors.CheckForErrors(acctXfc.errTable, Me.Text, True, False, "")
 
             If Not accountExists Then
-                If acctInfo.Length > 1 Then
+                If acctInfo.Length > 1 AndAlso acctInfo(1).Trim().Length > 0 Then
                     accountType = acctInfo(1)
                 Else
                     ' called from MICreateGroupInProd... and other places that don't provide accounttype
@@ -621,6 +622,7 @@ Public Class MICheckMatchingGLAccounts
                             ' lose up to next trimstart(","") and starts with dquote
                             presentsValues = presentsValues.TrimStart(dQuote)
                             presentsValues = presentsValues.TrimStart(","c)
+                            presentsValues = presentsValues.TrimStart()
                             presentsValues = presentsValues.TrimStart(dQuote)
                             Exit For
                         End If
