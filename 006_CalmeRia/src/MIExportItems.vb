@@ -51,6 +51,10 @@ Public Class MIExportItems
     ''' </summary>
     Private Sub MIExportItems_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         acctXfc = CreateAccountingInterface()
+        If acctXfc Is Nothing Then
+            Me.Close()
+            Exit Sub
+        End If
         rmCommon = acctXfc.rmCommon
         SetGridForItems()
         Text &= acctXfc.InterfaceDisplayName()
