@@ -95,6 +95,15 @@ Public Class MIIntacctCheckMatchingGLAccounts
         Return False
     End Function
 
+    Private Function GetParentAcctId(ByVal parentName As String) As String
+        For Each row As DataRow In MiSourceComponent1.DS.Tables("MIGLACCT").Rows
+            If Not IsDBNull(row("name")) AndAlso CStr(row("name")) = parentName AndAlso Not IsDBNull(row("acctID")) Then
+                Return CStr(row("acctID"))
+            End If
+        Next
+        Return String.Empty
+    End Function
+
     ''' <summary>
     ''' Checks a table of accounts keyed by account name, where each value holds the account id,
     ''' optionally followed by "|" and a numeric type. Accounts missing from Intacct, and accounts
@@ -184,6 +193,7 @@ Public Class MIIntacctCheckMatchingGLAccounts
             Me.Cursor = Cursors.Default
         Else
             acctXfc.ClearErrors()
+            Me.Cursor = Cursors.Default
             Exit Sub
         End If
     End Sub
@@ -291,7 +301,7 @@ Public Class MIIntacctCheckMatchingGLAccounts
                                     ElseIf acctName.Length > 31 Then
                                         missingRow.Item("issue") = rmLocal.GetString("accountNameTooLong")
 
-                                    ElseIf parentAcctName0 IsNot Nothing AndAlso Not GLAccountExistsInIntacct(Nothing, accts) Then
+                                    ElseIf parentAcctName0 IsNot Nothing AndAlso Not GLAccountExistsInIntacct(GetParentAcctId(parentAcctName0), accts) Then
                                         missingRow.Item("issue") = rmLocal.GetString("parentAccountMissing")
 
                                     Else
@@ -310,6 +320,7 @@ Public Class MIIntacctCheckMatchingGLAccounts
             Me.Cursor = Cursors.Default
         Else
             acctXfc.ClearErrors()
+            Me.Cursor = Cursors.Default
             Exit Sub
         End If
     End Sub
