@@ -73,6 +73,10 @@ Public Class MIIntacctCustomerFinder
         ' comparing, so matching ignores case. An empty search shows the whole list.
         Dim search As String = findText.Text.Trim().ToLower()
 
+        If _customers Is Nothing Then
+            Exit Sub
+        End If
+
         If search.Length > 0 Then
             Select Case findType.Value
                 Case "StartsWith"
