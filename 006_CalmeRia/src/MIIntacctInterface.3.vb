@@ -71,7 +71,7 @@ Partial Public Class MIIntacctInterface
 
                     ' One IN filter covers all items, for example items A and B give ITEMID IN
                     ' ('A','B').
-                    Dim filterString As String = $"ITEMID IN ('{String.Join("','", uniqueSalesItems.Distinct)}')"
+                    Dim filterString As String = $"ITEMID IN ('{String.Join("','", uniqueSalesItems.Distinct.Select(Function(s) s.Replace("'", "\'")))}')"
 
                     ' Results arrive in pages: the first response comes from the query, and the
                     ' rest are fetched with ReadMore while NumberRemaining is above zero, each
@@ -588,6 +588,7 @@ Partial Public Class MIIntacctInterface
                         ' Finally still runs on this early exit, so ConnectionClosed and the
                         ' vendor warning still happen.
                         Service.Clear()
+                        AddLedgerEntriesFromDS = errTable
                         Exit Function
                     Else
                         For Each jobId As String In jobIds
@@ -725,7 +726,7 @@ Partial Public Class MIIntacctInterface
             If vendorsNotFound.Count > 0 Then InsertErrRow(errTable, 3, "", MIUtils.MessageReplace(rmLocal, "warnInvalidVendors", {vendorsNotFound.ToArray.ConcatWith(", ")}), 0, "", "", False)
         End Try
 
-        ' Skipped on the early Exit Function above; otherwise returns errTable.
+        ' The early Exit Function above returns errTable as well.
         AddLedgerEntriesFromDS = errTable
     End Function
 
