@@ -166,6 +166,7 @@ Partial Public Class MIIntacctInterface
                     End Select
                 End If
             Catch ex As Exception
+                exist = False
                 InsertErrRow(errTable, 0, "", ex.Message, 0, "", "", False)
             Finally
                 ' Sits in Finally so collected errors are shown even when an exception message
