@@ -168,6 +168,7 @@ Partial Public Class MIIntacctInterface
                 End If
             Catch ex As Exception
                 InsertErrRow(errTable, 0, "", "Unexpected error", 0, ex.Message, "", False)
+                Exit Sub
             End Try
         End Using
         'check for contact
@@ -197,7 +198,7 @@ Partial Public Class MIIntacctInterface
             ' Terms are copied to the vendor only after the service confirms a term with that
             ' exact name exists. An unknown term records an error and leaves without creating
             ' the vendor.
-            If Not String.IsNullOrEmpty(suplRow("terms")) Then
+            If Not IsDBNull(suplRow("terms")) AndAlso Not String.IsNullOrEmpty(suplRow("terms")) Then
                 ' Only the name field is requested, because the lookup only checks whether the
                 ' term exists.
                 Dim req As New GetAPTermsList({"name"})
@@ -293,7 +294,7 @@ Partial Public Class MIIntacctInterface
                 termsDesc = vendor.Term
                 ' The nested call opens and closes its own status, and the Finally below
                 ' closes it again.
-                dueDate = GetInvoiceDueDate(termsDesc, txnDate)
+                If Not String.IsNullOrEmpty(termsDesc) Then dueDate = GetInvoiceDueDate(termsDesc, txnDate)
             Else
                 InsertErrRow(errTable, 2, "0", MIUtils.MessageReplace(rmLocal, "vendorNotExist", vendorName), 0, "", "", False)
             End If
