@@ -171,7 +171,7 @@ Partial Public Class MIIntacctInterface
                         Dim itm As Dictionary(Of String, ItemTotalsResponse.ItemTotal) = itmTotals(itemId)
                         ' Example: totals for item A are {L1: OnHand 5}; rows (A, L1) and (A,
                         ' L2) give qStk 5 for the first row and leave the second unchanged.
-                        Dim siRows As DataRow() = siTable.Select(String.Concat("salesId = '", itemId, "'"))
+                        Dim siRows As DataRow() = siTable.Select(String.Concat("salesId = '", itemId.Replace("'", "''"), "'"))
                         If siRows.Count > 0 Then
                             For siCt As Integer = 0 To siRows.Count - 1
                                 With siRows(siCt)
@@ -304,7 +304,7 @@ Partial Public Class MIIntacctInterface
                 For Each so As Object In rt
                     ' One service item can map to several local items that share the same
                     ' sales id; each gets its own row.
-                    Dim itmRows As DataRow() = itemTbl.Select("sales = '" & so.Item.Id & "'")
+                    Dim itmRows As DataRow() = itemTbl.Select("sales = '" & CStr(so.Item.Id & "").Replace("'", "''") & "'")
                     If itmRows.Length > 0 Then
                         For Each itmRow As DataRow In itmRows
                             Dim itemId As String = CStr(itmRow("itemId"))
@@ -339,7 +339,7 @@ Partial Public Class MIIntacctInterface
                                 If locId IsNot Nothing AndAlso locId.Length > 0 Then
                                     soRow("locId") = locId
                                 Else
-                                    Dim locRows As DataRow() = locTbl.Select("icLoc = '" & so.Item.Location & "'")
+                                    Dim locRows As DataRow() = locTbl.Select("icLoc = '" & CStr(so.Item.Location & "").Replace("'", "''") & "'")
                                     If locRows.Length > 0 Then
                                         soRow("locId") = locRows(0)("locId")
                                     Else
