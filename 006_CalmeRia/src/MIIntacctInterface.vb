@@ -510,7 +510,7 @@ Partial Public Class MIIntacctInterface
         itemID = itemID.Trim()
         Try
             RaiseEvent ConnectionStatusChange(rmLocal.GetString("loadingExtendedItemInfo"), 0)
-            Dim query As String = String.Format("itemid = '{0}'", itemID)
+            Dim query As String = String.Format("itemid = '{0}'", itemID.Replace("'", "\'"))
             Dim apiFunc As New IntacctAPI.ReadItemsByQuery(query, {"itemid", "name", _
                                                                     "ENABLE_SERIALNO", "ENABLE_LOT_CATEGORY", "ENABLE_BINS", "ENABLE_EXPIRATION"})
             ' Requests only the id, the name and the serial, lot, bin and expiration flags.
@@ -609,7 +609,7 @@ Partial Public Class MIIntacctInterface
         ' if no classes set. Else if not this one, add it
         If currentSetting IsNot Nothing Then
 
-            If Not currentSetting.Contains(values(0)) Then
+            If Array.IndexOf(Of String)(currentSetting.Split("|"c), values(0)) < 0 Then
                 ' A new org is appended. Saving "ORG2|ITEMS" over "ORG1|JOBS" stores
                 ' "ORG1|JOBS|ORG2|ITEMS".
                 IxviLor.ClientGlobals.MIConfigManager.AppSettings.SetAppsetting(setting, String.Format("{0}|{1}", currentSetting, value))
@@ -641,10 +641,10 @@ Partial Public Class MIIntacctInterface
         Dim configValue As String
         Dim currentOrgId As String = CType(IxviLor.Globals.MISession.getCurrentSession, IxviLor.Globals.MISession).sOrgId
         Dim orgSetting As String = IxviLor.ClientGlobals.MIConfigManager.AppSettings.GetAppSetting(setting, Nothing)
-        If orgSetting IsNot Nothing AndAlso orgSetting.Contains(currentOrgId) Then
+        If orgSetting IsNot Nothing AndAlso Array.IndexOf(Of String)(orgSetting.Split("|"c), currentOrgId) >= 0 Then
             ' Reads the element after the current org id. For "ORG1|JOBS|ORG2|ITEMS" and org ORG2,
-            ' the substring "ORG2|ITEMS" splits to "ITEMS".
-            configValue = orgSetting.Substring(orgSetting.IndexOf(currentOrgId)).Split("|"c)(1)
+            ' the element after "ORG2" is "ITEMS".
+            configValue = orgSetting.Split("|"c)(Array.IndexOf(Of String)(orgSetting.Split("|"c), currentOrgId) + 1)
         Else
             ' A missing setting, or one with no entry for this org, gives an empty string rather
             ' than Nothing.
