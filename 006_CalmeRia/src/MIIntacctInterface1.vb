@@ -82,15 +82,17 @@ Partial Public Class MIIntacctInterface
 					'selectedItems are the items with quantity greater than 0
 					Dim selectedItems = (From i In tran.Items Where i.Quantity > 0)
 					Dim found As Boolean = False
-					' found starts False and is only set when locsRows has rows. A transaction
-					' therefore contributes lines only if one of its positive lines has a Location
-					' equal to a non-null icLoc in locsRows.
+					' When locsRows has rows, a transaction contributes lines only if one of its
+					' positive lines has a Location equal to a non-null icLoc in locsRows.
+					' Otherwise found is set and lines are matched against the location table.
 					If locsRows IsNot Nothing AndAlso locsRows.Length > 0 Then
 						'filter line items by location or an item on a line can be processed for any location
 						For Each locsRow As DataRow In locsRows
 							found = selectedItems.Any(Function(i) Not IsDBNull(locsRow("icLoc")) AndAlso i.Location = locsRow("icLoc").ToString)
 							If found Then Exit For
 						Next
+					Else
+						found = True
 					End If
 					If found Then
 						For Each lineItem In selectedItems
@@ -110,7 +112,7 @@ Partial Public Class MIIntacctInterface
 							' Item rows are matched on their sales column, and only the first
 							' match supplies itemId. A line whose sales id has no match adds no
 							' row and raises no error.
-							Dim itemRows() As DataRow = itemTable.Select("sales = '" & lineItem.ID & "'")
+							Dim itemRows() As DataRow = itemTable.Select("sales = '" & lineItem.ID.Replace("'", "''") & "'")
 							If itemRows.Length > 0 Then
 								Dim itRow As DataRow = itemRows(0)
 								Dim row As DataRow = soTable.NewRow
