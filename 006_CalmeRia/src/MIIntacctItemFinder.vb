@@ -344,13 +344,17 @@ Public Class MIIntacctItemFinder
         ' every match is imported, not just the visible page.
         Dim tList = DoItemRangeFilter(findText.Text.Trim(" ").ToLower, findTo.Text.ToLower().Trim())
         inventoryGrid.BeginUpdate()
-        ' The rebuilt table still applies the location filter, so only range matches stocked at
-        ' the chosen location are selected.
-        PopulateDataTable(tList, True)
-        ' Selects every grid row so that ImportSelectedItems treats the whole range as the user's
-        ' selection. That method closes the dialog when it finishes.
-        inventoryGrid.Selected.Rows.AddRange(CType(inventoryGrid.Rows.All, UltraWinGrid.UltraGridRow()))
-        ImportSelectedItems()
+        Try
+            ' The rebuilt table still applies the location filter, so only range matches stocked at
+            ' the chosen location are selected.
+            PopulateDataTable(tList, True)
+            ' Selects every grid row so that ImportSelectedItems treats the whole range as the user's
+            ' selection. That method closes the dialog when it finishes.
+            inventoryGrid.Selected.Rows.AddRange(CType(inventoryGrid.Rows.All, UltraWinGrid.UltraGridRow()))
+            ImportSelectedItems()
+        Finally
+            inventoryGrid.EndUpdate()
+        End Try
     End Sub
 
     ''' <summary>
@@ -405,7 +409,7 @@ Public Class MIIntacctItemFinder
                     If Not batchWarnedToContinue Then
                         ' Answering No stops the whole loop. Rows already saved stay saved, and
                         ' BOM processing still runs for eligible assemblies.
-                        If MessageBox.Show(Me.Text, Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2) = DialogResult.No Then Exit For
+                        If MessageBox.Show(MiUtils.MessageReplace(rmCommon, "itemNameTooLong", fullName, MiGlobalUtils.MaxMaskChars(Me.itemMask)), Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2) = DialogResult.No Then Exit For
                         If MessageBox.Show(rmCommon.GetString("askAlwaysContinueImport"), Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then batchWarnedToContinue = True
                     End If
                     Continue For
@@ -762,9 +766,11 @@ Public Class MIIntacctItemFinder
                                 ' A nested failure fails this BOM too, so the recursion ends at
                                 ' the first failing sub-assembly.
                                 If componentItem.Type = Item.ItemType.IC AndAlso Not CreateBOM(componentItem.ID, parentItem.ID, statForm) Then
+                                    MiSourceComponent2.DS.RejectChanges()
                                     Return False
                                 End If
                             Else
+                                MiSourceComponent2.DS.RejectChanges()
                                 Return False
                             End If
                         Else

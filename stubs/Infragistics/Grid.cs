@@ -424,6 +424,12 @@ namespace Infragistics.Win.UltraWinGrid
         /// <summary>Stops showing changes: the rows still follow the data, but the views are left as they are.</summary>
         public void BeginUpdate() { _updateDepth++; }
 
+        /// <summary>Shows changes again once every BeginUpdate is ended.</summary>
+        public void EndUpdate()
+        {
+            if (_updateDepth > 0 && --_updateDepth == 0) RefreshViews();
+        }
+
         #endregion
 
         #region Activation and selection
