@@ -145,7 +145,7 @@ Partial Public Class MIIntacctOptions
         createWarehouseCheck.Top = poBillRefIdType.Top
         ' Right-aligns the checkbox with a 10 pixel gap from this control's Right edge, on the
         ' same row as poBillRefIdType.
-        createWarehouseCheck.Left = Me.Right - (createWarehouseCheck.Width + 10)
+        createWarehouseCheck.Left = Me.Width - (createWarehouseCheck.Width + 10)
 
         ' Example: with poBillRefIdType at Y 78 and 21 pixels high, companyFileName moves to 78 +
         ' 21 + 7 = 106.
@@ -300,8 +300,8 @@ Partial Public Class MIIntacctOptions
 
                     Catch e As IntacctResponseException
                         ' A single Intacct error shows its detail plus the missing-definitions
-                        ' warning, and the save still succeeds. Zero or several errors refuse the
-                        ' save with no message.
+                        ' warning, and the save still succeeds. Zero or several errors show the
+                        ' exception message and refuse the save.
                         If e.Errors.Count = 1 Then
                             ' We were unable to query for transaction -- for now, just assume inteface is misconfigured and notify user.
                             MessageBox.Show(
@@ -317,6 +317,11 @@ Partial Public Class MIIntacctOptions
                                 MessageBoxButtons.OK, _
                                 MessageBoxIcon.Warning)
                         Else
+                            MessageBox.Show(
+                                e.Message,
+                                MessageReplace(rmLocal, "captionInterface", New String() {_company}), _
+                                MessageBoxButtons.OK, _
+                                MessageBoxIcon.Error)
                             Return False
                         End If
                     End Try
@@ -432,7 +437,7 @@ Partial Public Class MIIntacctOptions
         ' Does nothing unless _staleService is set, so includeLocation takes effect only on a
         ' rebuild. A service built one way stays in use until something marks it stale again.
         If _staleService Then
-            If Not String.IsNullOrEmpty(_company) OrElse Not String.IsNullOrEmpty(_userName) OrElse Not String.IsNullOrEmpty(_password) Then
+            If Not String.IsNullOrEmpty(_company) AndAlso Not String.IsNullOrEmpty(_userName) AndAlso Not String.IsNullOrEmpty(_password) Then
                 ' Update Intacct Service
                 Dim licenseNumber As String = String.Empty
                 Dim securityKey As String
