@@ -277,7 +277,7 @@ Public Class MIIntacctProcessSalesOrders : Inherits MIProcessSalesOrders
     End Sub
 
     Private Sub SalesOrdersGrid_ClickCellButton(sender As Object, e As CellEventArgs) Handles SalesOrdersGrid.ClickCellButton
-        Throw New NotSupportedException("The functionality is not currently supported by Intacct.")
+        MessageBox.Show("The functionality is not currently supported by Intacct.", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
     Private Sub MIIntacctProcessSalesOrders_Load(sender As Object, e As EventArgs) Handles Me.Load
