@@ -83,7 +83,7 @@ Public Class MIIntacctSOFinder
     Protected Overrides Sub GetFirst()
         'during loadlists, these may have been loaded already, so load only if null
         Try
-            If _orders Is Nothing Then
+            If _orders Is Nothing OrElse _locations Is Nothing OrElse _customers Is Nothing Then
                 _interface.ChangeConnectionStatus(rmLocal.GetString("gettingSalesOrders"), 0)
                 ' Only sales-class transactions are requested.
                 _orders = _interface.GetSOTransactions({IntacctAPI.SOTransaction.Classes.Sales})
@@ -154,7 +154,7 @@ Public Class MIIntacctSOFinder
                         If cmbFromLocation.Value = allLocsVal OrElse i.Location = cmbFromLocation.Value Then
                             ' When transferSalesRef is set, every line looks up items by that
                             ' reference instead of by its own item ID.
-                            Dim lookUpSales As String = "sales = '" & If(Not String.IsNullOrEmpty(transferSalesRef), transferSalesRef, i.ID) & "'"
+                            Dim lookUpSales As String = "sales = '" & If(Not String.IsNullOrEmpty(transferSalesRef), transferSalesRef, i.ID).Replace("'", "''") & "'"
                             Dim itemRecs As DataRow() = _items.Select(lookUpSales)
                             ' Lines with no matching item are dropped.
                             If itemRecs.Length > 0 Then
@@ -170,8 +170,8 @@ Public Class MIIntacctSOFinder
                                         iRec("sales") = i.ID) OrElse String.IsNullOrEmpty(targetItemId) Then
 
                                         'do the MOs and WOs
-                                        Dim moRecs As DataRow() = _MOs.Select("oeOrdNo = '" & o.ID & "'"), _
-                                            woRecs As DataRow() = _WOs.Select("oeOrdNo = '" & o.ID & "'")
+                                        Dim moRecs As DataRow() = _MOs.Select("oeOrdNo = '" & o.ID.Replace("'", "''") & "'"), _
+                                            woRecs As DataRow() = _WOs.Select("oeOrdNo = '" & o.ID.Replace("'", "''") & "'")
 
                                         ' The header only shows the first MO and WO found for the
                                         ' order.
@@ -276,13 +276,13 @@ Public Class MIIntacctSOFinder
 
             cmbFromLocation.Clear()
             cmbFromLocation.Items.Add(New ValueListItem(allLocsVal, rmCommon.GetString("allLocs")))
-            For Each l As IntacctAPI.Location In _locations.Values
+            For Each l As IntacctAPI.Location In If(_locations, New Dictionary(Of String, IntacctAPI.Location)).Values
                 cmbFromLocation.Items.Add(New ValueListItem(l.Id, l.Name))
             Next
             ' The default selection shows lines from every location.
             cmbFromLocation.Value = allLocsVal
             ' Populates only if the orders were fetched; a failed fetch leaves the grid empty.
-            If _orders IsNot Nothing Then
+            If _orders IsNot Nothing AndAlso _locations IsNot Nothing AndAlso _customers IsNot Nothing Then
                 PopulateDataTable()
             End If
         End If
