@@ -262,8 +262,8 @@ Partial Public Class MIIntacctVendorFinder
             .Item("country") = vendorRow.Cells("Country").Value
             ' Phone and fax are passed through GetNumericCharacters before saving, which is why
             ' the import first warns when MISUPL masks these fields.
-            .Item("fax") = CStr(vendorRow.Cells("Fax").Value).GetNumericCharacters
-            .Item("phone") = CStr(vendorRow.Cells("Phone").Value).GetNumericCharacters
+            .Item("fax") = Convert.ToString(vendorRow.Cells("Fax").Value).GetNumericCharacters
+            .Item("phone") = Convert.ToString(vendorRow.Cells("Phone").Value).GetNumericCharacters
             .Item("email1") = vendorRow.Cells("Email").Value
             .Item("contact") = vendorRow.Cells("Contact").Value
 
@@ -348,6 +348,8 @@ Partial Public Class MIIntacctVendorFinder
                     End If
 
                     Dim row As DataRow
+                    Dim importedBefore As Integer = rowsImported
+                    Dim updatedBefore As Integer = rowsUpdated
                     'We limit this to 12 char which is the max of MISUPL
                     Dim suplId As String
                     ' suplId is used only to look for an existing supplier and in the currency
@@ -410,6 +412,8 @@ Partial Public Class MIIntacctVendorFinder
                         ' answering No skips the remaining selected rows but still shows the
                         ' summary.
                         row.Delete()
+                        rowsImported = importedBefore
+                        rowsUpdated = updatedBefore
                         rowsNotImported += 1
                         If MessageBox.Show(rmLocal.GetString("askContinue"), Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
                             Exit For
