@@ -1193,9 +1193,9 @@ Public Class MIProcessSalesOrders
                                 ' occurred, appending to any earlier entry with a comma.
                                 If Not (hadError) Then
                                     If Not (IsDBNull(Detailrow.Cells("WOLine").Value)) AndAlso Detailrow.Cells("WOLine").Value.Length > 0 Then
-                                        Detailrow.Cells("WOLine").Value &= ", " & wohId & "-" & wodId
+                                        Detailrow.Cells("WOLine").Value &= ", " & wohId & "-" & (wodId - 1)
                                     Else
-                                        Detailrow.Cells("WOLine").Value = wohId & "-" & wodId
+                                        Detailrow.Cells("WOLine").Value = wohId & "-" & (wodId - 1)
                                     End If
                                 End If
                             End With
@@ -1398,14 +1398,14 @@ Public Class MIProcessSalesOrders
                     ' Finds the header row by OrderRef text in the filter expression. If it is
                     ' found, the MO id from the form's header row at this moment is written to
                     ' its SBMMO, and in line-linked mode also to the matching SODetails row.
-                    amparr = myDS.Tables("SalesOrders").Select("OrderRef = '" & SalesOrdersGrid.Selected.Rows(0).Cells("OrderRef").Value & "'")
+                    amparr = myDS.Tables("SalesOrders").Select("OrderRef = '" & SanitizeFilter(CStr(SalesOrdersGrid.Selected.Rows(0).Cells("OrderRef").Value)) & "'")
 
                     If Not amparr Is Nothing AndAlso amparr.Length > 0 Then
                         amparr(0).Item("SBMMO") = generalMOInfo.Item("mohId")
                         If refSpecificSOLine Then
                             ' The line match uses OrderRef and Line, so it only applies in
                             ' line-linked mode, where a line number identifies the line.
-                            amparr = myDS.Tables("SODetails").Select("OrderRef = '" & SalesOrdersGrid.Selected.Rows(0).Cells("OrderRef").Value & "' AND Line = " & SalesOrdersGrid.Selected.Rows(0).Cells("Line").Value)
+                            amparr = myDS.Tables("SODetails").Select("OrderRef = '" & SanitizeFilter(CStr(SalesOrdersGrid.Selected.Rows(0).Cells("OrderRef").Value)) & "' AND Line = " & SalesOrdersGrid.Selected.Rows(0).Cells("Line").Value)
                             If Not amparr Is Nothing AndAlso amparr.Length > 0 Then
                                 amparr(0).Item("SBMMO") = generalMOInfo.Item("mohId")
                             End If
@@ -1502,7 +1502,7 @@ Public Class MIProcessSalesOrders
                 ' skip the current row and continue with next row
                 Continue For
             ElseIf response = Windows.Forms.DialogResult.Cancel Then
-                Exit Sub
+                Exit For
             End If
 
             ' The id sent to the post is OrderRef, then "|TxnId" and "|TxnType" when they are
@@ -1544,13 +1544,13 @@ Public Class MIProcessSalesOrders
                     If response = Windows.Forms.DialogResult.No Then
                         Continue For
                     ElseIf response = Windows.Forms.DialogResult.Cancel Then
-                        Exit Sub
+                        Exit For
                     End If
                 End If
             End With
 
             ' The transfer button stays disabled while orders post. It is restored from the
-            ' permission only after the loop finishes normally.
+            ' permission after the loop ends, including when it is left early.
             btnTransferOrder.Enabled = False
 
             ' Entry numbers restart at 1 for each order, which stays unique because
@@ -1639,7 +1639,7 @@ Public Class MIProcessSalesOrders
 
             ' A posting error stops all remaining orders and skips RangeTransfer for this one.
             If MIShowErrors.CheckForErrors(MiSourceComponent3.ErrorTable, Me.Text, True, False, "") Then
-                Exit Sub
+                Exit For
             Else
                 ' The title passed with the event is the control's resource name, not the
                 ' per-order rptTitle built above.
