@@ -84,7 +84,10 @@ Public Class MIQBAccountFinder
             Dim rspInfoSet As Interop.QBFC12.IResponse = .RequestResponse(True)
             ' we will display errors also from QBXML requests 
             ' some of them, such as for a duplicate vendor or customer won't necessarily terminate the import
-            If MIShowErrors.CheckForErrors(acctXfc.errTable, Me.Text, True, False, "") Then Exit Sub
+            If MIShowErrors.CheckForErrors(acctXfc.errTable, Me.Text, True, False, "") Then
+                acctXfc.LogOff(False)
+                Exit Sub
+            End If
 
             Dim retList As Interop.QBFC12.IAccountRetList = rspInfoSet.Detail
             For ndx As Integer = 0 To retList.Count - 1
@@ -108,8 +111,8 @@ Public Class MIQBAccountFinder
                 table.Rows.Add(row)
             Next   'ndx
 
-            ' Logoff is reached only on this path, after the last row; the logon failure and
-            ' error exits above return before it.
+            ' Logoff here follows the last row; the error exit above logs off on its own, and
+            ' the logon failure exit returns before any logoff.
             acctXfc.LogOff(False)
         End With
 
