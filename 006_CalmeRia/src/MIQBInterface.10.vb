@@ -284,11 +284,14 @@ Partial Class MIQBInterface
                     ' Only the first credit returned is used; the query asks for a single TxnID.
                     vendorCredit = vendorCreditRetList.GetAt(0)
                     transactionDate = vendorCredit.TxnDate.GetValue
-                    cust = vendorCredit.Memo.GetValue
+                    cust = Nothing
+                    If vendorCredit.Memo IsNot Nothing Then cust = vendorCredit.Memo.GetValue
                     If vendorCredit.ORItemLineRetList IsNot Nothing Then
                         strQBTxnId = vendorCredit.TxnID.GetValue
                         For i As Integer = 0 To vendorCredit.ORItemLineRetList.Count - 1
                             Dim lineItem As QBFC12.IORItemLineRet = vendorCredit.ORItemLineRetList.GetAt(i)
+                            ' Description-only lines carry no item; the SLT lines are added again below.
+                            If lineItem.ItemLineRet.ItemRef Is Nothing Then Continue For
                             salesItem = lineItem.ItemLineRet.ItemRef.FullName.GetValue
                             qty = lineItem.ItemLineRet.Quantity.GetValue
                             description = Nothing
@@ -301,7 +304,12 @@ Partial Class MIQBInterface
                                 End If
                             End If
                             ' Place the item info into the table
-                            salesItemHash.Add(salesItem, New VendorCreditLineInfo(salesItem, CType(qty, Decimal), description, CType(unitcost, Decimal), salesLocRef))
+                            ' A repeated sales item is kept under its line index so every line is rebuilt.
+                            If salesItemHash.ContainsKey(salesItem) Then
+                                salesItemHash.Add(i, New VendorCreditLineInfo(salesItem, CType(qty, Decimal), description, CType(unitcost, Decimal), salesLocRef))
+                            Else
+                                salesItemHash.Add(salesItem, New VendorCreditLineInfo(salesItem, CType(qty, Decimal), description, CType(unitcost, Decimal), salesLocRef))
+                            End If
                         Next
                     End If
                 Else
@@ -327,7 +335,7 @@ Partial Class MIQBInterface
                 ' "SBMTRANSFER". They are not copied from the deleted credit.
                 vendorCreditAdd.VendorRef.FullName.SetValue(SBMVendorName)
                 vendorCreditAdd.RefNumber.SetValue("SBMTRANSFER")
-                vendorCreditAdd.Memo.SetValue(cust)
+                If cust IsNot Nothing Then vendorCreditAdd.Memo.SetValue(cust)
                 ' Hashtable values come back in no defined order, so the item lines need not keep
                 ' their original order.
                 For Each lineCreditItem As VendorCreditLineInfo In salesItemHash.Values()
