@@ -142,6 +142,7 @@ Partial Public Class MIQBInterface
 
         ' see if we are using warehouse locations
         Dim noSite As Integer = 0
+        Dim callerLocId As String = locId
         ' The whole order read, including the item lookup source and the status window,
         ' happens only when orders are requested; quotes and receipts below do not depend on
         ' it.
@@ -163,6 +164,7 @@ Partial Public Class MIQBInterface
                     Dim isRecursing As Boolean
                     Dim iteratorID As String = Nothing
                     Dim startRef As String = ""
+                    Dim prevRef As String = Nothing
 
                     Do
                         ' Clears the previous page's request so msgSetRq carries only the
@@ -197,6 +199,7 @@ Partial Public Class MIQBInterface
                             ' fromOrdRef.
                             If isRecursing Then
                                 soRq.ORTxnNoAccountQuery.TxnFilterNoAccount.ORRefNumberFilter.RefNumberRangeFilter.FromRefNumber.SetValue(startRef)
+                                prevRef = startRef
                             End If
                         End If
                         soRq.ORTxnNoAccountQuery.TxnFilterNoAccount.MaxReturned.SetValue(maxToReturn)
@@ -206,9 +209,13 @@ Partial Public Class MIQBInterface
 
                         Dim resp As Interop.QBFC12.IResponse
                         resp = RequestResponse(True)
-                        ' On any reported error the method returns at once, and the status
-                        ' window is disposed by its Using block.
-                        If IxviLor.ClientGlobals.MIShowErrors.CheckForErrors(errTable, "", True, False, "") Then Return
+                        ' On any reported error the order read stops at once, and the status
+                        ' window is disposed by its Using block. The errors just shown are
+                        ' cleared so the quote and receipt reads below are not stopped by them.
+                        If IxviLor.ClientGlobals.MIShowErrors.CheckForErrors(errTable, "", True, False, "") Then
+                            ClearErrors()
+                            Exit Do
+                        End If
 
                         readRetList = resp.Detail
 
@@ -245,6 +252,10 @@ Partial Public Class MIQBInterface
                                 Dim ht As New Hashtable
                                 Dim itemLocHt As New Hashtable
                                 Dim salesOrderRet As Interop.QBFC12.ISalesOrderRet = readRetList.GetAt(i)
+                                If Not supportsSDK50 AndAlso Not salesOrderRet.RefNumber Is Nothing Then
+                                    If Not prevRef Is Nothing AndAlso salesOrderRet.RefNumber.GetValue = prevRef Then Continue For
+                                    startRef = salesOrderRet.RefNumber.GetValue
+                                End If
                                 ' With both dates set, an order is kept when TxnDate is within
                                 ' the range and its ShipDate is missing, not after TxnDate, or
                                 ' within the range. E.g. range 1–31 March, TxnDate 5 March,
@@ -256,9 +267,9 @@ Partial Public Class MIQBInterface
                                         AndAlso salesOrderRet.TxnDate.GetValue <= toDate _
                                         AndAlso (salesOrderRet.ShipDate Is Nothing OrElse salesOrderRet.ShipDate.GetValue <= salesOrderRet.TxnDate.GetValue OrElse salesOrderRet.ShipDate.GetValue <= toDate) Then
                                 Else
-                                    ' Skipped orders do not update startRef, so reference
-                                    ' paging resumes from the last order that passed this
-                                    ' filter.
+                                    ' Skipped orders still update startRef above, so
+                                    ' reference paging resumes after the last order read on
+                                    ' the page.
                                     Continue For
                                 End If
                                 Dim sONo As String = ""
@@ -272,10 +283,9 @@ Partial Public Class MIQBInterface
                                 Dim s As String = IxviLor.ClientGlobals.MIUtils.MessageReplace(rmLocal, "readingSOsstatus", params)
                                 connStatus.UpdateStatus(s, 0)
 
-                                ' Only orders that have a ship date on or before toDate
-                                ' contribute lines; orders without a ship date add no rows
-                                ' here.
-                                If Not salesOrderRet.ShipDate Is Nothing AndAlso salesOrderRet.ShipDate.GetValue <= toDate Then
+                                ' Only orders without a ship date or with a ship date on or
+                                ' before toDate contribute lines.
+                                If salesOrderRet.ShipDate Is Nothing OrElse salesOrderRet.ShipDate.GetValue <= toDate Then
                                     If salesOrderRet.ORSalesOrderLineRetList Is Nothing Then
                                     Else
                                         ' An order counts as closed when fully invoiced or
@@ -293,6 +303,7 @@ Partial Public Class MIQBInterface
                                                 If Not orSalesOrderLineRet.SalesOrderLineGroupRet.SalesOrderLineRetList Is Nothing Then
                                                     For k As Integer = 0 To orSalesOrderLineRet.SalesOrderLineGroupRet.SalesOrderLineRetList.Count - 1
                                                         Dim salesOrderLineRet As Interop.QBFC12.ISalesOrderLineRet = orSalesOrderLineRet.SalesOrderLineGroupRet.SalesOrderLineRetList.GetAt(k)
+                                                        hasNoSite = False
 
                                                         If Not salesOrderLineRet.ItemRef Is Nothing Then
                                                             Dim selSiteName As String = Nothing
@@ -315,8 +326,7 @@ Partial Public Class MIQBInterface
                                                                         If selRow("icLoc") = salesOrderLineRet.InventorySiteRef.FullName.GetValue Then
                                                                             foundIt = True
                                                                             ' locId is the method's own parameter, so this value
-                                                                            ' stays in effect for later lines, later orders and
-                                                                            ' the quote and receipt reads below.
+                                                                            ' stays in effect for later lines and later orders.
                                                                             locId = selRow("locId")
                                                                             selSiteName = selRow("icLoc")
                                                                             Exit For
@@ -543,14 +553,13 @@ Partial Public Class MIQBInterface
         End If
 
         If readTypes.Contains(ReadSalesOrderType.quotes) Then
-            ' Quotes are added to the same soTable; locId is passed with whatever value the
-            ' order loop left in it.
-            ReadSalesEstimateInfo(soTable, locsRows, qScale, dateOffset, offsetUnits, fromDate, toDate, locId, fromOrdRef, toOrdRef, itemFilter)
+            ' Quotes are added to the same soTable; the caller's locId is passed.
+            ReadSalesEstimateInfo(soTable, locsRows, qScale, dateOffset, offsetUnits, fromDate, toDate, callerLocId, fromOrdRef, toOrdRef, itemFilter)
         End If
 
         If readTypes.Contains(ReadSalesOrderType.receipts) Then
             ' Receipts are added to the same soTable with the same filters.
-            ReadSalesReceiptInfo(soTable, locsRows, qScale, dateOffset, offsetUnits, fromDate, toDate, locId, fromOrdRef, toOrdRef, itemFilter)
+            ReadSalesReceiptInfo(soTable, locsRows, qScale, dateOffset, offsetUnits, fromDate, toDate, callerLocId, fromOrdRef, toOrdRef, itemFilter)
         End If
         ' Logs off only if this call logged on, then shows any collected errors.
         If closeInterface Then LogOff(False)
