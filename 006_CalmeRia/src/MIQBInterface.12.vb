@@ -92,7 +92,9 @@ Partial Public Class MIQBInterface
                 ' Holds the reference number of the last estimate read. Non-iterator paging uses
                 ' it to begin the next page's reference range.
                 Dim lastRefNumber As String = ""
+                Dim lastTxnId As String = Nothing
                 Do
+                    Dim pageStartTxnId As String = Nothing
                     ' Called before each page's query is appended to the shared msgSetRq.
                     ClearRequests()
                     Dim siteCode As String
@@ -124,6 +126,7 @@ Partial Public Class MIQBInterface
                         ' ended.
                         If inQsv2 Then
                             estimateQueryRq.ORTxnQuery.TxnFilter.ORRefNumberFilter.RefNumberRangeFilter.FromRefNumber.SetValue(lastRefNumber)
+                            pageStartTxnId = lastTxnId
                         End If
                     End If
                     ' Every page asks for line items, because demand is built from the estimate
@@ -132,8 +135,11 @@ Partial Public Class MIQBInterface
                     estimateQueryRq.IncludeLineItems.SetValue(True)
                     Dim response As IResponse = RequestResponse(True)
                     ' Any error reported for this page ends the method at once. The skipped-lines
-                    ' message and the log-off below are then not reached.
+                    ' message below is then not shown, but a session opened here is still closed.
                     If MIShowErrors.CheckForErrors(errTable, "", True, False, "") Then
+                        If preLoggedOn Then
+                            LogOff(False)
+                        End If
                         Return
                     End If
                     retList = response.Detail
@@ -170,6 +176,11 @@ Partial Public Class MIQBInterface
                                 ' below drops, so paging still advances past them.
                                 lastRefNumber = refNumber
                             End If
+                            Dim txnId As String = estimateRet.TxnID.GetValue
+                            If pageStartTxnId IsNot Nothing AndAlso txnId = pageStartTxnId Then
+                                Continue For
+                            End If
+                            lastTxnId = txnId
                             ' A second, client-side date test. An estimate is dropped if its
                             ' transaction date is outside fromDate..toDate, or if it has a due
                             ' date on or after the transaction date that falls outside the range.
@@ -200,6 +211,7 @@ Partial Public Class MIQBInterface
                                     If schLineRet.EstimateLineGroupRet.EstimateLineRetList IsNot Nothing Then
                                         For kk As Integer = 0 To schLineRet.EstimateLineGroupRet.EstimateLineRetList.Count - 1
                                             Dim stockLine As IEstimateLineRet = schLineRet.EstimateLineGroupRet.EstimateLineRetList.GetAt(kk)
+                                            skippingLine = False
                                             If stockLine.ItemRef IsNot Nothing Then
                                                 siteCode = Nothing
                                                 If isUsingMultilocationInventory Then
