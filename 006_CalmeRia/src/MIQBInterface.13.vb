@@ -83,6 +83,7 @@ Partial Public Class MIQBInterface
                 Dim moreLoops As Boolean = False
                 Dim iteratorId As String = Nothing
                 Dim lastRef As String = ""
+                Dim readTxnIds As New Hashtable
 
                 Do
                     ' The request set is cleared before each page, so msgSetRq holds only this one
@@ -140,6 +141,9 @@ Partial Public Class MIQBInterface
                     ' On any error the method returns at once. The Using blocks still dispose of
                     ' the dialog and the item source.
                     If IxviLor.ClientGlobals.MIShowErrors.CheckForErrors(Me.errTable, "", True, False, "") Then
+                        If logonStatusLocal Then
+                            Call Me.LogOff(False)
+                        End If
                         Exit Sub
                     End If
 
@@ -185,6 +189,11 @@ Partial Public Class MIQBInterface
                                 soId = RO.RefNumber.GetValue()
                                 lastRef = soId
                             End If
+                            ' A receipt already read on an earlier page is not added again.
+                            If readTxnIds.ContainsKey(RO.TxnID.GetValue()) Then
+                                Continue For
+                            End If
+                            readTxnIds.Add(RO.TxnID.GetValue(), Nothing)
                             ' Re-checks each receipt against the date range. It is skipped if
                             ' TxnDate lies outside it, or if a DueDate later than TxnDate lies
                             ' outside it. Example: range day 1 to day 31, TxnDate day 20, DueDate
@@ -227,6 +236,7 @@ Partial Public Class MIQBInterface
                                             If orLineSubLine.ItemRef IsNot Nothing Then
                                                 ' Find the item by the QB full name
                                                 Dim orLineLoc As String = Nothing
+                                                isZeroQty = False
 
                                                 ' With multilocation on, a sub-line with no site
                                                 ' name is flagged through isZeroQty. It is then
@@ -533,7 +543,12 @@ Partial Public Class MIQBInterface
         ' Inactive sites are excluded by the query itself.
         Me.msgSetRq.AppendInventorySiteQueryRq().ORInventorySiteQuery.InventorySiteFilter.ActiveStatus.SetValue(ENActiveStatus.asActiveOnly)
         Dim response As Interop.QBFC12.IResponse = Me.RequestResponse(True)
-        If IxviLor.ClientGlobals.MIShowErrors.CheckForErrors(Me.errTable, "", True, False, "") Then Return Nothing
+        If IxviLor.ClientGlobals.MIShowErrors.CheckForErrors(Me.errTable, "", True, False, "") Then
+            If tempConnect Then
+                Me.LogOff(False)
+            End If
+            Return Nothing
+        End If
 
         ' An empty result still produces an empty list, and that empty list is cached below.
         Dim lsr As IInventorySiteRetList = response.Detail
