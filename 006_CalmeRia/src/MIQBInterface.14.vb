@@ -114,6 +114,7 @@ Partial Public Class MIQBInterface
                         End If
 
                         Dim invoiceQueryRes As IResponse
+                        Dim restartRef As String = Nothing
                         If supportsSDK50 Then
                             ' The first pass starts an iterator. Later passes continue it with the
                             ' ID saved from the first reply, so every page belongs to the same
@@ -128,7 +129,8 @@ Partial Public Class MIQBInterface
                             If hasMoreData Then
                                 ' In non-iterator mode the next page starts at the reference
                                 ' number of the last invoice read in the previous page.
-                                CObj(invoiceQuery).ORTxnNoAccountQuery.TxnFilterNoAccount.ORRefNumberFilter.RefNumberRangeFilter.FromRefNumber.SetValue(lastOrderReadFrom)
+                                invoiceQuery.ORInvoiceQuery.InvoiceFilter.ORRefNumberFilter.RefNumberRangeFilter.FromRefNumber.SetValue(lastOrderReadFrom)
+                                restartRef = lastOrderReadFrom
                             End If
                         End If
 
@@ -141,7 +143,10 @@ Partial Public Class MIQBInterface
                         invoiceQueryRes = RequestResponse(True)
                         ' Any error ends the whole read right here, so estimates and sales
                         ' receipts are not read either.
-                        If MIShowErrors.CheckForErrors(errTable, "", True, False, "") Then Exit Sub
+                        If MIShowErrors.CheckForErrors(errTable, "", True, False, "") Then
+                            If connectionOpenedAndClosed Then LogOff(False)
+                            Exit Sub
+                        End If
 
                         invRetList = invoiceQueryRes.Detail
 
@@ -176,6 +181,7 @@ Partial Public Class MIQBInterface
                                 ' match. Both are reset for each invoice.
                                 Dim foreignItem As New Hashtable
                                 Dim invRet As IInvoiceRet = invRetList.GetAt(i)
+                                If i = 0 AndAlso restartRef IsNot Nothing AndAlso invRet.RefNumber IsNot Nothing AndAlso invRet.RefNumber.GetValue = restartRef Then Continue For
                                 'We will use the refnum as the soid.
                                 Dim id(0) As String : id(0) = ""
                                 If invRet.RefNumber IsNot Nothing Then
@@ -439,7 +445,7 @@ Partial Public Class MIQBInterface
         'Open connection to Intacct/Quickbooks if not open already.
         If Not IsLoggedOn Then
             If Not LogOn(False, False) Then
-                Exit Function
+                Return ret
             Else
                 connectionOpenedAndClosed = True
             End If
@@ -534,7 +540,7 @@ Partial Public Class MIQBInterface
                 Dim dd As Integer = mDateDrivenTermsRet.DayOfMonthDue.GetValue
                 Dim dm As Integer = mDateDrivenTermsRet.DueNextMonthDays.GetValue
                 'Check to see if the due day comes before the end of the specified month.
-                If txnDate.AddDays(dm).Day < dd Then
+                If txnDate.Day + dm < dd Then
                     'Use the current month.
                     Dim yr As Integer = txnDate.Year
                     Dim mo As Integer = txnDate.Month
