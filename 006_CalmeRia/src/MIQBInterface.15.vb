@@ -17,7 +17,12 @@ Partial Public Class MIQBInterface
         Dim accntPrefs As Interop.QBFC12.IAccountingPreferences
         ' Preferences are fetched before any bill request is built, because GetQBPrefs clears the
         ' shared msgSetRq.
-        accntPrefs = GetQBPrefs.AccountingPreferences
+        Dim qbPrefs As Interop.QBFC12.IPreferencesRet = GetQBPrefs()
+        If qbPrefs Is Nothing Then
+            MIAccountingInterface.InsertErrRow(errTable, 0, "", rmLocal.GetString("qbErrPrefix"))
+            Exit Sub
+        End If
+        accntPrefs = qbPrefs.AccountingPreferences
         Dim dtClose As Date
         Dim strArray(1) As String
         Dim result As DialogResult
@@ -282,7 +287,12 @@ Partial Public Class MIQBInterface
         Dim accntPrefs As Interop.QBFC12.IAccountingPreferences
         ' This is the same closing-date check as CreatePOBill and runs before any bill request is
         ' built.
-        accntPrefs = GetQBPrefs.AccountingPreferences
+        Dim qbPrefs As Interop.QBFC12.IPreferencesRet = GetQBPrefs()
+        If qbPrefs Is Nothing Then
+            MIAccountingInterface.InsertErrRow(errTable, 0, "", rmLocal.GetString("qbErrPrefix"))
+            Exit Sub
+        End If
+        accntPrefs = qbPrefs.AccountingPreferences
         Dim dtClose As Date
         Dim strArray(1) As String
         Dim result As DialogResult
