@@ -488,7 +488,7 @@ Partial Public Class MIQBInterface
 						currencyQueryRq.ORListQuery.FullNameList.Add(vendorRet.CurrencyRef.FullName.GetValue())
 
 						response = RequestResponse(False)
-						If response Is Nothing OrElse response.StatusCode = 1 Then Return Nothing
+						If response Is Nothing OrElse response.StatusCode = 1 Then Exit Try
 
 						Dim currencyRetList As Interop.QBFC12.ICurrencyRetList = response.Detail
 						If currencyRetList IsNot Nothing Then
@@ -505,7 +505,7 @@ Partial Public Class MIQBInterface
 							accountQueryRq.ORAccountListQuery.AccountListFilter.CurrencyFilter.ORCurrencyFilter.FullNameList.Add(currencyName)
 
 							response = RequestResponse(False)
-							If response Is Nothing OrElse response.StatusCode = 1 Then Return Nothing
+							If response Is Nothing OrElse response.StatusCode = 1 Then Exit Try
 
 							Dim accountRetList As Interop.QBFC12.IAccountRetList = response.Detail
 							If accountRetList IsNot Nothing Then
