@@ -24,9 +24,8 @@ Partial Public Class MIQBInterface
 
         'adds a Vendor query, searching by name
         Dim vendorQueryRq As Interop.QBFC12.IVendorQuery = msgSetRq.AppendVendorQueryRq()
-        ' The query uses the name as given, while the add below cuts it to 41 characters, so a
-        ' longer name is looked up untruncated.
-        vendorQueryRq.ORVendorListQuery.FullNameList.Add(SBMVendorName)
+        ' The query cuts the name to 41 characters, the same length the add below stores.
+        vendorQueryRq.ORVendorListQuery.FullNameList.Add(MIAccountingInterface.Truncate(SBMVendorName, 41))
 
         'specify the Fields to be returned on each Vendor record
         Dim retList As Interop.QBFC12.IVendorRetList
@@ -105,8 +104,8 @@ Partial Public Class MIQBInterface
 
         'adds a Vendor query, searching by name
         Dim vendorQueryRq As Interop.QBFC12.IVendorQuery = msgSetRq.AppendVendorQueryRq()
-        ' Looks up the untruncated name, while the add below sends at most 41 characters.
-        vendorQueryRq.ORVendorListQuery.FullNameList.Add(vendorName)
+        ' Looks up the name cut to 41 characters, the same length the add below sends.
+        vendorQueryRq.ORVendorListQuery.FullNameList.Add(MIAccountingInterface.Truncate(vendorName, 41))
 
         'specify the Fields to be returned on each Vendor record
         Dim retList As Interop.QBFC12.IVendorRetList
@@ -132,9 +131,10 @@ Partial Public Class MIQBInterface
             vendorAddRq.Name.SetValue(MIAccountingInterface.Truncate(vendorName, 41))
 
             'make the request, return success or failure
-            If Not Me.RequestResponse(True) Is Nothing Then
-                ' True means RequestResponse gave back a response object for the add; its
-                ' StatusCode is not inspected here.
+            Dim addResponse As Interop.QBFC12.IResponse = Me.RequestResponse(True)
+            If Not addResponse Is Nothing AndAlso addResponse.StatusCode = 0 Then
+                ' True means RequestResponse gave back a response object for the add with a
+                ' zero status.
                 CreateVendor = True
             End If
         End If
@@ -225,7 +225,7 @@ Partial Public Class MIQBInterface
             msgSetRq.ClearRequests()
             msgSetRq.Attributes.OnError = Interop.QBFC12.ENRqOnError.roeContinue
             Dim classQueryRq As Interop.QBFC12.IClassQuery = msgSetRq.AppendClassQueryRq
-            classQueryRq.ORListQuery.FullNameList.Add(className)
+            classQueryRq.ORListQuery.FullNameList.Add(Truncate(className, 31))
 
             Dim response As Interop.QBFC12.IResponse = RequestResponse(False)
             Dim retCls As Interop.QBFC12.IClassRetList = response.Detail
@@ -235,14 +235,17 @@ Partial Public Class MIQBInterface
                 msgSetRq.Attributes.OnError = Interop.QBFC12.ENRqOnError.roeContinue
                 Dim classAddRq As Interop.QBFC12.IClassAdd
                 classAddRq = msgSetRq.AppendClassAddRq
-                ' A single-level name gets a 100-character cut, unlike the 31 used for each level
-                ' of a colon path.
-                classAddRq.Name.SetValue(Truncate(className, 100))
+                ' A single-level name gets the same 31-character cut used for each level of a
+                ' colon path.
+                classAddRq.Name.SetValue(Truncate(className, 31))
                 response = RequestResponse(True)
                 If Not response Is Nothing Then
-                    ' Success here means a response object came back; its StatusCode is not
-                    ' checked in this branch.
-                    result = True
+                    ' Success here means a response object came back with a zero status.
+                    If response.StatusCode = 0 Then
+                        result = True
+                    Else
+                        MIAccountingInterface.InsertErrRow(errTable, 0, "", rmLocal.GetString("qbErrPrefix") & "Unable to create class " & className & " in QuickBooks!", 0, "", "", False)
+                    End If
                 End If
             End If
         End If
@@ -277,10 +280,10 @@ Partial Public Class MIQBInterface
         End If
 
         For Each testRow As DataRow In dr
-            ' Progress counts only the filtered rows but divides by every row in the table. With
-            ' 10 rows of which 4 have a job, the bar shows 0, 10, 20 and 30 percent. An empty
-            ' table skips the loop, so there is no division by zero.
-            pct = (CDbl(pctDone) / CDbl(procTbl0.Rows.Count)) * 100R
+            ' Progress counts the filtered rows against their own total. With 4 rows that have a
+            ' job, the bar shows 0, 25, 50 and 75 percent. With no such rows the loop is skipped,
+            ' so there is no division by zero.
+            pct = (CDbl(pctDone) / CDbl(dr.Length)) * 100R
             pctDone += 1
             frm.UpdateStatus(statusMsg, CInt(pct))
             If IsDBNull(testRow.Item("jobId")) = False AndAlso testRow.Item("jobId").Length > 0 Then
@@ -553,11 +556,8 @@ Partial Public Class MIQBInterface
         If response Is Nothing Then Return Nothing
 
         retList = CType(response.Detail, Interop.QBFC12.IItemInventoryRetList)
-        ' A "no match" status returns Nothing at once, without trying the other item types; the
-        ' fallbacks run only when the status is not 1 but nothing matched.
-        If response.StatusCode = 1 Then
-            Return Nothing
-        ElseIf Not retList Is Nothing AndAlso retList.Count > 0 Then
+        ' A "no match" status, like an empty result, moves on to the other item types.
+        If response.StatusCode <> 1 AndAlso Not retList Is Nothing AndAlso retList.Count > 0 Then
             Return retList.GetAt(0)
         Else
             Dim oo As Object = GetItemAssembly(itemName)
