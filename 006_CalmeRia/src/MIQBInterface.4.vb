@@ -241,6 +241,7 @@ Partial Public Class MIQBInterface
                             Dim sParam() As String = {CStr(row("sales"))}
                             Dim sItemErrMessage As String = MIUtils.MessageReplace(rmLocal, "qbItemNotFound2", sParam)
                             InsertErrRow(errTable, 0, "", sItemErrMessage, 0, "", "", False)
+                            TransferRangeToSales = errTable
                             Exit Function
                         Else
                             Dim currentInventoryQuantity As Double = 0
@@ -256,6 +257,7 @@ Partial Public Class MIQBInterface
                             If currentInventoryQuantity < 0 Then
                                 If ipref.EnhancedInventoryReceivingEnabled.GetValue() Then
                                     InsertErrRow(errTable, 0, "", rmLocal.GetString("qbNegativeItemQuantity"), 0, "", "", False)
+                                    TransferRangeToSales = errTable
                                     Exit Function
                                 End If
                                 If items0OH.Contains(row("acctId")) = False Then items0OH.Add(row("acctId"))
