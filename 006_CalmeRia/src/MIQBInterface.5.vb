@@ -49,10 +49,9 @@ Partial Public Class MIQBInterface
                 ' excluded here.
                 rows = proctable.Select("acctId = '" & If(accountId, "").Replace("'", "''") & "' AND qty <> 0")
             End If
-            ' Return leaves the whole method, so any accounts after the first one with no rows are
-            ' not posted.
+            ' An account with no rows is skipped, and the accounts after it are still posted.
             If rows.Length = 0 Then
-                Return
+                Continue For
             End If
 
             ' The first row's acctName is the account that later receives the discount, or the
@@ -277,6 +276,9 @@ Partial Public Class MIQBInterface
 
                     resp = RequestResponse(True)
                     If resp Is Nothing Then
+                        If needsLogoff Then
+                            LogOff(False)
+                        End If
                         Return
                     End If
                 End If
@@ -339,6 +341,9 @@ Partial Public Class MIQBInterface
                     If loggedOnLocal Then LogOff(False)
                     Return
                 End If
+                If loggedOnLocal AndAlso Not LogOn(False, False) Then
+                    Return
+                End If
             End If
         End If
 
@@ -358,11 +363,15 @@ Partial Public Class MIQBInterface
             ' doubles.
             lineSet.JournalCreditLine.Amount.SetValue(Convert.ToDouble(creditAmount))
 
+            lineSet = jea.ORJournalLineList.Append
             lineSet.JournalDebitLine.AccountRef.FullName.SetValue(debitAccountName)
             lineSet.JournalDebitLine.Amount.SetValue(Convert.ToDouble(debitAmount))
 
-            ' A Nothing response returns straight away, skipping the LogOff below.
+            ' A Nothing response returns straight away, closing only a session opened here.
             If RequestResponse(True) Is Nothing Then
+                If loggedOnLocal Then
+                    LogOff(False)
+                End If
                 Return
             End If
         Catch e As Exception
