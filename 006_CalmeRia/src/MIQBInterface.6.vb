@@ -52,9 +52,8 @@ Partial Public Class MIQBInterface
             For Each row As DataRow In subledgerDS.Tables("ProcTbl0").Rows
                 If hasCloseDate Then
                     ' The closing date can be overridden by answering Yes. The first row the user
-                    ' confirms ends the scan with Exit For, so later rows are not checked again.
+                    ' confirms turns off the closing-date check, so later rows are not asked about again.
                     If row("tranDt") <= closeDate Then
-                        If loggedOnHere Then LogOff(False)
                         msg = MIUtils.MessageReplace(rmLocal, "postingBeforeClosingDate", New String() {row("tranDt").ToShortDateString, closeDate.ToShortDateString})
                         If MessageBox.Show(msg, _
                                 "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = _
@@ -63,7 +62,7 @@ Partial Public Class MIQBInterface
                             MIAccountingInterface.InsertErrRow(errTable, 0, "", rmLocal.GetString("postCanceledByUser"), 0, "", "", False)
                             Return errTable
                         End If
-                        Exit For
+                        hasCloseDate = False
                     End If
                 End If
                 If hasDivDate Then
@@ -207,7 +206,7 @@ Partial Public Class MIQBInterface
                         cashLineAdded = True
                     ElseIf tranRow("AcctType") = gGLAcctTypes.glAT_Liability AndAlso _
                     hasLiabs Then
-                        amt = liabAmt
+                        amt = CType(tranRow("Amnt"), Decimal)
                     Else
                         amt = CType(tranRow("Amnt"), Decimal)
                     End If
