@@ -510,6 +510,7 @@ Partial Public Class MIQBInterface
                 neededLogon = True
             End If
 
+            Try
             Using status As New MIConnectStatus(InterfaceDisplayName)
                 status.Show()
 
@@ -541,10 +542,11 @@ Partial Public Class MIQBInterface
                     UpdateSOSLTInfo(rows, SOid, status)
                 Next
             End Using
-
+            Finally
             ' Closes the session only if this call opened it; the status window has already been
             ' closed by its Using block.
             If neededLogon Then LogOff(False)
+            End Try
         End Using
 
         Return MIAccountingInterface.updateSOSLTresult.completed
@@ -585,6 +587,7 @@ Partial Public Class MIQBInterface
                 neededLogon = True
             End If
 
+            Try
             Using status As New MIConnectStatus(InterfaceDisplayName)
                 status.Show()
                 ' Existing lot details are cleared before writing, so the order ends up holding
@@ -597,9 +600,10 @@ Partial Public Class MIQBInterface
                 ' progress in the status window.
                 UpdateSOSLTInfo(rows, soId, status)
             End Using
-
+            Finally
             ' Closes the session only if this call opened it.
             If neededLogon Then LogOff(False)
+            End Try
         End Using
 
         Return MIAccountingInterface.updateSOSLTresult.completed
