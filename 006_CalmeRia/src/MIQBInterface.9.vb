@@ -115,10 +115,9 @@ Partial Public Class MIQBInterface
                     keys(0) = IxviLor.ClientGlobals.MIUtils.FormatValue("qdec", sltHi.qty)
                     sltHi.descr = lotDesc & IxviLor.ClientGlobals.MIUtils.MessageReplace(rmLocal, "SLTInfoLineQty", keys)
                 End If
-                ' The hashtable is keyed by the heading text without the quantity, and
-                ' Hashtable.Add throws ArgumentException when two grouped entries produce the same
-                ' heading.
-                descrKeys.Add(lotDesc, sltHi)
+                ' The hashtable is keyed by the heading text without the quantity followed by the
+                ' grouping key, so two grouped entries with the same heading stay separate.
+                descrKeys.Add(lotDesc & "|" & key, sltHi)
             Next
 
             'sort the list
@@ -196,13 +195,12 @@ Partial Public Class MIQBInterface
                                 If descr.StartsWith(rmLocal.GetString("SerialTrackInfoPrefix")) OrElse _
                                     descr.StartsWith(rmLocal.GetString("LotTrackInfoPrefix")) OrElse _
                                     descr.StartsWith(rmLocal.GetString("oldSerialTrackInfoPrefix")) Then
-                                    ' Exit For ends the scan at the first earlier tracking line,
-                                    ' so that line and every line after it are left out of
-                                    ' freeLines and dropped, and the new tracking lines below take
-                                    ' their place.
-                                    Exit For
+                                    ' Continue For skips each earlier tracking line, so it is left
+                                    ' out of freeLines and dropped, and the new tracking lines below
+                                    ' take their place, while later ordinary lines are still kept.
+                                    Continue For
                                 ElseIf descr.StartsWith(rmLocal.GetString("oldLotTrackInfoPrefix")) Then
-                                    Exit For
+                                    Continue For
                                 End If
                             End If
                             ' All other lines are kept unchanged by sending only their TxnLineID.
