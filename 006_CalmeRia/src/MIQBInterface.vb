@@ -452,13 +452,18 @@ Partial Public Class MIQBInterface
   Public Overloads Overrides Function ReadRunningCompanyFile() As Boolean
     Dim wasLoggedOn As Boolean = False
 
-    If Not IsLoggedOn() Then
-      If Not LogOn() Then Return False
-      wasLoggedOn = True
-    End If
     Dim tryAgain As Boolean = False
     Do
+      tryAgain = False
       ClearErrors()
+      If Not IsLoggedOn() Then
+        If LogOn() Then
+          wasLoggedOn = True
+          ClearErrors()
+        ElseIf errTable.Rows.Count = 0 Then
+          Return False
+        End If
+      End If
       ' Only the first error row decides the outcome: the two recoverable messages prompt the user
       ' to retry, and anything else is shown and ends with False.
       If errTable.Rows.Count > 0 Then
