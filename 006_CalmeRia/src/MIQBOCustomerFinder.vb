@@ -159,7 +159,8 @@ Public Class MIQBOCustomerFinder : Inherits MIAccountingCustomerFinder
             End Select
         End If
 
-        ' The wait cursor set above goes back to the default only in _callback_CustomersRetrieved.
+        ' The wait cursor set above goes back to the default in the callback handlers, or below
+        ' when the service cannot be refreshed.
         If _qboXfc.RefreshService(_service, _callback) Then
             _qboXfc.ChangeConnectionStatus(Me.rmLocal.GetString("gettingCustomerData"), 0)
             Dim queryParams As New CalvoVan.SQLQueryParams
@@ -168,6 +169,8 @@ Public Class MIQBOCustomerFinder : Inherits MIAccountingCustomerFinder
             queryParams.Page = _currentPage
             ' The second argument is True only for page 1, matching the call in GetFirst.
             _service.GetCustomers(queryParams, _currentPage = 1)
+        Else
+            Me.Cursor = Cursors.Default
         End If
     End Sub
 
@@ -177,8 +180,9 @@ Public Class MIQBOCustomerFinder : Inherits MIAccountingCustomerFinder
     End Sub
 
     Private Sub findText_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles findText.KeyPress
-        ' Enter searches but leaves _currentPage unchanged, unlike the Find button.
+        ' Enter searches from the first page, like the Find button.
         If e.KeyChar = Convert.ToChar(Keys.Return) Then
+            _currentPage = 1
             Me.DoFind()
         End If
     End Sub
@@ -215,6 +219,7 @@ Public Class MIQBOCustomerFinder : Inherits MIAccountingCustomerFinder
 
     Private Sub _callback_ExceptionThrown() Handles _callback.ExceptionThrown
         _qboXfc.HandleServiceException(_callback.ExceptionDetails)
+        Me.Cursor = Cursors.Default
     End Sub
 #End Region
 
