@@ -442,7 +442,7 @@ Partial Public Class MIQBOInterface
 					' The name is overwritten from the accounting service for both existing
 					' and new currencies.
 					drCurrency("curName") = currency.Name
-					If String.IsNullOrWhiteSpace(CStr(drCurrency("decSep"))) Then
+					If drCurrency.IsNull("decSep") OrElse String.IsNullOrWhiteSpace(CStr(drCurrency("decSep"))) Then
 						' A blank decimal separator is set to "." and an existing one is kept.
 						drCurrency("decSep") = "."
 					End If
