@@ -426,6 +426,7 @@ Partial Public Class MIQBOInterface
             End Using
         Catch ex As Exception
             InsertErrRow(errTable, 0, "", rmLocal.GetString("unexpectedErrorNoMessage"), 0, ex.Message, "")
+            Return
         End Try
 
         ' The name is trimmed before use, so a name made only of spaces is rejected below.
@@ -562,7 +563,7 @@ Partial Public Class MIQBOInterface
 
             ' A DBNull location becomes an empty string here. Without multilocation inventory a
             ' missing location is allowed, and Nothing is passed on as the name.
-            Dim myLocation = getLocation(salesLoc.ToString())
+            Dim myLocation = getLocation(Convert.ToString(salesLoc))
 
             If UsingMultilocationInventory() AndAlso myLocation Is Nothing Then
                 InsertErrRow(errTable, 0, "", rmLocal.GetString("locationNotAvailableForMfgToSales"), 0, "", "")
