@@ -288,10 +288,9 @@ Partial Public Class MIQBOInterface
                         (CDec(dr("qty")), qboItem, unitCost, dr("salesLoc"), dr("jobId"), dr("jobName"))
                     lineItemDetails.Add(itemBasedExpenseLine)
                 Next
-                ' The location is taken from the first row of the whole table, not of this
-                ' group, for every group.
+                ' The location is taken from the first row of this group.
                 If Not transferToSales(lineItemDetails, totalAmount, transDate, refId, reverse, acctId, _
-                                       CStr(accDrs(0)("acctName")), qboTxnIds, procTable.Rows(0)("salesLoc")) Then
+                                       CStr(accDrs(0)("acctName")), qboTxnIds, accDrs(0)("salesLoc")) Then
                     Return errTable
                 End If
 
