@@ -500,8 +500,8 @@ Partial Public Class MIQBOInterface
 	End Function
 
 	''' <summary>
-	''' With no ":" the whole ref is returned; otherwise the second segment is returned, so
-	''' "A:B:C" gives "B", not "C".
+	''' With no ":" the whole ref is returned; otherwise the last segment is returned, so
+	''' "A:B:C" gives "C".
 	''' </summary>
 	Public Overrides Function DisplayableSalesItemRef(salesItemRef As String) As Object
 		'parse it out. use the last part separated by : if any
@@ -509,7 +509,7 @@ Partial Public Class MIQBOInterface
 		If (refParts.Length = 1) Then
 			Return refParts(0)
 		Else
-			Return refParts(1)
+			Return refParts(refParts.Length - 1)
 		End If
        End Function
 
