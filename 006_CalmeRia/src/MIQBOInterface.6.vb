@@ -145,10 +145,9 @@ Partial Public Class MIQBOInterface
                         PoBillLine.AccountBasedExpenseLineDetail.ClassRef = getClassRef(ClassNameFromJob(dr.Item("jobId"),
                                                                                                          dr.Item("jobName")))
                     End If
-                    ' A positive quantity sends the line to the bill even if its amount is
-                    ' negative. A line goes to the credit only when neither the quantity nor the
-                    ' amount is positive.
-                    If dr.Item("qtyPOUnits") > 0 OrElse Math.Round(dr(amtFieldName), 2) > 0 Then
+                    ' A positive amount sends the line to the bill, whatever its quantity. A line
+                    ' with a negative amount goes to the credit.
+                    If Math.Round(dr(amtFieldName), 2) > 0 Then
                         PoBillLineAdd.Add(PoBillLine)
                     ElseIf dr.Item("qtyPOUnits") < 0 OrElse Math.Round(dr(amtFieldName), 2) < 0 Then
                         PoVendorCreditLineAdd.Add(PoBillLine)
@@ -461,7 +460,7 @@ Partial Public Class MIQBOInterface
                 ' The Integer operands divide as Double and the result is capped at 100, which
                 ' ends the loop. Example: with 250 accounts and 100 per page, progress goes 40,
                 ' 80, then 120 capped to 100, after three pages.
-                currentProgress = Math.Min((pageIndex * MaxRecordsReturnable / _accountCount) * 100, 100)
+                currentProgress = Math.Min(Math.Floor((pageIndex * MaxRecordsReturnable / _accountCount) * 100), 100)
                 pageIndex += 1
             Else
                 allAccounts = Nothing
