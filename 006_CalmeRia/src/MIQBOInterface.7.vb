@@ -77,7 +77,7 @@ Partial Public Class MIQBOInterface
         AccountList = getAllAccountRecords(rmLocal.GetString("gettingAccountData"), filters)
         If AccountList IsNot Nothing Then
             If accountNames IsNot Nothing Then
-                Return AccountList.Where(Function(x) x.Name = accountNames(0) OrElse x.FullyQualifiedName = accountNames(0)).ToList
+                Return AccountList.Where(Function(x) accountNames.Contains(x.Name) OrElse accountNames.Contains(x.FullyQualifiedName)).ToList
             Else
                 Return AccountList.ToList
             End If
@@ -143,11 +143,11 @@ Partial Public Class MIQBOInterface
                 _accountCreationInProgress = False
 
             End If
-            ' The new account is looked up in AccountList by Name against the requested
-            ' FullyQualifiedName. This runs even when RefreshService failed, SingleOrDefault
+            ' The new account is looked up in AccountList by FullyQualifiedName against the
+            ' requested FullyQualifiedName. This runs even when RefreshService failed, SingleOrDefault
             ' throws if two entries share the name, and no match produces an error row and
             ' Nothing.
-            Dim result As QBOAccount = AccountList.SingleOrDefault(Function(acct) acct.Name = account.FullyQualifiedName)
+            Dim result As QBOAccount = AccountList.SingleOrDefault(Function(acct) acct.FullyQualifiedName = account.FullyQualifiedName)
             If result Is Nothing Then
                 InsertErrRow(errTable, 0, "", rmLocal.GetString("errorCreatingAccount"), 0, "", "", False)
             End If
@@ -295,7 +295,8 @@ Partial Public Class MIQBOInterface
 
     ''' <summary>
     ''' Calls getClasses each time, but a fetch happens only while the list is unloaded. The
-    ''' match is on exact Name, and SingleOrDefault throws when two classes share it.
+    ''' match is on the exact colon path built from Name and its parents, and SingleOrDefault
+    ''' throws when two classes share it.
     ''' </summary>
     Private Function getClass(className As String) As QBOClass
         getClasses()
@@ -303,9 +304,22 @@ Partial Public Class MIQBOInterface
         If _classesList Is Nothing Then
             Return Nothing
         Else
-            Return _classesList.SingleOrDefault(Function(m) m.Name = className)
+            Return _classesList.SingleOrDefault(Function(m) getClassPath(m) = className)
         End If
 
+    End Function
+
+    Private Function getClassPath(cls As QBOClass) As String
+        Dim path As String = cls.Name
+        Dim parentRef As QBOReferenceType = cls.ParentRef
+        Do While parentRef IsNot Nothing
+            Dim parentId = parentRef.Value
+            Dim parent As QBOClass = _classesList.FirstOrDefault(Function(c) c.Id = parentId)
+            If parent Is Nothing Then Exit Do
+            path = parent.Name & ":" & path
+            parentRef = parent.ParentRef
+        Loop
+        Return path
     End Function
 
     ''' <summary>
@@ -422,8 +436,9 @@ Partial Public Class MIQBOInterface
             ' RefreshService fails; the Finally block still closes the status.
             If Not (IsQBOConnected(True, False) AndAlso RefreshService(_service, _callback)) Then Return Nothing
             'Sanitize any single quote characters in the search string to get around the API bug.
-            For i As Integer = 0 To itemNamesList.Count - 1
-                SanitizeQBOSearchString(itemNamesList(i))
+            Dim searchNamesList As New List(Of String)(itemNamesList)
+            For i As Integer = 0 To searchNamesList.Count - 1
+                SanitizeQBOSearchString(searchNamesList(i))
             Next
 
             allItems = New List(Of QBOItem)
@@ -436,7 +451,7 @@ Partial Public Class MIQBOInterface
                 Dim pcntCmplt As Integer = 0
                 _itemCount = 0
                 Dim filters As New List(Of String) From {
-                             String.Format("FullyQualifiedName IN ('{0}')", String.Join("','", itemNamesList.Skip(CInt(itemPosition)).Take(200)))
+                             String.Format("FullyQualifiedName IN ('{0}')", String.Join("','", searchNamesList.Skip(CInt(itemPosition)).Take(200)))
                              }
 
                 Do
