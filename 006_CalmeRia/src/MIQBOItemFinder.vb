@@ -197,7 +197,8 @@ Public Class MIQBOItemFinder
 		Me._qboXfc.SanitizeQBOSearchString(find)
 		Me._qboXfc.SanitizeQBOSearchString(findTo)
 
-		' The wait cursor is reset only in _callback_ItemsRetrieved.
+		' The wait cursor is reset in _callback_ItemsRetrieved or _callback_ExceptionThrown, or
+		' here when no request is sent.
 		Me.Cursor = Cursors.WaitCursor
 
 		Dim andFilters As New List(Of String)
@@ -229,6 +230,8 @@ Public Class MIQBOItemFinder
 			}
 			' The second argument is True only when the first page is requested.
 			Me._service.GetItems(sqlParams, Me._currentPage = 1)
+		Else
+			Me.Cursor = Cursors.Default
 		End If
 	End Sub
 
@@ -301,5 +304,6 @@ Public Class MIQBOItemFinder
 	Private Sub _callback_ExceptionThrown() Handles _callback.ExceptionThrown
 		' Service failures are passed to the interface to handle.
 		Me._qboXfc.HandleServiceException(Me._callback.ExceptionDetails)
+		Me.Cursor = Cursors.Default
 	End Sub
 End Class
