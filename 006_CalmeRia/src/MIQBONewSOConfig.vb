@@ -51,7 +51,7 @@ Partial Public Class MIQBONewSOConfig
 
     ''' <summary>
     ''' Never sets e.Cancel, so focus can leave the field while it is invalid. allValidated is set
-    ''' on success but is not cleared on failure.
+    ''' on success and cleared, with salesOrderNumber, on failure.
     ''' </summary>
     Private Sub soNumber_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles soNumber.Validating
         If soNumberIsValid() Then
@@ -62,6 +62,8 @@ Partial Public Class MIQBONewSOConfig
         Else
             soNumberOk.Hide()
             soNumberNotOk.Show()
+            salesOrderNumber = Nothing
+            allValidated = False
         End If
     End Sub
 
