@@ -432,7 +432,7 @@ Public Class MIQBOOptions
             Dim defaultSite As String = _defaultSite
             ' The stored site is selected only if the list contains it; otherwise the combo keeps
             ' whatever the fill left selected.
-            If defaultSite IsNot Nothing AndAlso cmbDefaultSite.Items.Contains(defaultSite) Then
+            If defaultSite IsNot Nothing AndAlso cmbDefaultSite.Items.OfType(Of ValueListItem).Any(Function(listItem) listItem.DataValue = defaultSite) Then
                 cmbDefaultSite.Value = defaultSite
             End If
 
