@@ -12,8 +12,8 @@ Imports IxviLor.Client
 Public Class MIQBOptions
 
     ''' <summary>
-    ''' Set True only in ShowHideDefaultSiteList's multi-location branch and never set back to
-    ''' False, so once the combo has been shown every later save writes its value.
+    ''' Set True in ShowHideDefaultSiteList's multi-location branch and back to False in its other
+    ''' branch, so a save writes the combo's value only while the combo is the shown control.
     ''' </summary>
     Private canSetDefaultSite As Boolean = False
     ''' <summary>
@@ -162,6 +162,7 @@ Public Class MIQBOptions
                 End If
             End If
         End If
+        dlgSelectFinder.Dispose()
     End Sub
 
     Private Sub cmbDefaultSite_ValueChanged(sender As Object, e As EventArgs) Handles cmbDefaultSite.ValueChanged
@@ -237,6 +238,7 @@ Public Class MIQBOptions
             cmbDefaultSite.Show()
             txtDeafultSite.Hide()
         Else
+            canSetDefaultSite = False
             If chkAIPrevEnabled.Checked Then
                 txtDeafultSite.Show()
                 lblDefaultSite.Show()
