@@ -78,6 +78,9 @@ Public Class MIQBProcessSalesOrders
             ' CheckForErrors returns True when the request produced errors. The status form is
             ' then closed and no rows are loaded.
             If MIShowErrors.CheckForErrors(acctXfc.errTable, Me.Text, True, False, "") Then
+                Cursor = Cursors.Default
+                btnFind.Enabled = True
+                If Not _qbXfc.supportsSDK50 Then acctXfc.LogOff(False)
                 If statfrm.Visible Then
                     statfrm.Close()
                     Exit Sub
@@ -111,6 +114,9 @@ Public Class MIQBProcessSalesOrders
                     response = _qbXfc.RequestResponse(True)
 
                     If MIShowErrors.CheckForErrors(acctXfc.errTable, Me.Text, True, False, "") Then
+                        Cursor = Cursors.Default
+                        btnFind.Enabled = True
+                        If Not _qbXfc.supportsSDK50 Then acctXfc.LogOff(False)
                         If statfrm.Visible Then
                             statfrm.Close()
                             Exit Sub
