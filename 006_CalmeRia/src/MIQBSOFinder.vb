@@ -90,6 +90,8 @@ Public Class MIQBSOFinder
                 ' An error in either request ends the run here, so sales orders already added stay
                 ' in the tables if the receipt query fails.
                 If sts.Visible Then sts.Close()
+                Cursor = Cursors.Default
+                If Not _qbXfc.supportsSDK50 Then acctXfc.LogOff(False)
                 Exit Sub
             End If
             ' Detail is cast to the sales order list type, and a Nothing result skips processing
@@ -119,6 +121,8 @@ Public Class MIQBSOFinder
             'check for errors
             If MIShowErrors.CheckForErrors(acctXfc.errTable, Me.Text, True, False, "") Then
                 If sts.Visible Then sts.Close()
+                Cursor = Cursors.Default
+                If Not _qbXfc.supportsSDK50 Then acctXfc.LogOff(False)
                 Exit Sub
             End If
             Dim salesReceiptLRet As Interop.QBFC12.ISalesReceiptRetList = CType(salesReceiptRs.Detail, Interop.QBFC12.ISalesReceiptRetList)
@@ -321,7 +325,7 @@ Public Class MIQBSOFinder
                                         drSO.Item("SBMWODescr") = nextRow.Item("wohId@MIWOH>descr")
                                     End If
                                 Next
-                                If MiSourceComponent1.DS.Tables("MIWOD").Rows.Count > 1 Then
+                                If CStr(drSO.Item("SBMWO")).Contains(",") Then
                                     drSO.Item("SBMWODescr") = rmCommon.GetString("SOFinder.multipleWOs")
                                 End If
                             End If
