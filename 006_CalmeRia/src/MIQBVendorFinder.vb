@@ -98,6 +98,7 @@ Public Class MIQBVendorFinder
                 ' The range starts at the last name of the previous page, so each click moves
                 ' forward through the list in name order.
                 augQuery.ORVendorListQuery.VendorListFilter.ORNameFilter.NameRangeFilter.FromName.SetValue(lastVendor)
+                Dim prevVendor As String = lastVendor
                 augQuery.ORVendorListQuery.VendorListFilter.MaxReturned.SetValue(MAX_RETURNED)
                 Dim resp As Interop.QBFC12.IResponse
                 For Each s As String In CType(acctXfc, MIQBInterface).VendorFields
@@ -108,6 +109,9 @@ Public Class MIQBVendorFinder
                     Return
                 Else
                     readVendorInfo(resp)
+                    If myTable.Rows.Count > 0 AndAlso CStr(myTable.Rows(0)("Name")) = prevVendor Then
+                        myTable.Rows.RemoveAt(0)
+                    End If
                 End If
             Else
                 Return
