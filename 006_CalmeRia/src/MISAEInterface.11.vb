@@ -141,7 +141,7 @@ Partial Public Class MISAEInterface
     End Function
 
     ''' <summary>
-    ''' Succeeds when no header with ADJENSEQ 0 exists.
+    ''' Succeeds when a free ADJENSEQ entry is found.
     ''' </summary>
     Private Function InitICAdjustmentBatch() As Boolean
 
@@ -150,8 +150,8 @@ Partial Public Class MISAEInterface
         Dim lngFirstBatchNo As Integer
         Dim lngBatchNo As Integer = 0
 
-        ' lngBatchNo stays 0. If a header exists, the first pass records 0 and the second pass
-        ' matches it, logs the overflow and returns False.
+        ' lngBatchNo advances by one on each pass until no header exists for it. If it comes
+        ' back to the first number tried, the overflow is logged and False is returned.
         Do
             mICADEH.Fields.FieldByName("ADJENSEQ").SetValue(lngBatchNo, True)
             mICADEH.Init()
@@ -169,6 +169,7 @@ Partial Public Class MISAEInterface
                         Exit Do
                     End If
                 End If
+                lngBatchNo += 1
             End If
         Loop
 
