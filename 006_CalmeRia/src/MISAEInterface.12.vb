@@ -222,10 +222,10 @@ Partial Public Class MISAEInterface
                                     If NearZero(qty) Then
                                         extcost = Math.Round(cost, cb.Decimals)
                                     Else
-                                        ' A row that is not the last is charged one rounded
-                                        ' unit cost, and that amount is taken from the
-                                        ' remaining cost.
-                                        extcost = Math.Round(unitCost, cb.Decimals)
+                                        ' A row that is not the last is charged the unit cost
+                                        ' times its serial count, rounded, and that amount is
+                                        ' taken from the remaining cost.
+                                        extcost = Math.Round(unitCost * xserialqty, cb.Decimals)
                                         cost = cost - extcost
                                     End If
                                     mICADEDS.Fields.FieldByName("COST").SetValue(extcost, False)
