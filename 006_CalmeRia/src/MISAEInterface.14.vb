@@ -140,7 +140,7 @@ fetchInvoices:
                     ' with UNITCONV 12 gives 36, and a qScale of 0.5 then makes soqty 18.
                     Dim qordout As Decimal = mOEINVD.Fields.FieldByName("QTYSHIPPED").Value * mOEINVD.Fields.FieldByName("UNITCONV").Value
                     Dim itemNumber As String = mOEINVD.Fields.FieldByName("ITEM").Value
-                    Dim whereclause2 As String = String.Format("sales = '{0}'", JoinItemRef(mOEINVD.Fields.FieldByName("UNFMTITEM").Value, mOEINVD.Fields.FieldByName("ITEM").Value))
+                    Dim whereclause2 As String = String.Format("sales = '{0}'", CStr(JoinItemRef(mOEINVD.Fields.FieldByName("UNFMTITEM").Value, mOEINVD.Fields.FieldByName("ITEM").Value)).Replace("'", "''"))
 
                     'select itemid from miitem where sales = 'xxx'
                     ' add to datarow
@@ -184,7 +184,7 @@ fetchInvoices:
                                 ' lookup LocId
                                 Dim whereclause3 As String
                                 Dim LocRows() As DataRow
-                                whereclause3 = "icLoc = '" & mOEINVD.Fields.FieldByName("LOCATION").Value & "'"
+                                whereclause3 = "icLoc = '" & CStr(mOEINVD.Fields.FieldByName("LOCATION").Value).Replace("'", "''") & "'"
                                 LocRows = mimisrcecomp.DS.Tables("MIDLOC").Select(whereclause3)
                                 ' When no location matches, the new row is dropped before it is
                                 ' added. Control goes straight to the next Fetch and skips the
@@ -269,7 +269,7 @@ fetchDtl:
                     ' the same way as invoice lines.
                     Dim qordout As Decimal = mOEORDD.Fields.FieldByName("QTYORDERED").Value * mOEORDD.Fields.FieldByName("UNITCONV").Value
                     Dim itemNumber As String = mOEORDD.Fields.FieldByName("ITEM").Value
-                    Dim whereclause3 As String = String.Format("sales = '{0}'", JoinItemRef(mOEORDD.Fields.FieldByName("UNFMTITEM").Value, mOEORDD.Fields.FieldByName("ITEM").Value))
+                    Dim whereclause3 As String = String.Format("sales = '{0}'", CStr(JoinItemRef(mOEORDD.Fields.FieldByName("UNFMTITEM").Value, mOEORDD.Fields.FieldByName("ITEM").Value)).Replace("'", "''"))
 
                     'select itemid from miitem where sales = 'xxx'
                     ' add to datarow
@@ -304,7 +304,7 @@ fetchDtl:
                                 ' lookup LocId
                                 Dim whereclause4 As String
                                 Dim LocRows() As DataRow
-                                whereclause4 = String.Format("icLoc = '{0}'", mOEORDD.Fields.FieldByName("LOCATION").Value)
+                                whereclause4 = String.Format("icLoc = '{0}'", CStr(mOEORDD.Fields.FieldByName("LOCATION").Value).Replace("'", "''"))
                                 LocRows = mimisrcecomp.DS.Tables("MIDLOC").Select(whereclause4)
                                 ' When a line's location does not map, its row is dropped and the
                                 ' next detail line is fetched.
