@@ -79,6 +79,7 @@ Partial Public Class MISAEInterface
         Catch e As Exception
             ' Errors go to the error table and the caller gets Nothing rather than the code.
             ReportSAEError(e)
+            If Disconnect Then LogOff(False)
             Return Nothing
         End Try
 
@@ -388,7 +389,7 @@ Partial Public Class MISAEInterface
             End If
         End If
         ' Blank or whitespace-only text is stored as DBNull when bCheckIfEmptyString is set.
-        If bCheckIfEmptyString AndAlso CStr(dtv).Trim.Length = 0 Then dtv = DBNull.Value
+        If bCheckIfEmptyString AndAlso Not IsDBNull(dtv) AndAlso CStr(dtv).Trim.Length = 0 Then dtv = DBNull.Value
         drx(desfld) = dtv
     End Sub
 
@@ -412,7 +413,7 @@ Partial Public Class MISAEInterface
                 Exit Sub
             End If
         End If
-        If bCheckIfEmptyString AndAlso CStr(dtv).Trim.Length = 0 Then dtv = DBNull.Value
+        If bCheckIfEmptyString AndAlso Not IsDBNull(dtv) AndAlso CStr(dtv).Trim.Length = 0 Then dtv = DBNull.Value
         drx(desfld) = dtv
     End Sub
 
