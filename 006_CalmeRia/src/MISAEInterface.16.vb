@@ -142,6 +142,8 @@ Partial Public Class MISAEInterface
 
                     If sqlView Is Nothing Then Exit For
 
+                    Try
+
                     ' Counts all source rows with an empty filter for the resume check below.
                     cnt = CInt(sqlView.FilterCount("", 0))
                     ' In resume mode, a table whose target row count already equals the source
@@ -333,7 +335,9 @@ Partial Public Class MISAEInterface
                     End If
                     ' Runs also for tables skipped in resume mode, since their view was opened
                     ' above.
-                    CloseView(sqlView)
+                    Finally
+                        CloseView(sqlView)
+                    End Try
                     If MIS.ErrorTable.Rows.Count > 0 Then
                         errTable.Merge(MIS.ErrorTable)
                     End If
@@ -360,9 +364,9 @@ EndImportSAETables:
     ''' </summary>
     Private Function MyUpdate(ByRef dt As DataTable, ByRef msUp As IxviLor.Client.MISourceComponent.MISourceComponent) As Boolean
         Dim bOK As Boolean = True
-        ' Error count before the save, compared afterwards with the count of rows whose PRIORITY
-        ' is below 3.
-        Dim ect As Integer = msUp.ErrorTable.Rows.Count
+        ' Count of rows whose PRIORITY is below 3 before the save, compared afterwards with the
+        ' same count.
+        Dim ect As Integer = msUp.ErrorTable.Select("PRIORITY < " & 3).Length
 
         If Me.errTable.Select("PRIORITY < " & 3).Length > 0 Then
             bOK = False
@@ -392,7 +396,7 @@ EndImportSAETables:
         If kx.Trim.Length > 0 Then
             Select Case kx
                 Case "CVT_TIME"
-                    If ival Is Nothing OrElse CDate(ival).Date.ToString("hhmmss") = "00000000" Then
+                    If ival Is Nothing OrElse CDate(ival).ToString("HHmmss") = "000000" Then
                         'Set the default time to 8am
                         CvtFieldData = New Date(1900, 1, 1, 8, 0, 0)
                     End If
