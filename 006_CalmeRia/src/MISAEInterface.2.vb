@@ -281,7 +281,7 @@ Partial Public Class MISAEInterface
             'Account SubType according to above
 
             Select Case sbmAcctType
-                ' Each group of account types maps to a type code and subtype: Income gives "R"
+                ' Each group of account types maps to a type code and subtype: Income gives "I"
                 ' and "2", while any type not listed here, such as FinancialCharge, falls to "I"
                 ' and "2".
                 Case gGLAcctTypes.Assets, gGLAcctTypes.Equity, gGLAcctTypes.AREstimate, gGLAcctTypes.Liabilities, gGLAcctTypes.CostOfGoods, gGLAcctTypes.Expenses, gGLAcctTypes.FGInventory, gGLAcctTypes.TaxesPayable, gGLAcctTypes.GSTReceivable, gGLAcctTypes.GSTPayable
@@ -291,7 +291,7 @@ Partial Public Class MISAEInterface
                     accountType = "B"
                     accountSubType = "2"
                 Case gGLAcctTypes.Income
-                    accountType = "R"
+                    accountType = "I"
                     accountSubType = "2"
                 Case gGLAcctTypes.SalesDisc, gGLAcctTypes.COGSDisc, gGLAcctTypes.ExpenseDisc
                     accountType = "I"
