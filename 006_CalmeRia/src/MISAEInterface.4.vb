@@ -253,9 +253,12 @@ Partial Public Class MISAEInterface
 
 							mAPIBD.Fields.FieldByName("AMTTOTTAX").SetValue(Math.Abs(dblTemp), True)
 
-							' There is no zero-quantity fallback here, so a zero quantity gives
-							' QTYINVC 0.
-							mAPIBD.Fields.FieldByName("QTYINVC").SetValue(Math.Abs(dr("qtyPOUnits")), True)
+							' As on invoice lines, a zero quantity gives QTYINVC 1.
+							If dr("qtyPOUnits") <> Decimal.Zero Then
+								mAPIBD.Fields.FieldByName("QTYINVC").SetValue(Math.Abs(dr("qtyPOUnits")), True)
+							Else
+								mAPIBD.Fields.FieldByName("QTYINVC").SetValue(1D, True)
+							End If
 							mAPIBD.Fields.FieldByName("UNITMEAS").SetValue(dr("qtyPOUnits"), True)
 
 							CopyPODTaxes(drPOH, vendorName, dr, objCurr.Decimals)
