@@ -102,7 +102,7 @@ Partial Public Class MISAEInterface
                     acpcTax = drPOH.Item("taxCode" & (i + 1).ToString)
                     If Not IsDBNull(defTax) AndAlso CStr(defTax).Trim.Length > 0 Then
                         taxClassID = dr.Item("taxClass" & (i + 1).ToString)
-                        acpTaxClassID = drPOH.Item("taxClass" & (i + 1).ToString)
+                        If Not IsDBNull(drPOH.Item("taxClass" & (i + 1).ToString)) Then acpTaxClassID = drPOH.Item("taxClass" & (i + 1).ToString) Else acpTaxClassID = 0
                         taxIncl = CBool(dr.Item("taxIncl" & (i + 1).ToString))
                         taxRate = CDec(dr.Item("taxRate" & (i + 1).ToString))
                         baceTax = CDec(dr.Item("taxBase" & (i + 1).ToString))
@@ -119,7 +119,7 @@ Partial Public Class MISAEInterface
                         acpTaxIncl = False
                         ' Must run before the next read, which reuses mTXCLASS and replaces this
                         ' record.
-                        If ReadAccpacTXCLASS(CStr(acpcTax), acpTaxClassID, drPOH.Item("classAxis")) Then
+                        If Not IsDBNull(acpcTax) AndAlso Not IsDBNull(drPOH.Item("taxClass" & (i + 1).ToString)) AndAlso ReadAccpacTXCLASS(CStr(acpcTax), acpTaxClassID, drPOH.Item("classAxis")) Then
                             acpTaxIncl = mTXCLASS.Fields.FieldByName("Exempt").Value
                         End If
                         If ReadAccpacTXCLASS(CStr(defTax), taxClassID, dr.Item("classAxis")) Then
