@@ -174,12 +174,11 @@ Partial Public Class MISAEInterface
     ''' <remarks>This is important because the credit lines that is associated with Accpac are displayed in the UI where the amount is calculated 
     ''' based on the due date of Vendors to consider which is the credit line will be used in the invoice </remarks>
     Private Function ComputeInvoiceDueDate(ByVal vendorName As String, ByVal txnDate As Date, ByRef termsDesc As String) As Date
-        ' If logon fails, Exit Function skips the return below, so the caller gets the default
-        ' Date value instead of txnDate.
+        ' If logon fails, the caller gets txnDate back as the due date.
         Dim dueDate As Date = txnDate
         Dim logonByThis As Boolean = False
         If Not Me.IsLoggedOn Then
-            If Not LogOn(False, False) Then Exit Function
+            If Not LogOn(False, False) Then Return dueDate
             logonByThis = True
         End If
         Try
