@@ -175,6 +175,8 @@ Partial Public Class MISAEInterface
                     Else
                         dbCmpLnk.TransactionRollback()
                     End If
+                Else
+                    dbCmpLnk.TransactionRollback()
                 End If
 
             Else ' create adjustment
@@ -222,6 +224,8 @@ Partial Public Class MISAEInterface
                     Else
                         dbCmpLnk.TransactionRollback()
                     End If
+                Else
+                    dbCmpLnk.TransactionRollback()
                 End If
             End If
 
