@@ -327,8 +327,9 @@ Partial Public Class MISAEInterface
     ''' </summary>
     Public Overrides Function IsAccountingSoftwareInstalled() As Boolean
         ' If the application doesn't exist, error out
+        Dim probeSession As Object = Nothing
         Try
-            accpacSession = FetchAccpacClass("ACCPAC.Advantage.Session", Nothing)
+            probeSession = FetchAccpacClass("ACCPAC.Advantage.Session", Nothing)
         Catch ex As Exception
             ' The resource manager is rebuilt here the same way as in the constructor, with the
             ' same culture suffix, before the message is looked up.
@@ -342,8 +343,8 @@ Partial Public Class MISAEInterface
             ' box.
             Return False
         End Try
-        ' The probe object is dropped. LogOn creates its own session object when it connects.
-        accpacSession = Nothing
+        ' The probe object is disposed. LogOn creates its own session object when it connects.
+        probeSession.Dispose()
         Return True
     End Function
 
@@ -369,6 +370,7 @@ Partial Public Class MISAEInterface
 
         ' Show a message for the User while the Interface writer is attempting to connect
         If Not silent Then
+            connectStatus.Dispose()
             connectStatus = New MIConnectStatus(InterfaceDisplayName)
             connectStatus.Show()
         End If
@@ -504,8 +506,10 @@ Partial Public Class MISAEInterface
             ' In silent mode the errors stay in errTable and are not displayed.
             MIShowErrors.CheckForErrors(errTable, "", Not silent, False, "")
 
-            ' The company and system links are disposed before the session they came from.
+            ' Cached views, then the company and system links, are disposed before the session
+            ' they came from, as in LogOff.
             If accpacSession IsNot Nothing Then
+                CloseAnyTableViews()
                 If dbCmpLnk IsNot Nothing Then
                     dbCmpLnk.Dispose()
                 End If
@@ -514,6 +518,8 @@ Partial Public Class MISAEInterface
                 End If
                 accpacSession.Dispose()
             End If
+            accpacSession = Nothing
+            loggedIn = False
             ' The Finally below still runs on this return and disposes the status window.
             Return False
         Finally
