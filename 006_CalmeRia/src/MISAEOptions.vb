@@ -38,6 +38,8 @@ Public Class MISAEOptions
             cbPostAPInvoiceBatch.Checked = (IxviLor.ClientGlobals.MIConfigManager.GetOptionXML(row, "SAEPostAPInvoice", Nothing) = "1")
             rbCurrencyRateSource1.Checked = (IxviLor.ClientGlobals.MIConfigManager.GetOptionXML(row, "SAECurrencyRateSource", Nothing) = "1")
             cbAutoSync.Checked = (IxviLor.ClientGlobals.MIConfigManager.GetOptionXML(row, "SAEAutoSync", Nothing) = "1")
+            ' The rate type is loaded as stored text, with no conversion.
+            txtRateType.Text = IxviLor.ClientGlobals.MIConfigManager.GetOptionXML(row, "SAECurrencyRateType", Nothing)
             ' Whatever was stored, this radio is always left checked, so SaveSettings writes "1"
             ' for the rate source.
             If Not rbCurrencyRateSource1.Checked Then
@@ -48,8 +50,6 @@ Public Class MISAEOptions
             Else
                 Me.grpCurrency.Enabled = False
             End If
-            ' The rate type is loaded as stored text, with no conversion.
-            txtRateType.Text = IxviLor.ClientGlobals.MIConfigManager.GetOptionXML(row, "SAECurrencyRateType", Nothing)
 
         End With
 
