@@ -243,9 +243,9 @@ Public Class MISAESOFinder
                     " AND EXPDATE <= " & CDate(Me.toDate.Value).ToString("yyyyMMdd")
 
             ' On Get More, lastSO holds the ORDUNIQ of the order where the previous page stopped.
-            ' Because the test is >=, that order is read again as the first order of the new page.
+            ' Because the test is >, the new page starts with the order after that one.
             If lastSO.Trim.Length > 0 Then
-                filterString = filterString & " AND ORDUNIQ >= """ & lastSO & """"
+                filterString = filterString & " AND ORDUNIQ > """ & lastSO & """"
             End If
 
             ' Construct the filter for details
@@ -431,14 +431,14 @@ Public Class MISAESOFinder
                             Dim rowItem As DataRow =
                                 Me.MiSourceComponent1.DS.Tables("MIITEM").Rows(0)
 
-                            ' With no transfer reference, the item's sales field must equal
-                            ' unfItem & "|" & lineItem. With a reference and a target item, the
+                            ' With no transfer reference, the item's sales field must equal the
+                            ' sales reference built from the line. With a reference and a target item, the
                             ' itemId must equal the target. With a reference but no target, the
                             ' first row found is accepted.
                             If transferSalesRef Is Nothing Then
                                 ' Without a sales reference, the row returned
                                 ' must have the full sales reference.
-                                If rowItem("sales") <> unfItem & "|" & lineItem Then Continue Do
+                                If rowItem("sales") <> If(unfItem <> lineItem, unfItem & "|" & lineItem, unfItem) Then Continue Do
                             Else
                                 ' Verify that the item codes match properly
                                 If Not targetItemId Is Nothing AndAlso rowItem("itemId") <> targetItemId Then Continue Do
@@ -494,7 +494,7 @@ Public Class MISAESOFinder
 
     ''' <summary>
     ''' Clears earlier interface errors so CheckForErrors reports only this read. lastSO is kept, so
-    ''' the next page starts at the order where the last one stopped.
+    ''' the next page starts after the order where the last one stopped.
     ''' </summary>
     Private Sub btnGetMore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
                                  Handles btnGetMore.Click
@@ -552,11 +552,12 @@ Public Class MISAESOFinder
             itemFound = True
             Dim abortMOhLink As Boolean = False
             ' The user is asked only when the sales quantity exceeds the MO quantity; for example,
-            ' a line for 12 against an MO of 10 prompts. Answering No leaves the MO untouched, but
-            ' itemFound is already True, so the function still returns True.
+            ' a line for 12 against an MO of 10 prompts. Answering No leaves the MO untouched and
+            ' the function returns False.
             If activeRow.Cells("Qty").Value > mohv("ordQty") Then
                 If System.Windows.Forms.MessageBox.Show(rmCommon.GetString("warnSOQtyLessThanMOQty"), Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then
                     abortMOhLink = True
+                    Return False
                 End If
             End If
             If Not abortMOhLink Then
@@ -593,9 +594,10 @@ Public Class MISAESOFinder
     ''' <returns>True on success, false on failure.</returns>
     Public Overrides Function LinkWOToSO() As Boolean
         ' The result stays False on every early return and becomes True only when at least one
-        ' item matches.
+        ' item is linked.
         LinkWOToSO = False
         Dim itemFound As Boolean = False
+        Dim woLinked As Boolean = False
 
         Dim activeRow As Infragistics.Win.UltraWinGrid.UltraGridRow
         activeRow = Me.SalesOrdersGrid.Selected.Rows(0)
@@ -687,6 +689,7 @@ Public Class MISAESOFinder
                         End If
                     End If
                     If Not abortWOLink Then
+                        woLinked = True
                         woDetail.BeginEdit()
                         woDetail("oeOrdNo") = ConstructOeOrdNo(activeRow.ParentRow)
                         woDetail("oeOrdDtLn") = 0
@@ -712,9 +715,8 @@ Public Class MISAESOFinder
                 End If
             Next
 
-            ' The WO header gets the order number whenever at least one part matched, regardless
-            ' of how the quantity prompts were answered.
-            If itemFound Then
+            ' The WO header gets the order number whenever at least one part was linked.
+            If woLinked Then
                 wohRow.BeginEdit()
                 wohRow("oeOrdNo") = ConstructOeOrdNo(activeRow.ParentRow)
                 wohRow.EndEdit()
@@ -737,6 +739,7 @@ Public Class MISAESOFinder
                     End If
                 End If
                 If Not abortWOLink Then
+                    woLinked = True
                     odRow.BeginEdit()
                     odRow("oeOrdNo") = ConstructOeOrdNo(activeRow)
                     odRow("oeOrdDtLn") = activeRow.Cells("Line").Value
@@ -765,6 +768,7 @@ Public Class MISAESOFinder
             System.Windows.Forms.MessageBox.Show(MIUtils.MessageReplace(rmCommon, "noUsefulSODetails", msgParams), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If
+        If Not woLinked Then Return False
         LinkWOToSO = True
     End Function
 End Class
