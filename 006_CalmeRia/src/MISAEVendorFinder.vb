@@ -154,7 +154,7 @@ Public Class MISAEVendorFinder
                     If vendorId.Length > ln Then
                         vendorId = vendorId.Substring(0, ln)
                     End If
-                    apobj.Fields.FieldByName("VENDORID").SetValue(vendorId, False)
+                    apobj.Fields.FieldByName("VENDORID").SetValue(CStr(row.Cells("Name").Value), False)
                     ' A vendor the view cannot read by this ID is skipped without any message and
                     ' is not counted.
                     If apobj.Read(False) Then
@@ -206,8 +206,8 @@ Public Class MISAEVendorFinder
                         Else
                             ' Create a new entry
                             Dim dr As DataRow = mysupl.NewRow()
-                            ' The new supplier's key is the same cleaned and truncated ID that was
-                            ' used to read the view.
+                            ' The new supplier's key is the cleaned and truncated form of the ID
+                            ' that was used to read the view.
                             dr("suplId") = vendorId
                             CopyAPFields(apobj, row, dr)
                             If CBool(MIConfigManager.Options("poTaxSw")) Then
