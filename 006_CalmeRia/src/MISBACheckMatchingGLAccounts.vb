@@ -13,8 +13,8 @@ Public Class MISBACheckMatchingGLAccounts
         Dim assm As System.Reflection.Assembly = Me.GetType.Assembly
         Dim sLocale As String = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
 
-        ' Only this parameterless constructor loads ".SBARes" resources. The other three load
-        ' ".QBRes", so which text lookups succeed depends on the constructor that built the form.
+        ' Every constructor loads ".SBARes" resources, so text lookups do not depend on the
+        ' constructor that built the form.
         rmLocal = New System.Resources.ResourceManager(assm.GetName.Name & ".SBARes" & sLocale, assm)
     End Sub
 
@@ -31,7 +31,7 @@ Public Class MISBACheckMatchingGLAccounts
         Dim assm As System.Reflection.Assembly = Me.GetType.Assembly
         Dim sLocale As String = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
 
-        rmLocal = New System.Resources.ResourceManager(assm.GetName.Name & ".QBRes" & sLocale, assm)
+        rmLocal = New System.Resources.ResourceManager(assm.GetName.Name & ".SBARes" & sLocale, assm)
     End Sub
 
     Public Sub New(ByRef procTbl As DataTable, Optional ByRef useXFC As MIAccountingInterface = Nothing)
@@ -43,7 +43,7 @@ Public Class MISBACheckMatchingGLAccounts
         Dim assm As System.Reflection.Assembly = Me.GetType.Assembly
         Dim sLocale As String = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
 
-        rmLocal = New System.Resources.ResourceManager(assm.GetName.Name & ".QBRes" & sLocale, assm)
+        rmLocal = New System.Resources.ResourceManager(assm.GetName.Name & ".SBARes" & sLocale, assm)
     End Sub
 
     ''' <summary>
@@ -58,7 +58,7 @@ Public Class MISBACheckMatchingGLAccounts
         Dim assm As System.Reflection.Assembly = Me.GetType.Assembly
         Dim sLocale As String = System.Windows.Forms.Application.CurrentCulture.ThreeLetterISOLanguageName.ToUpper
 
-        rmLocal = New System.Resources.ResourceManager(assm.GetName.Name & ".QBRes" & sLocale, assm)
+        rmLocal = New System.Resources.ResourceManager(assm.GetName.Name & ".SBARes" & sLocale, assm)
     End Sub
 
     Private Sub MISBACheckMatchingGLAccounts_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
