@@ -93,7 +93,9 @@ Public Class MISBAInterface
         End If
 
         ' we have the key - let's see if it's got a valid InstallPath entry
-        Return (sbaKey.GetValue("InstallPath").ToString.Length > 0)
+        Dim installPath As Object = sbaKey.GetValue("InstallPath")
+        sbaKey.Close()
+        Return (installPath IsNot Nothing AndAlso installPath.ToString.Length > 0)
 
     End Function
 
@@ -129,7 +131,7 @@ Public Class MISBAInterface
             End If
 
         Else
-            installPath.Append(sbaKey.GetValue("InstallPath").ToString())
+            installPath.Append(sbaKey.GetValue("InstallPath"))
         End If
 
         ' Closes whichever key ended up open; when the primary key was missing, sbaKey now holds
@@ -418,14 +420,14 @@ Public Class MISBAInterface
 
     ''' <summary>
     ''' Maps a sales item name to the SDK item account, newest first on duplicate names, or returns
-    ''' Nothing when absent. The object is cast to IInventoryItemAccount, so this lookup expects
-    ''' inventory items.
+    ''' Nothing when absent. The object is returned as an IItemAccount, so callers cast it to the
+    ''' item kind they expect.
     ''' </summary>
     Friend Overrides Function GetSalesItem(itemName As String) As Object
-        Dim item As IInventoryItemAccount = Nothing
+        Dim item As IItemAccount = Nothing
         Dim foundRow As DataRow = GetDataRowByName(SbaInstance.ItemAccounts, itemName)
         If foundRow IsNot Nothing Then
-            item = DirectCast(SbaInstance.ItemAccounts.GetByDataRow(foundRow), IInventoryItemAccount)
+            item = DirectCast(SbaInstance.ItemAccounts.GetByDataRow(foundRow), IItemAccount)
         End If
         Return item
     End Function
@@ -906,6 +908,7 @@ Public Class MISBAInterface
                                 Dim v As IVendorAccount = SbaInstance.CreateVendorAccount()
                                 v.Name = acctName
                                 v.Save()
+                                acct = v
 
                             End If
                         Else
@@ -1338,6 +1341,7 @@ Public Class MISBAInterface
                 ' row still refers to the last row visited for this ref. After an early exit
                 ' adjQty is 0, so this adds nothing; otherwise it tops up the last row with what
                 ' no row's stock covered.
+                If Not connStatus.Visible Then Exit For
                 If row IsNot Nothing Then row("qty") += adjQty
             Next salesRef
 
@@ -1792,7 +1796,7 @@ Public Class MISBAInterface
                 Else
 
                     iVend.Save()
-                    sbaTxnIds.Add(acctId, "VendorCredit:" & iVend.Guid.ToString())
+                    sbaTxnIds.Add(acctId, "Bill:" & iVend.Guid.ToString())
 
                     Dim docId As Integer = iVend.DocumentID
 
@@ -2372,8 +2376,13 @@ Public Class MISBAInterface
                     End If
                     Dim newline As IExpenseLine = DirectCast(iVend.CreateVendorBillLine(DocumentLineType.ExpenseLine), IExpenseLine)
                     newline.FinancialAccount = DirectCast(SbaInstance.FinancialAccounts.GetByDataRow(GetDataRowByName(SbaInstance.FinancialAccounts, CStr(pVRow("acctName")))), IFinancialAccount)
-                    newline.UnitPrice = Math.Abs(Math.Round(pVRow("amount"), 2)) / pVRow("qtyPOUnits")
-                    newline.Quantity = pVRow("qtyPOUnits")
+                    If pVRow("qtyPOUnits") <> 0 Then
+                        newline.UnitPrice = Math.Abs(Math.Round(pVRow("amount"), 2)) / pVRow("qtyPOUnits")
+                        newline.Quantity = pVRow("qtyPOUnits")
+                    Else
+                        newline.UnitPrice = Math.Abs(Math.Round(pVRow("amount"), 2))
+                        newline.Quantity = 1
+                    End If
                     newline.Description = memo1
                 ElseIf pVRow("qtyPOUnits") < 0 OrElse Math.Round(pVRow("amount"), 2) < 0 Then
                     negCount += 1
@@ -2411,8 +2420,13 @@ Public Class MISBAInterface
                     Dim memo1 As String = "PO Line " & pVRow("poLine") & " for " & Math.Abs(pVRow("qtyPOUnits")) & " " & pVRow("uOfM") & " " & pVRow("itemId") & " (" & pVRow("descr") & ")"
                     Dim newline As IExpenseLine = DirectCast(iVCM.CreateVendorCreditMemoLine(DocumentLineType.ExpenseLine), IExpenseLine)
                     newline.FinancialAccount = DirectCast(SbaInstance.FinancialAccounts.GetByDataRow(GetDataRowByName(SbaInstance.FinancialAccounts, CStr(pVRow("acctName")))), IFinancialAccount)
-                    newline.UnitPrice = Math.Abs(Math.Round(pVRow("amount"), 2)) / Math.Abs(pVRow("qtyPOUnits"))
-                    newline.Quantity = Math.Abs(pVRow("qtyPOUnits"))
+                    If pVRow("qtyPOUnits") <> 0 Then
+                        newline.UnitPrice = Math.Abs(Math.Round(pVRow("amount"), 2)) / Math.Abs(pVRow("qtyPOUnits"))
+                        newline.Quantity = Math.Abs(pVRow("qtyPOUnits"))
+                    Else
+                        newline.UnitPrice = Math.Abs(Math.Round(pVRow("amount"), 2))
+                        newline.Quantity = 1
+                    End If
                     newline.Description = memo1
                 End If
             Next pVRow
@@ -2958,7 +2972,7 @@ Public Class MISBAInterface
     ''' </summary>
     Public Overrides Function ParseSalesItemRef(itemName As String, Optional displayErrors As Boolean = True) As String
         If Not IsLoggedOn Then
-            LogOn(True)
+            If Not LogOn(True) Then Return ""
         End If
         If GetSalesItem(itemName) Is Nothing Then
             If Not displayErrors Then
