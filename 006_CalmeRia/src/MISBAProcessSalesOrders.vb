@@ -83,9 +83,9 @@ Public Class MISBAProcessSalesOrders
 			Using progress As New MIConnectStatus
 				progress.Show()
 				Dim salesOrderView As System.Data.DataView = CType(CType(CType(acctXfc, MISBAInterface).SbaInstance, Microsoft.BusinessSolutions.SmallBusinessAccounting.ISmallBusinessInstance).SalesOrders, Microsoft.BusinessSolutions.SmallBusinessAccounting.IBaseView).DataView
-				' Both bounds are inclusive, and the short date strings follow the current
-				' culture's date format.
-				salesOrderView.RowFilter = String.Format("FinancialDateTime >= '{0}' AND FinancialDateTime <= '{1}'", CDate(fromDate.Value).ToShortDateString(), CDate(toDate.Value).ToShortDateString())
+				' Both bounds are inclusive of whole days, and the dates are written in the
+				' invariant format that filter expressions expect.
+				salesOrderView.RowFilter = String.Format("FinancialDateTime >= #{0}# AND FinancialDateTime < #{1}#", CDate(fromDate.Value).Date.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture), CDate(toDate.Value).Date.AddDays(1).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture))
 				Dim currentOrder As Microsoft.BusinessSolutions.SmallBusinessAccounting.ISalesOrder
 
 				For i As Integer = 0 To salesOrderView.Count - 1
