@@ -167,7 +167,7 @@ Public Class MISBASOFinder
                             ' manufacturing item's sales reference.
                             Dim lineItemId As String = line.LineItem.Name
                             If ((Me.transferSalesRef IsNot Nothing) AndAlso (lineItemId <> Me.transferSalesRef)) Then
-                                Exit Sub
+                                Continue For
                             End If
 
                             Dim excludeItem As Boolean = False
@@ -195,11 +195,11 @@ Public Class MISBASOFinder
 
                                 If (transferSalesRef Is Nothing) Then
                                     If (itemRow("sales") <> lineItemId) Then
-                                        Exit Sub
+                                        Continue For
                                     End If
                                 ElseIf (targetItemId IsNot Nothing) Then
                                     If (itemRow("itemId") <> targetItemId) Then
-                                        Exit Sub
+                                        Continue For
                                     End If
                                 End If
                                 ' Links the accounting line to the manufacturing item, whose id
@@ -217,7 +217,7 @@ Public Class MISBASOFinder
                                 For Each woDetRow As DataRow In MiSourceComponent1.DS.Tables("MIWOD").Rows
                                     ' A work order detail belongs to this line only when its part
                                     ' is this line's item and that part is a BuildIt item.
-                                    If ((woDetRow("partId") = detailRow("SBMItem")) AndAlso _
+                                    If ((Not IsDBNull(detailRow("SBMItem"))) AndAlso (woDetRow("partId") = detailRow("SBMItem")) AndAlso _
                                         (woDetRow("partId@MIITEM>type") = gItemType.BuildIt)) Then
                                         If (detailRow("SBMWO").Length > 0) Then
                                             detailRow("SBMWO") &= ", "
@@ -240,7 +240,7 @@ Public Class MISBASOFinder
                                 For Each moRow As DataRow In MiSourceComponent1.DS.Tables("MIMOH").Rows
                                     ' A manufacturing order belongs to this line when its build
                                     ' item is this line's item.
-                                    If (moRow("buildItem") = detailRow("SBMItem")) Then
+                                    If ((Not IsDBNull(detailRow("SBMItem"))) AndAlso (moRow("buildItem") = detailRow("SBMItem"))) Then
                                         If (detailRow("SBMMO").Length > 0) Then
                                             detailRow("SBMMO") &= ", "
                                         End If
@@ -284,9 +284,9 @@ Public Class MISBASOFinder
             If (statusDlg IsNot Nothing) Then
                 statusDlg.Dispose()
             End If
+            Cursor = Cursors.Default
+            acctXfc.LogOff(False)
         End Try
-        Cursor = Cursors.Default
-        acctXfc.LogOff(False)
     End Sub
 
     ''' <summary>
