@@ -75,6 +75,10 @@ Public Class MISPTAccountFinder
         ' caught and recorded separately.
         GetGlAccounts(filename)
         ProcessGLXML(filename)
+        Try
+            If System.IO.File.Exists(filename) Then System.IO.File.Delete(filename)
+        Catch ex As Exception
+        End Try
 
 
         'display any errors
