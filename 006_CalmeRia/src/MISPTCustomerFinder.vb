@@ -37,7 +37,7 @@ Public Class MISPTCustomerFinder
             findType.Items.RemoveAt(1)
             findType.Items.RemoveAt(1)
             ' Any option other than "All", this one included, sends DoFind down the filtered path,
-            ' and that path filters customer IDs with Contains.
+            ' and that path filters customer IDs with Equals.
             findType.Items.Add("Equals", "Equals")
         End If
     End Sub
@@ -86,7 +86,7 @@ Public Class MISPTCustomerFinder
                 .SetFilterValue(SDK.CustomerField.Active, SDK.FilterMethod.Equals, "Active", "Active")
                 If searchType <> "ALL" _
                     AndAlso findText.Text.Trim.Length > 0 Then
-                    .SetFilterValue(SDK.CustomerField.CustomerId, SDK.FilterMethod.Contains, strSearch, strSearch)
+                    .SetFilterValue(SDK.CustomerField.CustomerId, SDK.FilterMethod.Equals, strSearch, strSearch)
                 End If
                 ' The export is sorted by customer ID, so rows are added to myTable in that order.
                 .SetSortField(SDK.CustomerField.CustomerId)
