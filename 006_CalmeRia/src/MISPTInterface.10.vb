@@ -151,8 +151,8 @@ Partial Public Class MISPTInterface
                             dbReqPurchOrdQty -= rw("qStk")
                         End If
                     End If
-                    ' Closing the status form ends only the row loop for the current item; the
-                    ' loop over sales items is not exited here.
+                    ' Closing the status form ends the row loop for the current item; the loop
+                    ' over sales items is then exited below.
                     If Not stForm.Visible Then
                         Me.UserAbort()
                         Exit For
@@ -161,6 +161,9 @@ Partial Public Class MISPTInterface
                 'and enter any remaining qty to the last row checked
                 If Not rw Is Nothing Then
                     rw("qty") += dbReqPurchOrdQty
+                End If
+                If Not stForm.Visible Then
+                    Exit For
                 End If
             Next
         Catch ex As Exception
@@ -198,6 +201,7 @@ Partial Public Class MISPTInterface
         If Not VerifyLogonCompany(wasLoggedOn) Then
             Exit Sub
         End If
+        Try
         Dim cntr As Integer = 0
         ' The AP account ID is fetched once and passed to both passes.
         Dim acctID As String = getAPAccountIDfromSPT() 'need for tax transfer
@@ -211,6 +215,11 @@ Partial Public Class MISPTInterface
         If cntr > 0 Then
             createPObillDetails(True, procTable, vendorName, memo, txnDate, dueDate, acctID, billRefId, termDesc, cntr, drPOH(0))
         End If
+        Finally
+            If wasLoggedOn Then
+                LogOff(False)
+            End If
+        End Try
     End Sub
 
 End Class
