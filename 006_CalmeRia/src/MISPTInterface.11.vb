@@ -235,6 +235,7 @@ Partial Public Class MISPTInterface
                 InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") + ex.Message, 0, "", "", False)
             End Try
         End If
+        System.IO.File.Delete(xmlFilename)
 
     End Sub
 #End Region
