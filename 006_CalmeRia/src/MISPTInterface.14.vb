@@ -152,7 +152,7 @@ Partial Public Class MISPTInterface
 
 					' Only quotes whose good-thru date has not yet passed produce demand.
 					If ordDate >= Now Then
-						If ordDate >= fromDate OrElse ordDate <= toDate Then
+						If ordDate >= fromDate AndAlso ordDate <= toDate Then
 							If hasDetails Then
 								' get all the sales items
 								For Each detailNode In detailNodes
@@ -272,7 +272,7 @@ Partial Public Class MISPTInterface
 				.SetFilename(filename)
 
 				If Not IsDBNull(strFrom) Then
-					If CDate(strFrom) = Nothing Then
+					If strFrom = "" OrElse CDate(strFrom) = Nothing Then
 						.SetDateFilterValue(1, "1/1/1900", Date.MaxValue)
 					Else
 						.SetDateFilterValue(1, strFrom, Date.MaxValue)
@@ -333,7 +333,9 @@ Partial Public Class MISPTInterface
 				hasDetails = False
 
 				progress = (loopCounter / totalNodes) * 100
+				statusParams(0) = If(XNode.Item("Transaction_Number") Is Nothing, "", XNode.Item("Transaction_Number").InnerText)
 				frm.UpdateStatus(IxviLor.ClientGlobals.MIUtils.MessageReplace(rmLocal, "readingSOsstatus", statusParams), CInt(progress))
+				loopCounter += 1
 
 
 				For ctr As Integer = 0 To XNode.ChildNodes.Count - 1
