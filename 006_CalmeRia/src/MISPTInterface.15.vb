@@ -310,6 +310,7 @@ Partial Public Class MISPTInterface
                 ReadSIInfo_getSI(filename, fromDate, toDate, fromOrdRef, toOrdRef, readTypes)
 
                 If ErrExists(frm) Then
+                    If LoggedIn Then LogOff()
                     Exit Sub
                 End If
 
@@ -317,6 +318,7 @@ Partial Public Class MISPTInterface
 
                 'If Err Exists Abort
                 If ErrExists(frm) Then
+                    If LoggedIn Then LogOff()
                     Exit Sub
                 End If
 
