@@ -159,6 +159,8 @@ Partial Public Class MISPTInterface
             MIShowErrors.CheckForErrors(errTable)
             AddSalesOrder = Nothing
             Exit Function
+        Finally
+            System.IO.File.Delete(soExportXML)
         End Try
 
         Dim strMsg(0) As String
@@ -273,6 +275,9 @@ Partial Public Class MISPTInterface
             ' Reached when startPeriodDisplay lies outside 0 to 50; this path returns False,
             ' unlike the earlier failure paths.
             InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") + ex.Message)
+            If alreadyOpened Then
+                LogOff()
+            End If
             CheckValidSessionDate = False
             Exit Function
         End Try
@@ -313,6 +318,9 @@ Partial Public Class MISPTInterface
             ' The row is added whichever message was picked; this method never calls
             ' CheckForErrors, so displaying it is left to the caller.
             MIAccountingInterface.InsertErrRow(errTable, 0, "", errString)
+            If alreadyOpened Then
+                LogOff()
+            End If
             CheckValidSessionDate = False
         End If
 
