@@ -264,9 +264,8 @@ Partial Public Class MISPTInterface
     Public Function PeachtreeExportDate(ByVal peachtreeDate As DateTime) As String
 
         ' Writes month and day without leading zeros and a four-digit year, so 5 January 2024
-        ' becomes "1/5/2024". The "/" in a .NET custom format is the current culture's date
-        ' separator.
-        PeachtreeExportDate = peachtreeDate.ToString("M/d/yyyy")
+        ' becomes "1/5/2024". The invariant culture keeps the "/" separator on every machine.
+        PeachtreeExportDate = peachtreeDate.ToString("M/d/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
     End Function
 
@@ -294,6 +293,10 @@ Partial Public Class MISPTInterface
         ' qty 3 give unit 3.33 and total 9.99, and the total takes the sign of the quantity.
         If useLegacyCalc Then
             qty = Math.Round(qty, glQtyDec)
+            If qty = 0 Then
+                totalCost = 0D
+                Return 0D
+            End If
             Dim unitCost As Decimal = Math.Round(Math.Abs(Math.Round(totalCost, glTotalDec) / qty), glUnitDec)
             totalCost = unitCost * qty
             Return unitCost
