@@ -108,6 +108,9 @@ Partial Public Class MISPTInterface
             ' The error is logged, not rethrown, so control falls through to the fallback value
             ' below.
             InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
+        Finally
+            deleteTempFile(reportFilename)
+            deleteTempFile(reportFilename2)
         End Try
 
         ' Reached when neither export gives an ID or an exception occurred, so the caller always
@@ -156,11 +159,19 @@ Partial Public Class MISPTInterface
 
         Catch ex As Exception
             InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
+        Finally
+            deleteTempFile(reportFilename)
         End Try
 
         getVendorDefaultExpenseAccountfromSPT = ""
 
     End Function
+    Private Sub deleteTempFile(ByVal fileName As String)
+        Try
+            If File.Exists(fileName) Then File.Delete(fileName)
+        Catch
+        End Try
+    End Sub
     ''' <summary>
     ''' Turns a drive-letter path on a mapped network drive into the share path behind it. Any other
     ''' path comes back unchanged, including one with no drive letter, one on a local drive, or one
