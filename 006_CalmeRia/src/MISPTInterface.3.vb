@@ -67,6 +67,7 @@ Partial Public Class MISPTInterface
             If Not matchingCompany Is Nothing AndAlso matchingCompany.Path.ToLower.TrimEnd("\") = uncCompanyFileName.ToLower.TrimEnd("\"c) Then
                 openedCoPt = PeachTreeSession.Open(matchingCompany)
             Else
+                matchingCompany = Nothing
                 For Each oneComp As Object In companies
                     ' Companies whose SchemaVersion is below "23.0" are skipped and never matched.
                     If oneComp.SchemaVersion < "23.0" Then Continue For
