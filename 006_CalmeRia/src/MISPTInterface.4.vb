@@ -326,6 +326,9 @@ Partial Public Class MISPTInterface
                     ' exception text itself is not recorded.
                     InsertErrRow(errTable, 2, "", rmLocal.GetString("sptAnErrorOccurredCreatingGLAccount"), 5000, "", "", True)
                 End Try
+                If bFirstLogon = True Then
+                    LogOff()
+                End If
             End If
         End If
     End Sub
@@ -353,6 +356,9 @@ Partial Public Class MISPTInterface
             bMustLogOff = True
         End If
         If Not VerifyCompany(True) Then
+            If bMustLogOff Then
+                pInterface.LogOff(False)
+            End If
             Return pInterface.errTable
         End If
         Dim impImporter As Object
@@ -417,7 +423,7 @@ Partial Public Class MISPTInterface
                 End With
             End If
         Catch ex As Exception
-            InsertErrRow(errTable, 2, "", rmLocal.GetString("sptAnErrorOccurredCreatingGLAccount"), 5000, "", "", True)
+            InsertErrRow(pInterface.errTable, 2, "", rmLocal.GetString("sptAnErrorOccurredCreatingGLAccount"), 5000, "", "", True)
         End Try
         If bMustLogOff Then
             pInterface.LogOff(False)
