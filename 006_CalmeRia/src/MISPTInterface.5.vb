@@ -305,6 +305,7 @@ abortClass:
         If Not IsDBNull(suplRow("distId")) Then
             If suplRow("distId") = "1" Then
                 suplId = CStr(suplRow("name"))
+                If CheckVendorExists(suplId) = True Then Return
             End If
         End If
 
@@ -331,62 +332,62 @@ abortClass:
                 .WriteElementString("Name", Me.Truncate(vendorName, 39))
 
                 'Put all address values in an SPT RemitToAddress element
-                If suplRow("contact").length > 0 Then .WriteElementString("ContactName", Me.Truncate(CStr(suplRow("contact")), 20))
+                If suplRow("contact").ToString.Length > 0 Then .WriteElementString("ContactName", Me.Truncate(CStr(suplRow("contact")), 20))
 
                 ' The six tested fields leave out adr3 and adr4. A supplier whose only address
                 ' data is in adr3 or adr4 gets no RemitToAddress element.
-                If suplRow("adr1").length > 0 OrElse _
-                    suplRow("adr2").length > 0 OrElse _
-                    suplRow("city").length > 0 OrElse _
-                    suplRow("state").length > 0 OrElse _
-                    suplRow("zip").length > 0 OrElse _
-                    suplRow("country").length > 0 Then
+                If suplRow("adr1").ToString.Length > 0 OrElse _
+                    suplRow("adr2").ToString.Length > 0 OrElse _
+                    suplRow("city").ToString.Length > 0 OrElse _
+                    suplRow("state").ToString.Length > 0 OrElse _
+                    suplRow("zip").ToString.Length > 0 OrElse _
+                    suplRow("country").ToString.Length > 0 Then
 
                     .WriteStartElement("RemitToAddress")
                     ' The first non-empty line of adr1 to adr4 becomes Line1. With adr1 present,
                     ' adr4 is never written, and adr3 is written only when it can join adr2.
-                    If suplRow("adr1").length > 0 Then
+                    If suplRow("adr1").ToString.Length > 0 Then
                         .WriteElementString("Line1", Me.Truncate(CStr(suplRow("adr1")), 30))
-                        If suplRow("adr2").length > 0 Then
+                        If suplRow("adr2").ToString.Length > 0 Then
                             ' Joining with a space, a 28-character adr2 gives 29 characters, so at
                             ' least one character of adr3 survives the 30-character cut. For
                             ' example, "Suite 5" and "Bldg B" give "Suite 5 Bldg B".
-                            If suplRow("adr2").length < 29 AndAlso _
-                                suplRow("adr3").length > 0 Then
+                            If suplRow("adr2").ToString.Length < 29 AndAlso _
+                                suplRow("adr3").ToString.Length > 0 Then
                                 .WriteElementString("Line2", Me.Truncate(CStr(suplRow("adr2") & " " & suplRow("adr3")), 30))
                             Else
                                 .WriteElementString("Line2", Me.Truncate(CStr(suplRow("adr2")), 30))
                             End If
                         End If
-                    ElseIf suplRow("adr2").length > 0 Then
+                    ElseIf suplRow("adr2").ToString.Length > 0 Then
                         .WriteElementString("Line1", Me.Truncate(CStr(suplRow("adr2")), 30))
-                        If suplRow("adr3").length > 0 Then
+                        If suplRow("adr3").ToString.Length > 0 Then
                             .WriteElementString("Line2", Me.Truncate(CStr(suplRow("adr3")), 30))
-                        ElseIf suplRow("adr4").length > 0 Then
+                        ElseIf suplRow("adr4").ToString.Length > 0 Then
                             .WriteElementString("Line2", Me.Truncate(CStr(suplRow("adr4")), 30))
                         End If
-                    ElseIf suplRow("adr3").length > 0 Then
+                    ElseIf suplRow("adr3").ToString.Length > 0 Then
                         .WriteElementString("Line1", Me.Truncate(CStr(suplRow("adr3")), 30))
-                    ElseIf suplRow("adr4").length > 0 Then
+                    ElseIf suplRow("adr4").ToString.Length > 0 Then
                         .WriteElementString("Line1", Me.Truncate(CStr(suplRow("adr4")), 30))
                     End If
 
                     ' The state is converted even when it is empty, but it is written only when
                     ' non-empty. Unlike the other fields, the result is not truncated here.
-                    Dim sptStateAbbrev As String = Me.getStateAbbrev(CStr(suplRow("state")))
+                    Dim sptStateAbbrev As String = Me.getStateAbbrev(suplRow("state").ToString)
 
                     ' City, Zip and Country keep at most 20, 10 and 15 characters.
-                    If suplRow("city").length > 0 Then .WriteElementString("City", Me.Truncate(CStr(suplRow("city")), 20))
-                    If suplRow("state").length > 0 Then .WriteElementString("State", sptStateAbbrev)
-                    If suplRow("zip").length > 0 Then .WriteElementString("Zip", Me.Truncate(CStr(suplRow("zip")), 10))
-                    If suplRow("country").length > 0 Then .WriteElementString("Country", Me.Truncate(CStr(suplRow("country")), 15))
+                    If suplRow("city").ToString.Length > 0 Then .WriteElementString("City", Me.Truncate(CStr(suplRow("city")), 20))
+                    If suplRow("state").ToString.Length > 0 Then .WriteElementString("State", sptStateAbbrev)
+                    If suplRow("zip").ToString.Length > 0 Then .WriteElementString("Zip", Me.Truncate(CStr(suplRow("zip")), 10))
+                    If suplRow("country").ToString.Length > 0 Then .WriteElementString("Country", Me.Truncate(CStr(suplRow("country")), 15))
                     ' Closes RemitToAddress, which was opened only when some address data exists.
                     .WriteEndElement()
                 End If
 
                 ' The single number is wrapped in a PhoneNumbers element, as the PhoneNumber
                 ' element is written inside it.
-                If suplRow("phone").length > 0 Then
+                If suplRow("phone").ToString.Length > 0 Then
                     .WriteStartElement("PhoneNumbers")
                     'MI considers this the primary number -- SPT calls it business
                     .WriteStartElement("PhoneNumber")
@@ -396,12 +397,12 @@ abortClass:
                     .WriteEndElement()
                 End If
 
-                If suplRow("fax").length > 0 Then
+                If suplRow("fax").ToString.Length > 0 Then
                     ' Fax is cut to 20 characters and e-mail below to 50.
                     .WriteElementString("FaxNumber", Me.Truncate(CStr(suplRow("fax")), 20))
                 End If
 
-                If suplRow("email1").length > 0 Then
+                If suplRow("email1").ToString.Length > 0 Then
                     .WriteElementString("EMail_Address", Me.Truncate(CStr(suplRow("email1")), 50))
                 End If
 
