@@ -27,9 +27,9 @@ Partial Public Class MISPTInterface
 
         ' hopefully check has already been made for this TRUE condition; this logon seems kind of sketchy
         If Not IsLoggedOn Then
-            ' This exit skips the final Return, so the function returns the Date default value
-            ' rather than txnDate. DiscountDate and DiscountRate have already been reset.
-            If Not LogOn(False, False) Then Exit Function
+            ' This exit skips the lookup and returns txnDate as the due date. DiscountDate and
+            ' DiscountRate have already been reset.
+            If Not LogOn(False, False) Then Return DueInMonth
             ' Records that this call opened the session, so the LogOff after the Try closes only a
             ' session opened here.
             loggedOnHere = True
@@ -299,9 +299,9 @@ Partial Public Class MISPTInterface
 
         ' hopefully check has already been made for this TRUE condition; this logon seems kind of sketchy
         If Not IsLoggedOn Then
-            ' As in ComputeInvoiceDueDate, this exit skips the final Return. The Date default
-            ' value is returned instead of txnDate, and the ByRef outputs are left untouched.
-            If Not LogOn(False, False) Then Exit Function
+            ' This exit returns txnDate as the due date, and the ByRef outputs are left
+            ' untouched.
+            If Not LogOn(False, False) Then Return defaultDueDate
             loggedOnHere = True
         End If
 
@@ -340,6 +340,7 @@ Partial Public Class MISPTInterface
             If Not result Then
                 exportObj = PeachtreeInstance.CreateExporter(30)
                 With exportObj
+                    .ClearExportFieldList()
                     .AddToExportFieldList(2)
                     .AddToExportFieldList(3)
                     .AddToExportFieldList(4)
