@@ -321,6 +321,8 @@ Partial Public Class MISPTInterface
                 End If
             End Using
             MIShowErrors.CheckForErrors(errTable, "", True, False, "")
+        ElseIf needsLogoff Then
+            LogOff(False)
         End If
     End Sub
 #End Region
@@ -336,7 +338,10 @@ Partial Public Class MISPTInterface
         Dim siTable As DataTable = MyBase.ReadSalesInv(itemId, salesItem)
 
         Dim needsLogOff As Boolean = False
-        If VerifyLogonCompany(needsLogOff) = False Then Return siTable
+        If VerifyLogonCompany(needsLogOff) = False Then
+            If needsLogOff Then LogOff(False)
+            Return siTable
+        End If
 
         Dim tempItem As PeachtreeItem
         tempItem = GetSalesItem(salesItem)
@@ -443,6 +448,9 @@ Partial Public Class MISPTInterface
             Return errTable
         End If
         If Not VerifyLogonCompany(needslogoff) Then
+            If needslogoff Then
+                LogOff(False)
+            End If
             Return errTable
         End If
         ' The interactive account-matching step is skipped in silent mode.
