@@ -330,17 +330,21 @@ Partial Public Class MISPTInterface
             Try
                 PTItem = CType(GetSalesItem(templateItem), PeachtreeItem)
             Catch pe As Exception
-                ' A lookup exception returns Nothing without adding an error row, unlike the
+                ' A lookup exception adds an error row and returns Nothing, unlike the
                 ' empty-string returns below.
+                Me.InsertErrRow(Me.errTable, 3, "", rmLocal.GetString("sptErrPrefix") & pe.Message, 0, "", "", False)
+                If weLoggedOn Then LogOff(False)
                 Return Nothing
             End Try
         Else
             Me.InsertErrRow(Me.errTable, 3, "", rmLocal.GetString("sptTemplateBlank"), 0, "", "", False)
+            If weLoggedOn Then LogOff(False)
             Return ""
         End If
 
         If PTItem Is Nothing Then
             Me.InsertErrRow(Me.errTable, 3, "", IxviLor.ClientGlobals.MIUtils.MessageReplace(rmLocal, "sptItemNotFound2", New String() {templateItem}), 0, "", "", False)
+            If weLoggedOn Then LogOff(False)
             Return ""
         End If
 
@@ -354,10 +358,12 @@ Partial Public Class MISPTInterface
             Case "Serialized Assembly", "Serialized Stock item"
                 If Not serialization Then
                     Me.InsertErrRow(Me.errTable, 3, "", rmLocal.GetString("sptTemplateSerialnoSLT"), 0, "", "", False)
+                    If weLoggedOn Then LogOff(False)
                     Return ""
                 End If
             Case Else
                 Me.InsertErrRow(Me.errTable, 3, "", rmLocal.GetString("sptTemplateNonStock"), 0, "", "", False)
+                If weLoggedOn Then LogOff(False)
                 Return ""
         End Select
 
@@ -371,6 +377,7 @@ Partial Public Class MISPTInterface
             sErr = IxviLor.ClientGlobals.MIUtils.MessageReplace(rmLocal, "sptItemAlreadyExists", New String() {itemName})
             Me.InsertErrRow(Me.errTable, 3, "", sErr, 0, "", "", False)
             ' Returns itemName, not "", even though an error row was added.
+            If weLoggedOn Then LogOff(False)
             Return itemName
         Else
             'valid template, continue
@@ -469,6 +476,7 @@ Partial Public Class MISPTInterface
 
         ' Holds itemName only when the post-import lookup found the new item.
         AddInventoryItem = successItems
+        If weLoggedOn Then LogOff(False)
 
     End Function
 
