@@ -292,9 +292,12 @@ Partial Public Class MISPTInterface
 
                         Dim regKey As RegistryKey = Registry.LocalMachine.OpenSubKey(regPathName)
                         If regKey IsNot Nothing Then
-                            InstallPath.Append(regKey.GetValue("Product Path").ToString)
+                            Dim productPath As Object = regKey.GetValue("Product Path")
                             regKey.Close()
-                            Exit For
+                            If productPath IsNot Nothing Then
+                                InstallPath.Append(productPath.ToString)
+                                Exit For
+                            End If
                         End If
                     Next
                 End If
