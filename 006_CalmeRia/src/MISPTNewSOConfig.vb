@@ -34,6 +34,8 @@ Public Class MISPTNewSOConfig
             MessageBox.Show("Sales Order Number " & soNumber.Text & " already exists in Peachtree!", "", MessageBoxButtons.OK, MessageBoxIcon.Error)
             soNumberOk.Hide()
             soNumberNotOk.Show()
+            salesOrderNumber = Nothing
+            allValidated = False
         Else
             salesOrderNumber = soNumber.Text
             soNumberOk.Show()
