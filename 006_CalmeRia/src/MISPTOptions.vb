@@ -65,8 +65,8 @@ Public Class MISPTOptions
         glTotalDec.Items.Add(3)
         glTotalDec.Items.Add(4)
         glTotalDec.Items.Add(5)
-        ' These lookups are passed Nothing rather than the current row.
-        Dim incomingXML As DataRowView = Nothing
+        ' These lookups are passed the current row.
+        Dim incomingXML As DataRowView = thisCM.Current
 
 
         If MIConfigManager.GetOptionXML(incomingXML, "glTotalDec", Nothing) = "" Then
@@ -77,13 +77,13 @@ Public Class MISPTOptions
         Else
             glTotalDec.SelectedIndex = MIConfigManager.GetOptionXML(incomingXML, "glTotalDec", Nothing)
         End If
-        incomingXML = Nothing
+        incomingXML = thisCM.Current
         If MIConfigManager.GetOptionXML(incomingXML, "glQtyDec", Nothing) = "" Then
             glQtyDec.SelectedIndex = 2
         Else
             glQtyDec.SelectedIndex = MIConfigManager.GetOptionXML(incomingXML, "glQtyDec", Nothing)
         End If
-        incomingXML = Nothing
+        incomingXML = thisCM.Current
         If MIConfigManager.GetOptionXML(incomingXML, "glUnitDec", Nothing) = "" Then
             glUnitDec.SelectedIndex = 2
         Else
