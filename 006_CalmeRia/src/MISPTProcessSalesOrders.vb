@@ -744,7 +744,7 @@ Partial Public Class MISPTProcessSalesOrders
                         If Applied_To_Sales_Order AndAlso itemId <> "" And SalesOrderNumber <> "" And qty <> 0 Then
                             Const sorting As String = "Qty DESC"
                             'look for the best SO from which to subtract
-                            Dim filter As String = "Item = '" & SanitizeFilter(itemId) & "' AND OrderRef = '" & SalesOrderNumber & "'"
+                            Dim filter As String = "Item = '" & SanitizeFilter(itemId) & "' AND OrderRef = '" & SanitizeFilter(SalesOrderNumber) & "'"
                             ' Rows are sorted with the largest quantity first. For example, an
                             ' invoice of 7 against rows of 5 and 4 deletes the 5 row, leaving 2,
                             ' and then reduces the 4 row to 2.
