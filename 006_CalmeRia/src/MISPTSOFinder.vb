@@ -169,7 +169,9 @@ Public Class MISPTSOFinder
                     Me.GetSalesInvoices(salesInvoicesFilename, customerID, Me.fromDate.Text)
                     ' Each customer's invoice file is parsed right after its export, before the
                     ' next export overwrites it.
-                    Me.ProcessSIXML(salesInvoicesFilename)
+                    If IO.File.Exists(salesInvoicesFilename) Then
+                        Me.ProcessSIXML(salesInvoicesFilename)
+                    End If
                     index += 1
                 Next customerID
             End Using
@@ -271,6 +273,8 @@ Public Class MISPTSOFinder
         progressBar = New MIConnectStatus
         progressBar.Show()
 
+        Try
+
         filterString = ""
         ' An empty filter reads the whole MIITEM table. The copy keeps the item list intact while
         ' later searches on MIMOH and MIWOD reuse the same component.
@@ -284,7 +288,6 @@ Public Class MISPTSOFinder
         totalRecs = salesOrdersNodes.Count
         recCounter = 0
 
-        Try
             ' Locals are reset for each order so that a value missing from one order node does not
             ' carry over from the previous one.
             For Each salesOrderNode In salesOrdersNodes
@@ -408,9 +411,9 @@ Public Class MISPTSOFinder
                             ' matched against the items' sales column, and a line with no item is
                             ' skipped.
                             If targetItemId IsNot Nothing Then
-                                filterString = "itemId = '" + targetItemId + "'"
+                                filterString = "itemId = '" + Replace(targetItemId, "'", "''") + "'"
                             ElseIf sbmMO <> "" Then
-                                filterString = "sales = '" + sbmMO + "'"
+                                filterString = "sales = '" + Replace(sbmMO, "'", "''") + "'"
                             Else
                                 Continue For        'BUG 449
                             End If
@@ -523,7 +526,7 @@ Public Class MISPTSOFinder
                                 ' If a row already in SODetails matches this item-and-transaction
                                 ' filter, the new line's quantity is added to it and its MO and WO
                                 ' links are replaced. The new row is then not added.
-                                filterString = "Item = '" & soDetailDSDR("Item") & "' " & "AND TxnId = '" & salesOrderNum & "'"
+                                filterString = "Item = '" & Replace(soDetailDSDR("Item"), "'", "''") & "' " & "AND TxnId = '" & Replace(salesOrderGUId, "'", "''") & "'"
                                 filterDR = myDS.Tables("SODetails").Select(filterString, "Item ASC")
                                 If filterDR IsNot Nothing AndAlso filterDR.Length > 0 Then
                                     filterDR(0)("Qty") += soDetailDSDR("Qty")
@@ -600,6 +603,7 @@ Public Class MISPTSOFinder
         Catch ex As Exception
             ' Errors here are shown in a message box rather than added to the error table, and
             ' GetResults then carries on with the next customer.
+            IO.File.Delete(filename)
             Dim errorMessages(0) As String
             errorMessages(0) = ex.ToString
             Dim msg As String = MIUtils.MessageReplace(rmLocal, "sptErrorPrefix", errorMessages)
@@ -609,8 +613,8 @@ Public Class MISPTSOFinder
 
     ''' <summary>
     ''' Reduces SODetails quantities by what the invoices in filename have already invoiced against
-    ''' each order line. Fully invoiced lines are deleted. When such a line was the item's only line
-    ''' on the order, the order header is deleted too.
+    ''' each order line. Fully invoiced lines are deleted. When no lines remain on the order, the
+    ''' order header is deleted too.
     ''' </summary>
     Private Sub ProcessSIXML(ByVal filename As String)
         Dim xmlDoc As Xml.XmlDocument
@@ -698,7 +702,7 @@ Public Class MISPTSOFinder
                             ' The candidates are this item's lines on the order, largest quantity
                             ' first. Only the one whose Line equals the invoice's order line
                             ' number is changed.
-                            filterString = "Item = '" + itemId + "' " + "AND OrderRef = '" + salesOrderNumber + "'"
+                            filterString = "Item = '" + Replace(itemId, "'", "''") + "' " + "AND OrderRef = '" + Replace(salesOrderNumber, "'", "''") + "'"
                             table = myDS.Tables("SODetails")
                             drs = table.Select(filterString, sort)
                             'First  find the SO line to adjust
@@ -721,13 +725,12 @@ Public Class MISPTSOFinder
                                             ' a row still in the Added state, Delete removes it
                                             ' from the table outright.
                                             dr.Delete()
-                                            ' drs holds only this item's lines on the order, so
-                                            ' the header is deleted when the item had exactly one
-                                            ' line there.
-                                            If drs.Length = 1 Then
+                                            ' The header is deleted when no detail lines remain
+                                            ' on the order.
+                                            If myDS.Tables("SODetails").Select("OrderRef = '" + Replace(salesOrderNumber, "'", "''") + "'").Length = 0 Then
                                                 ' we also need to remove corresponding
                                                 ' Sales Order
-                                                filterString = "OrderRef = '" + salesOrderNumber + "'"
+                                                filterString = "OrderRef = '" + Replace(salesOrderNumber, "'", "''") + "'"
                                                 table = myDS.Tables("SalesOrders")
                                                 orderRows = table.Select(filterString)
                                                 If orderRows.Length > 0 Then
