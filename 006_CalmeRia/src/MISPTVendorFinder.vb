@@ -91,6 +91,7 @@ Public Class MISPTVendorFinder
         Dim filename As String
         Dim dummy As Integer = 0
         filename = IxviLor.ClientGlobals.MIUtils.GetSafeTempFileName(dummy)
+        Try
         Dim xpt As Object = CType(acctXfc, MISPTInterface).CreateExporter(0)
         xpt.ClearExportFieldList()
         xpt.AddToExportFieldList(0)
@@ -149,6 +150,9 @@ Public Class MISPTVendorFinder
             ProcessVendorXML(filename, vendorName)
             IxviLor.ClientGlobals.MIShowErrors.CheckForErrors(acctXfc.errTable)
         End If
+        Finally
+            If System.IO.File.Exists(filename) Then System.IO.File.Delete(filename)
+        End Try
 
     End Sub
 
