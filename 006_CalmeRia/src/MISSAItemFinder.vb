@@ -237,6 +237,7 @@ errxit:
             If Me.fmode = 1 Then
                 bom = interfaceSA.FetchRecord("tInvBOM", "lInventId = " & CStr(itemFromSA("lId").ToString), True)
                 If bom IsNot Nothing Then
+                    myRow("Type") = AccountingItemTypeNames(1)
                     myRow("AsAssembly") = True
                 End If
             End If
