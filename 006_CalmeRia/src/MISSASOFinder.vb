@@ -119,6 +119,8 @@ Public Class MISSASOFinder
                                     .LogOff(False)
                                     connStat.Close()
                                     IxviLor.ClientGlobals.MIShowErrors.CheckForErrors(.errTable, "", True, False, "")
+                                    Me.Cursor = Cursors.Default
+                                    Return
                                 End If
                                 ' Cleared orders are dropped first. The date test runs only when
                                 ' both bounds are set away from Date.MinValue and Date.MaxValue,
@@ -366,6 +368,8 @@ Public Class MISSASOFinder
                 acctXfc.LogOff(False)
                 Me.Cursor = Cursors.Default
             End With
+        Else
+            Me.Cursor = Cursors.Default
 
 
         End If
