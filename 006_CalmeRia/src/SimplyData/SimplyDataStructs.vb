@@ -259,10 +259,16 @@ Friend Class Item
 
             Case "Char", "Long", "Short", "Real"
                 ' BitConverter.GetBytes has no Decimal overload, so a Decimal is converted to
-                ' Double first. The late-bound call then picks the overload from the value's
-                ' runtime type.
+                ' Integer for Long, Short for Short, and Double otherwise. The late-bound call
+                ' then picks the overload from the value's runtime type.
                 If TypeOf value Is Decimal Then
-                    value = CDbl(value)
+                    If type = "Long" Then
+                        value = CInt(value)
+                    ElseIf type = "Short" Then
+                        value = CShort(value)
+                    Else
+                        value = CDbl(value)
+                    End If
                 End If
                 ' Only the first size bytes of the converted value are kept. For example, an
                 ' Integer 258 written to a two-byte field gives bytes 2 then 1 in little-endian
