@@ -46,7 +46,7 @@ Public Class EvveDor
                     ShowMessage("Unpacking update files")
                     zipfileName = myArgs(1)
                     Using zip As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(zipfileName)
-                        zip.ExtractSelectedEntries("name != EvveDor.exe AND name != Ionic.Zip.dll", Ionic.Zip.ExtractExistingFileAction.OverwriteSilently)
+                        zip.ExtractSelectedEntries("name != EvveDor.exe AND name != Ionic.Zip.dll", Nothing, myFolder, Ionic.Zip.ExtractExistingFileAction.OverwriteSilently)
                     End Using
                 End If
 
@@ -246,6 +246,7 @@ Public Class EvveDor
 
         ProgressBar1.Value = 0
         Dim filesCopied As Integer = 0
+        Dim runOrders As New List(Of Integer)
 
         Try
             Dim filePath As String = Nothing
@@ -266,7 +267,12 @@ Public Class EvveDor
 
                 If fileParams.ContainsKey("runOrder") AndAlso Not String.IsNullOrEmpty(fileParams("runOrder")) Then
                     Dim runOrder As Integer = Convert.ToInt32(fileParams("runOrder"))
-                    fileList.Insert(runOrder - 1, String.Format("{0} {1}", filePath, fileParams("runParameters")))
+                    Dim runIndex As Integer = runOrders.FindIndex(Function(o) o > runOrder)
+                    If runIndex < 0 Then runIndex = runOrders.Count
+                    runOrders.Insert(runIndex, runOrder)
+                    Dim runParameters As String = Nothing
+                    fileParams.TryGetValue("runParameters", runParameters)
+                    fileList.Insert(runIndex, String.Format("{0} {1}", filePath, runParameters))
                 End If
 
                 filesCopied = filesCopied + 1
@@ -368,7 +374,7 @@ Public Class EvveDor
     End Function
 
     Private Function GetPatchVersion() As String
-        Dim myDoc As System.Xml.XPath.XPathDocument = New System.Xml.XPath.XPathDocument("MMEXTVersion.xml")
+        Dim myDoc As System.Xml.XPath.XPathDocument = New System.Xml.XPath.XPathDocument(myFolder & "MMEXTVersion.xml")
         Dim myNav As System.Xml.XPath.XPathNavigator = myDoc.CreateNavigator()
         Dim patchVersionNode As Xml.XPath.XPathNavigator = myNav.SelectSingleNode("/version")
 
@@ -533,8 +539,11 @@ Public Class EvveDor
 
             If fileList.Count > 0 Then
                 For Each fileWithParams As String In fileList
-                    Dim indexOfFileName As Integer = fileWithParams.LastIndexOf("-")
-                    Dim fileParams As String = fileWithParams.Substring(indexOfFileName)
+                    Dim indexOfFileName As Integer = fileWithParams.IndexOf(" "c)
+                    While Not File.Exists(fileWithParams.Substring(0, indexOfFileName))
+                        indexOfFileName = fileWithParams.IndexOf(" "c, indexOfFileName + 1)
+                    End While
+                    Dim fileParams As String = fileWithParams.Substring(indexOfFileName + 1)
                     Process.Start(New ProcessStartInfo With {
                                             .FileName = fileWithParams.Substring(0, indexOfFileName).Trim(),
                                             .Arguments = fileParams
