@@ -70,7 +70,7 @@ Public Class WindowsServiceController
         If service IsNot Nothing Then
 
             ' Get a handle for our this service
-            Dim handle As System.Runtime.InteropServices.SafeHandle = service.ServiceHandle
+            Using handle As System.Runtime.InteropServices.SafeHandle = service.ServiceHandle
 
             ' If the service is running, then stop it
             If service.Status = ServiceControllerStatus.Running Then
@@ -83,6 +83,7 @@ Public Class WindowsServiceController
                 ' The flag is only raised after the stop has been confirmed.
                 needsRestart = True
             End If
+            End Using
         End If
 
     End Sub
