@@ -388,7 +388,7 @@ Partial Public Class MIQueryBuilder
         If Not namesRow Is Nothing Then
             ' First check the type of the current field
             Dim fieldTypeName As String = CStr(namesRow.Item("TYPE_NAME"))
-            ' Normalizes a plain mask to "@" & TableName & "," & fieldName. For example, a mask
+            ' Normalizes a plain mask to "@" & fieldTable & "," & fieldName. For example, a mask
             ' "X" on field F of table T becomes "@T,F". Blank masks, Nothing, and masks starting
             ' with "|" or "@" are left as they are. Parameters get the same treatment with their
             ' own table, so two masks compare equal below only when they normalize to the same
@@ -400,7 +400,7 @@ Partial Public Class MIQueryBuilder
                 If Not fieldMasks.Trim.Length = 0 Then
                     If Not fieldMasks.StartsWith("|") Then
                         If Not fieldMasks.StartsWith("@") Then
-                            fieldMasks = "@" & TableName & "," & fieldName
+                            fieldMasks = "@" & fieldTable & "," & fieldName
                         End If
                     End If
                 End If
