@@ -432,12 +432,12 @@ Partial Public Class MIQueryBuilder
                     End If
                 ' Any two conditions in a row need a connective between them. For example, "A B"
                 ' fails at A (i = 0).
-                Case "Compare", "String", "Numeric", "Date", "Choice", "Boolean"
+                Case "Compare", "String", "Numeric", "Date", "ISODate", "Choice", "Boolean"
                     ' The last condition has no successor to check.
                     If i < criteriaList.Count - 1 Then
                         '2 field conditions side by side not allowed. 
                         Select Case CType(criteriaList.Item(i + 1), FilterCriteria).fieldType
-                            Case "Compare", "String", "Numeric", "Date", "Choice", "Boolean"
+                            Case "Compare", "String", "Numeric", "Date", "ISODate", "Choice", "Boolean"
 
                                 ShowQueryError(InvalidQueryLogicErrorText, i)
                                 Return False
