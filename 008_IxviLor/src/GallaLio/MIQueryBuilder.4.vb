@@ -397,9 +397,9 @@ Partial Public Class MIQueryBuilder
             'Set the compare type and field name
             RemoveHandler cmbCompareType.ValueChanged, AddressOf cmbCompareType_ValueChanged
             RemoveHandler cmbDateCompareType.ValueChanged, AddressOf cmbDateCompareType_ValueChanged
-            ' Only fieldType "Date" restores into the date compare combo; every other type uses
-            ' the general one.
-            If fieldType = "Date" Then
+            ' Only fieldTypes "Date" and "ISODate" restore into the date compare combo; every
+            ' other type uses the general one.
+            If fieldType = "Date" OrElse fieldType = "ISODate" Then
                 cmbDateCompareType.Value = criteria.opCompareType
                 cmbDateCompareType.Text = criteria.opCompareTypeText
             Else
@@ -445,7 +445,7 @@ Partial Public Class MIQueryBuilder
                     Case "Boolean"
                         cmbChoiceOperator.Value = criteria.opValue
                         cmbBoolChoice.Value = criteria.testValue
-                    Case "Date"
+                    Case "Date", "ISODate"
                         cmbNumOperator.Value = criteria.opValue
                         ' The stored text came from datePicker.Text, so it is parsed back to a
                         ' Date with the current culture.
