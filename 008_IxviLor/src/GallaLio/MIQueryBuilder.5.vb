@@ -55,7 +55,7 @@ Partial Public Class MIQueryBuilder
         If reportParamSettings Is Nothing Then Return Nothing
         reportParamSettings = ClientGlobals.MIConfigManager.GetUserConfigNamedSubNode(reportName, "report", reportParamSettings, False)
         If reportParamSettings Is Nothing Then Return Nothing
-        reportParamSettings = ClientGlobals.MIConfigManager.GetUserConfigSubNode("parameters", reportParamSettings, True)
+        reportParamSettings = ClientGlobals.MIConfigManager.GetUserConfigSubNode("parameters", reportParamSettings, False)
         If reportParamSettings Is Nothing Then Return Nothing
         reportParamSettings = ClientGlobals.MIConfigManager.GetUserConfigNamedSubNode(paramName, "parameter", reportParamSettings, False)
         If reportParamSettings Is Nothing Then Return Nothing
