@@ -55,6 +55,7 @@ Namespace IxviLor.Client.MICheckBoxGrid
             Dim trackToggleCol As New Data.DataColumn("setting")
             trackToggleCol.DataType = System.Type.GetType("System.Boolean")
             localTable.Columns.Add(trackToggleCol)
+            localTable.Columns.Add(New DataColumn("field"))
             tempDS.Tables.Add(localTable)
 
             For Each x In fieldNames
@@ -65,6 +66,7 @@ Namespace IxviLor.Client.MICheckBoxGrid
                     tempRow = localTable.NewRow()
                     tempRow.Item("name") = column.Caption
                     tempRow.Item("setting") = myRow.Item(x)
+                    tempRow.Item("field") = x
                     localTable.Rows.Add(tempRow)
 
                 End If
@@ -105,6 +107,7 @@ Namespace IxviLor.Client.MICheckBoxGrid
 
             End With
 
+            myGraphics.Dispose()
             tableStyle.GridColumnStyles.Add(trackToggleColumn)
             Me.TableStyles.Add(tableStyle)
 
@@ -156,8 +159,8 @@ Namespace IxviLor.Client.MICheckBoxGrid
 
                 rowNum = Me.CurrentCell.RowNumber
                 Dim myView As DataRowView = CType(myCM.Current, DataRowView)
-                myFieldName = fieldNames(rowNum)
-                Dim tempRow As DataRow = tempDS.Tables(myTableName).Rows(rowNum)
+                myFieldName = CStr(e.Row.Item("field"))
+                Dim tempRow As DataRow = e.Row
                 myView.Row(myFieldName) = tempRow.Item(colNum)
 
             End If
