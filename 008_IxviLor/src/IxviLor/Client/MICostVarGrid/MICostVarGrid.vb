@@ -295,6 +295,7 @@ Namespace IxviLor.Client.MICostVarGrid
             If col > 0 Then colData.CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
             colData.Header.Caption = headerText
             mySize = myGraphics.MeasureString(headerText, Me.Font)
+            myGraphics.Dispose()
             ' The width is the measured header width, rounded, plus 6, with a floor of 70. A
             ' header measuring 100.6 gives 101 + 6 = 107; one measuring 40 gives 46, which is
             ' raised to 70.
