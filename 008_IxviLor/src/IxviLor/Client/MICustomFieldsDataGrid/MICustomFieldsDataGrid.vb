@@ -33,6 +33,10 @@ Public Class MICustomFieldsDataGrid
     ''' reach sourceDR only through UpdateFieldVal.
     ''' </summary>
     Dim tempTable As DataTable
+    ''' <summary>
+    ''' Image for the value column's edit button, loaded once and reused by every SetContext call.
+    ''' </summary>
+    Dim editButtonImage As Image
     Friend WithEvents mnuItemCopy As New System.Windows.Forms.MenuItem
     Friend WithEvents baseContextMenu As System.Windows.Forms.ContextMenu
 
@@ -50,7 +54,14 @@ Public Class MICustomFieldsDataGrid
         'Sets up a basic, custom spreadsheet with columns corresponding to those in the table.
         initializingLayout = True
         Me.custColNames.Clear()
+        Dim oldEditors As New ArrayList
+        For Each r As UltraGridRow In Me.Rows
+            If Not r.Cells("value").EditorControl Is Nothing Then oldEditors.Add(r.Cells("value").EditorControl)
+        Next
         Me.DataSource = Nothing
+        For Each ctl As Control In oldEditors
+            ctl.Dispose()
+        Next
         Me.sourceDR = dr
         Dim col As DataColumn
         For Each col In dr.Table.Columns
@@ -94,8 +105,12 @@ Public Class MICustomFieldsDataGrid
                                             Infragistics.Win.UltraWinGrid.ColumnStyle.EditButton
         Me.DisplayLayout.Bands(0).Columns("value").CellMultiLine = _
                                                 DefaultableBoolean.True
-        Me.DisplayLayout.Bands(0).Columns("value").CellButtonAppearance.Image = _
-            Image.FromFile(Application.StartupPath & "\edit16.gif")
+        If Me.editButtonImage Is Nothing Then
+            Using img As Image = Image.FromFile(Application.StartupPath & "\edit16.gif")
+                Me.editButtonImage = New Bitmap(img)
+            End Using
+        End If
+        Me.DisplayLayout.Bands(0).Columns("value").CellButtonAppearance.Image = Me.editButtonImage
         Me.DisplayLayout.Bands(0).Columns("label").Width = 250
 
         ' The handler is attached only after the rows are filled, so loading the values does not
@@ -182,7 +197,7 @@ Public Class MICustomFieldsDataGrid
         ' The dialog is seeded with the row's label and current value. If inputText comes back
         ' Nothing, the cell stays unchanged. Setting the cell feeds tempTable, which raises
         ' ColumnChanged and so reaches UpdateFieldVal.
-        Using inputDialog As New MITextInput((MITextInput.textInputMode.multiLine), CStr(e.Cell.Row.Cells("label").Value), CStr(e.Cell.Row.Cells("value").Value), "Text")
+        Using inputDialog As New MITextInput((MITextInput.textInputMode.multiLine), CStr(e.Cell.Row.Cells("label").Value), Convert.ToString(e.Cell.Row.Cells("value").Value), "Text")
             inputDialog.ShowDialog()
             If Not inputDialog.inputText Is Nothing Then
                 e.Cell.Row.Cells("value").Value = CStr(inputDialog.inputText)
@@ -208,6 +223,8 @@ Public Class MICustomFieldsDataGrid
         Dim fDR As DataRow = IxviLor.TblDefManager.MITblDefManager.GetFLDSRow( _
             Me.sourceDR.Table.TableName, CStr(e.Row.Cells("fldId").Value))
         Dim fldType As Object = fDR("type")
+        ' A refreshed row keeps the editor control it was given on its first initialization.
+        If e.ReInitialize AndAlso Not cell.EditorControl Is Nothing Then Exit Sub
         If fldType = IxviLor.ClientGlobals.gCustomFieldTypes.TextT OrElse _
             fldType = IxviLor.ClientGlobals.gCustomFieldTypes.HyperLinkT OrElse _
             fldType = IxviLor.ClientGlobals.gCustomFieldTypes.IsLink OrElse _
