@@ -664,6 +664,9 @@ Public Class AutoCustom
                 Check3.Enabled = False
                 Label2.Enabled = False
             End If
+            If Check5.Checked Then
+                Check2.Enabled = False
+            End If
         End If
     End Sub
 
@@ -696,8 +699,8 @@ Public Class AutoCustom
             .ShowFinder = Check2.Checked
             .ShowNav = Check1.Checked
             .ShowNew = Check3.Checked
-            ' Validate that a comb0Box or DTP has no ViewFinder button
-            If .controlType = ControlType.ComboBox Or .controlType = ControlType.DataTimePicker Then
+            ' Validate that a comb0Box, DTP or CheckBox has no ViewFinder button
+            If .controlType = ControlType.ComboBox Or .controlType = ControlType.DataTimePicker Or .controlType = ControlType.CheckBox Then
 
                 .ShowFinder = False
             End If
