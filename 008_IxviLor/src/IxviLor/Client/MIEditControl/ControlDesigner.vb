@@ -129,6 +129,8 @@ Public Class ControlDesigner
                     row = IxviLor.TblDefManager.MITblDefManager.GetFieldDef(info.TableName, info.FieldName, True)
                     If row Is Nothing Then
                         MessageBox.Show("Binding can not be set: no " & info.FieldName & " in " & info.TableName)
+                        ChangeSvISvc.OnComponentChanged(MyControl, Nothing, Nothing, Nothing)
+                        CustomizeForm.Dispose()
                         Return
                     End If
                     'settings for different controls
@@ -194,6 +196,7 @@ Public Class ControlDesigner
 
             ChangeSvISvc.OnComponentChanged(MyControl, Nothing, Nothing, Nothing)
         End If
+        CustomizeForm.Dispose()
 
     End Sub
 End Class
