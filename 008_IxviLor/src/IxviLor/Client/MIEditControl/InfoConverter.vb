@@ -79,6 +79,9 @@ Friend Class InfoFinderConverter
     ''' </summary>
     Public Overrides Function ConvertTo(ByVal context As ComponentModel.ITypeDescriptorContext, ByVal culture As Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As Type) As Object
         Dim strArr(4) As String
+        If value Is Nothing Then
+            Return MyBase.ConvertTo(context, culture, value, destinationType)
+        End If
         ' An exact type comparison is used, so subclasses of ClassInfoFinder are also rejected.
         If value.GetType IsNot GetType(ClassInfoFinder) Then
             Throw New Exception("Invalid ControlInfo Object")
@@ -145,11 +148,18 @@ End Class
 Friend Class InfoConverter
     Inherits ComponentModel.ExpandableObjectConverter
 
+    Public Overrides Function CanConvertFrom(ByVal context As ComponentModel.ITypeDescriptorContext, ByVal sourceType As Type) As Boolean
+        If sourceType Is GetType(String) Then
+            Return True
+        End If
+        Return MyBase.CanConvertFrom(context, sourceType)
+    End Function
+
     Public Overrides Function ConvertTo(ByVal context As ComponentModel.ITypeDescriptorContext, ByVal culture As Globalization.CultureInfo, ByVal value As Object, ByVal destType As Type) As Object
         Dim arr(9) As String
         ' An exact type check, made before the destination type is considered, so any other object
         ' throws.
-        If value.GetType IsNot GetType(ClassInfo) Then
+        If value IsNot Nothing AndAlso value.GetType IsNot GetType(ClassInfo) Then
             Throw New Exception("Invalid ControlInfo Object")
         End If
         If destType Is GetType(String) Then
