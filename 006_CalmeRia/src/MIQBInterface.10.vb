@@ -105,8 +105,8 @@ Partial Class MIQBInterface
                 End If
             Next
             ' Maps each entry's matching text to the entry. Existing QB description lines are
-            ' tested against these keys with StartsWith. Add throws if two entries produce the
-            ' same text.
+            ' tested against these keys with StartsWith. A second entry with the same text is
+            ' kept under that text followed by its group key.
             Dim sltDescrHash As Hashtable = New Hashtable
             ' Now cycle through the sales item hash and add the details
             ' to the note fields for each line item
@@ -138,6 +138,7 @@ Partial Class MIQBInterface
                     ' text.
                     h.descr = descr
                 End If
+                If sltDescrHash.ContainsKey(descr) Then descr &= "|" & s
                 sltDescrHash.Add(descr, h)
             Next
             ' Now sort the sltDescr keys as ascending alphabetic order of the
