@@ -128,6 +128,7 @@ Public Class MIQBCustomerFinder
             ' For example, if a full page ended with a customer named "Miller", the next query
             ' starts its name range at "Miller".
             customerQ.ORCustomerListQuery.CustomerListFilter.ORNameFilter.NameRangeFilter.FromName.SetValue(lastCustomer)
+            Dim prevCustomer As String = lastCustomer
             customerQ.ORCustomerListQuery.CustomerListFilter.MaxReturned.SetValue(MAX_RETURNED)
             Dim response As IResponse = CType(acctXfc, MIQBInterface).RequestResponse(True)
             ' On error the method exits before the visibility line at the end, so the button keeps
@@ -137,6 +138,9 @@ Public Class MIQBCustomerFinder
             End If
 
             ReadCustomerInfo(response)
+            If myTable.Rows.Count > 0 AndAlso CStr(myTable.Rows(0)("Name")) = prevCustomer Then
+                myTable.Rows.RemoveAt(0)
+            End If
         Else
             Exit Sub ' never should happen
         End If
