@@ -418,6 +418,8 @@ Public Class MIQBItemFinder
                 ' iterate through inventory items
                 For i As Integer = 0 To itemRetList.Count - 1
                     iRet = itemRetList.GetAt(i)
+                    ' The name range starts at the previous page's last name, which is not listed again.
+                    If i = 0 AndAlso Not iRet.FullName Is Nothing AndAlso iRet.FullName.GetValue = lastPart Then Continue For
                     salesItemRow = Me.salesItemTable.NewRow()
                     salesItemRow("Name") = iRet.Name.GetValue()
                     If Not iRet.FullName Is Nothing AndAlso Not iRet.FullName.IsEmpty Then
@@ -477,6 +479,8 @@ Public Class MIQBItemFinder
                 ' iterate through assembly items
                 For i As Integer = 0 To asmblyRetList.Count - 1
                     aRet = asmblyRetList.GetAt(i)
+                    ' The name range starts at the previous page's last name, which is not listed again.
+                    If i = 0 AndAlso Not aRet.FullName Is Nothing AndAlso aRet.FullName.GetValue = lastAssembly Then Continue For
                     salesItemRow = Me.salesItemTable.NewRow()
                     salesItemRow("Name") = aRet.Name.GetValue()
                     If Not aRet.FullName Is Nothing AndAlso Not aRet.FullName.IsEmpty Then
@@ -532,6 +536,8 @@ Public Class MIQBItemFinder
                 If Not noninvItemRetList Is Nothing Then
                     For i As Integer = 0 To noninvItemRetList.Count - 1
                         nRet = noninvItemRetList.GetAt(i)
+                        ' The name range starts at the previous page's last name, which is not listed again.
+                        If i = 0 AndAlso Not nRet.FullName Is Nothing AndAlso nRet.FullName.GetValue = lastNonInv Then Continue For
                         salesItemRow = Me.salesItemTable.NewRow()
                         salesItemRow("Name") = nRet.Name.GetValue()
                         If Not nRet.FullName Is Nothing AndAlso Not nRet.FullName.IsEmpty Then
