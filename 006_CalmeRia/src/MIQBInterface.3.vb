@@ -61,7 +61,13 @@ Partial Public Class MIQBInterface
         ' Postings dated on or before the closing date are stopped; when the closing date is 31st
         ' and transDate is that same day, the transfer is still caught because the comparison is
         ' <=.
-        Dim prefs As IAccountingPreferences = GetQBPrefs.AccountingPreferences
+        Dim qbPrefs As IPreferencesRet = GetQBPrefs()
+        If qbPrefs Is Nothing Then
+            InsertErrRow(errTable, 0, "", rmLocal.GetString("qbErrPrefix"), 0, "", "", False)
+            If mustLogOff Then LogOff(False)
+            Return errTable
+        End If
+        Dim prefs As IAccountingPreferences = qbPrefs.AccountingPreferences
         If prefs.ClosingDate IsNot Nothing Then
             Dim closingDate As Date = prefs.ClosingDate.GetValue
             If transDate <= closingDate Then
