@@ -69,7 +69,14 @@ Partial Public Class MIQBInterface
 
         ' A transaction dated on or before the closing date asks the user first. For example, a
         ' closing date of 3/31 with a transDate of 3/31 still prompts, because the test is <=.
-        Dim accPref As IAccountingPreferences = GetQBPrefs().AccountingPreferences
+        Dim qbPrefs As IPreferencesRet = GetQBPrefs()
+        If qbPrefs Is Nothing Then
+            If bLeaveOpen Then LogOff(False)
+            InsertErrRow(errTable, 0, "", rmLocal.GetString("qbErrPrefix"), 0, "", "", False)
+            TransferRangeToSales = errTable
+            Exit Function
+        End If
+        Dim accPref As IAccountingPreferences = qbPrefs.AccountingPreferences
         If Not accPref.ClosingDate Is Nothing Then
             clDate = accPref.ClosingDate.GetValue
 
