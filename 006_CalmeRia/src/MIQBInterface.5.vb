@@ -319,7 +319,13 @@ Partial Public Class MIQBInterface
         End If
 
         'Check against Closing Date
-        Dim qbPrefs As Interop.QBFC12.IAccountingPreferences = GetQBPrefs().AccountingPreferences
+        Dim prefsRet As Interop.QBFC12.IPreferencesRet = GetQBPrefs()
+        If prefsRet Is Nothing Then
+            MIAccountingInterface.InsertErrRow(Me.errTable, 0, "", Me.rmLocal.GetString("qbErrPrefix"), 0, "", "", False)
+            If loggedOnLocal Then LogOff(False)
+            Return
+        End If
+        Dim qbPrefs As Interop.QBFC12.IAccountingPreferences = prefsRet.AccountingPreferences
         ' The closing-date check runs only when a closing date is set in the company preferences.
         ' A date equal to the closing date also triggers the prompt.
         If qbPrefs.ClosingDate IsNot Nothing Then
