@@ -37,7 +37,13 @@ Partial Public Class MIQBInterface
         Dim hasDivDate As Boolean = HasDivideDate(divideDate)
         'still need closing date restriction
         Dim prefs As IAccountingPreferences
-        prefs = GetQBPrefs.AccountingPreferences
+        Dim qbPrefs As IPreferencesRet = GetQBPrefs()
+        If qbPrefs Is Nothing Then
+            If loggedOnHere Then LogOff(False)
+            MIAccountingInterface.InsertErrRow(errTable, 0, "", rmLocal.GetString("qbErrPrefix"), 0, "", "", False)
+            Return errTable
+        End If
+        prefs = qbPrefs.AccountingPreferences
         Dim hasCloseDate As Boolean = False
         Dim closeDate As Date
         ' ClosingDate is Nothing when the company file has no closing date, and then the
