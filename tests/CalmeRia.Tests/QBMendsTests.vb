@@ -1,0 +1,37 @@
+Imports System.Globalization
+Imports System.Windows.Forms
+Imports CalmeRia
+Imports IxviLor.Globals
+Imports Xunit
+
+''' <summary>The QuickBooks Desktop connector when QuickBooks is not running (its stand-in refuses every session).</summary>
+Public Class QBMendsTests
+
+    Private Shared Function Connector() As MIQBInterface
+        Application.CurrentCulture = New CultureInfo("en-US")
+        MISession.setCurrentSession(New MISession("ACME", "USER1", "pw", "ENG", "MILANG", Nothing, "",
+                                                  New ArrayList From {New LicenseInfo(gLicenseTypes.AcctQuickBooks, False, 5, Date.Today)}))
+        IxviLor.ClientGlobals.MIConfigManager.InitXml()
+        Dim options As New DataTable("MIOPTN")
+        options.Columns.Add("optXml")
+        IxviLor.ClientGlobals.MIConfigManager.Options = options.Rows.Add("")
+        Dim qb = MIQBInterface.Instance
+        qb.companyFileName = ""
+        Return qb
+    End Function
+
+    <Fact>
+    Public Sub InvoiceDueDateIsTheTransactionDateWhenLogOnFails()
+        Dim qb = Connector()
+        qb.silent = True
+        Try
+            Dim terms As String = "N30"
+            Assert.Equal(New Date(2026, 3, 5), qb.GetInvoiceDueDate("ACME Supply", New Date(2026, 3, 5), terms))
+            Assert.Equal("N30", terms)
+        Finally
+            qb.silent = False
+            MISession.setCurrentSession(Nothing)
+        End Try
+    End Sub
+
+End Class
