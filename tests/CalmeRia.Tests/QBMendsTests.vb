@@ -1,4 +1,5 @@
 Imports System.Globalization
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports CalmeRia
 Imports IxviLor.Globals
@@ -30,6 +31,30 @@ Public Class QBMendsTests
             Assert.Equal("N30", terms)
         Finally
             qb.silent = False
+            MISession.setCurrentSession(Nothing)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReadingTheRunningCompanyFileOffersToRetryWhileQuickBooksIsNotRunning()
+        ' The logon's own error list and the retry prompt are closed by the timer; the prompt is
+        ' a message box (Mono keeps its text in msgbox_text), and closing it answers Cancel.
+        Dim qb = Connector()
+        Dim prompts As New List(Of String)
+        Try
+            Using closer As New System.Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
+                AddHandler closer.Tick, Sub()
+                                            For Each box As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                Dim text = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                                If text IsNot Nothing Then prompts.Add(CStr(text.GetValue(box)))
+                                                If box.Modal Then box.Close()
+                                            Next
+                                        End Sub
+                Assert.False(qb.ReadRunningCompanyFile())
+            End Using
+            Assert.Equal(1, prompts.Count)
+            Assert.Equal(CStr(qb.errTable.Rows(0)("ERRMSG")), prompts(0))
+        Finally
             MISession.setCurrentSession(Nothing)
         End Try
     End Sub
