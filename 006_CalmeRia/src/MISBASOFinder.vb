@@ -69,9 +69,9 @@ Public Class MISBASOFinder
             SalesOrders.DataView
 
             ' Set row filter to the integration date range
-            sodv.RowFilter = String.Format("FinancialDateTime >= '{0}' AND FinancialDateTime <= '{1}'", _
-                                           CDate(fromDate.Value).ToShortDateString, _
-                                           CDate(toDate.Value).ToShortDateString)
+            sodv.RowFilter = String.Format("FinancialDateTime >= #{0}# AND FinancialDateTime < #{1}#", _
+                                           CDate(fromDate.Value).Date.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture), _
+                                           CDate(toDate.Value).Date.AddDays(1).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture))
 
             ' Each row the date filter leaves is turned back into a full ISalesOrder through
             ' GetByDataRow.
