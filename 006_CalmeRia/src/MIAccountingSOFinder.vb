@@ -543,7 +543,7 @@ Public Class MIAccountingSOFinder
                     Dim cancelUpdate As Boolean = False
                     ' is the quantity less than required amount?
                     If .Cells("Qty").Value > mr("ordQty") Then
-                        If MessageBox.Show(rmCommon.GetString("warnSOQtyLessThanMOQty"), Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then cancelUpdate = True
+                        If MessageBox.Show(rmCommon.GetString("warnSOQtyLessThanMOQty"), Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then Return False
                     End If
                     If Not cancelUpdate Then
                         mr.BeginEdit()
@@ -589,9 +589,9 @@ Public Class MIAccountingSOFinder
         End With
     End Function
     Public Overridable Function LinkWOToSO() As Boolean
-        ' False until a detail row with a matching item is found.
+        ' False until a detail row with a matching item is linked.
         LinkWOToSO = False ' until proven otherwise
-        Dim foundGoodLink As Boolean = False
+        Dim foundGoodLink As Boolean = False, linked As Boolean = False
         Dim selRow As UltraGridRow = SalesOrdersGrid.Selected.Rows(0)
         With selRow
             ' if the selected order is already linked, inform the user and check to see if they really want to link to it
@@ -686,6 +686,7 @@ Public Class MIAccountingSOFinder
                               Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then cancelUpdate = True
                         End If
                         If Not cancelUpdate Then
+                            linked = True
                             wd.BeginEdit()
                             wd("oeOrdNo") = Me.ConstructOeOrdNo(.ParentRow)
                             wd("oeOrdDtLn") = 0
@@ -719,9 +720,8 @@ Public Class MIAccountingSOFinder
                     End If
                 Next
 
-                ' The WO header gets the order number only when at least one detail matched. A No
-                ' answer on every quantity prompt still counts as a match.
-                If foundGoodLink Then
+                ' The WO header gets the order number only when at least one detail was linked.
+                If linked Then
                     oh.BeginEdit()
                     oh.Item("oeOrdNo") = Me.ConstructOeOrdNo(.ParentRow)
                     oh.EndEdit()
@@ -741,6 +741,7 @@ Public Class MIAccountingSOFinder
                               Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then cancelUpdate = True
                         End If
                         If Not cancelUpdate Then
+                            linked = True
                             curWOD.BeginEdit()
                             curWOD("oeOrdNo") = Me.ConstructOeOrdNo(selRow)
                             If Me.aggregateDetails Then
@@ -786,7 +787,7 @@ Public Class MIAccountingSOFinder
                         Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If
-        Return True
+        Return linked
     End Function
 
     Private Sub btnSelect_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSelect.Click
