@@ -104,7 +104,7 @@ Partial Public Class MIIntacctInterface
 								' lines.
 								locsRow = (From r As DataRow In locsRows Where Not IsDBNull(r("icLoc")) AndAlso r("icLoc").ToString = lineItem.Location).FirstOrDefault
 							Else
-								locsRow = CType(sc.DS.Tables("MIDLOC").Select("icLoc = '" & lineItem.Location & "'").FirstOrDefault, DataRow)
+								locsRow = CType(sc.DS.Tables("MIDLOC").Select("icLoc = '" & (lineItem.Location & "").Replace("'", "''") & "'").FirstOrDefault, DataRow)
 							End If
 							If locsRow Is Nothing Then
 								Continue For
