@@ -25,6 +25,7 @@ Public Class MIIntacctLocFinder
             ' DirectCast needs the base acctXfc to be an MIIntacctInterface, or this throws.
             _locations = DirectCast(MyBase.acctXfc, MIIntacctInterface).GetLocations()
         End If
+        If _locations Is Nothing Then Exit Sub
 
         'hide button
         btnGetMore.Hide()
