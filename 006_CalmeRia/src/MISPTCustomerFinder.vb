@@ -53,6 +53,7 @@ Public Class MISPTCustomerFinder
             Dim filename As String = IxviLor.ClientGlobals.MIUtils.GetSafeTempFileName(0)
             GetCustomersXml(filename)
             ParseCustomersXML(filename)
+            System.IO.File.Delete(filename)
         End If
     End Sub
     ''' <summary>
@@ -198,6 +199,7 @@ Public Class MISPTCustomerFinder
                 Dim filename As String = IxviLor.ClientGlobals.MIUtils.GetSafeTempFileName(0)
                 GetCustomersXml(filename, findType.Value, findText.Text)
                 ParseCustomersXML(filename)
+                System.IO.File.Delete(filename)
             End If
         End If
     End Sub
