@@ -116,6 +116,7 @@ Public Class MISPTItemFinder
     ' is "Range".
     GetAllInventoryItems(filename, searchType, findText.Text, findTo.Text)
     ProcessInventoryXML(filename)
+    System.IO.File.Delete(filename)
 
   End Sub
 
