@@ -174,6 +174,8 @@ Public Class MISPTSOFinder
                     End If
                     index += 1
                 Next customerID
+                IO.File.Delete(salesOrderFilename)
+                IO.File.Delete(salesInvoicesFilename)
             End Using
         End If
     End Sub
