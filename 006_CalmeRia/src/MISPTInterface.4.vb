@@ -206,6 +206,8 @@ Partial Public Class MISPTInterface
         Catch ex As Exception
             InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
             CheckVendorExists = False
+        Finally
+            System.IO.File.Delete(xmlfile)
         End Try
     End Function
     ''' <summary>
@@ -236,6 +238,8 @@ Partial Public Class MISPTInterface
         Catch ex As Exception
             InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
             CheckJobExists = False
+        Finally
+            System.IO.File.Delete(xmlfile)
         End Try
     End Function
 
@@ -273,6 +277,8 @@ Partial Public Class MISPTInterface
         Catch ex As Exception
             InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
             CheckAccountExists = False
+        Finally
+            System.IO.File.Delete(xmlfile)
         End Try
     End Function
     ''' <summary>
