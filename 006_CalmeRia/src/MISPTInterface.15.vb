@@ -315,6 +315,7 @@ Partial Public Class MISPTInterface
                 End If
 
                 ReadSIInfo_processSIXML(filename, frm, soTable, qScale, dateOffset, offsetUnits, toDate, locId, itemFilter)
+                System.IO.File.Delete(filename)
 
                 'If Err Exists Abort
                 If ErrExists(frm) Then
@@ -392,6 +393,8 @@ Partial Public Class MISPTInterface
                 ' use.
                 InsertErrRow(Me.errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message)
                 CheckForErrors(errTable)
+            Finally
+                System.IO.File.Delete(fn)
             End Try
 
             If LoggedIn Then
