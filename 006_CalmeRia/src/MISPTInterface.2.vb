@@ -56,6 +56,7 @@ Partial Public Class MISPTInterface
                 ' prefix, and the session is still closed afterwards.
                 InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") & eGen.Message)
             End Try
+            System.IO.File.Delete(filename)
             If createdLogon Then LogOff(False)
         End If
     End Sub
