@@ -79,6 +79,8 @@ Partial Public Class MISPTInterface
                 ' Leaving the Try through the label lets the error path share the same False
                 ' return as a failed logon check.
                 GoTo abortClass
+            Finally
+                System.IO.File.Delete(xmlFileName)
             End Try
 
         End If
@@ -193,6 +195,8 @@ abortClass:
             ' decides how to report it.
             InsertErrRow(Me.errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
             Return False
+        Finally
+            System.IO.File.Delete(tmpFileName)
         End Try
         Return True
 
@@ -247,6 +251,8 @@ abortClass:
             Catch ex As Exception
                 InsertErrRow(Me.errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
                 Return False
+            Finally
+                System.IO.File.Delete(tmpFileName)
             End Try
             Return True
         Else
@@ -444,6 +450,7 @@ abortClass:
             ' import from a successful one.
             InsertErrRow(Me.errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
         End Try
+        System.IO.File.Delete(tmpFileName)
 
     End Sub
 
