@@ -261,6 +261,8 @@ Partial Public Class MISPTInterface
             ' error prefix, and the caller gets Nothing.
             InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
             Return Nothing
+        Finally
+            System.IO.File.Delete(filename)
         End Try
 
         ' Reached only when a PAW_Item was found and its class was accepted.
