@@ -131,6 +131,7 @@ Partial Public Class MISPTInterface
 			' quantity.
 			TransferToSales(tempFileName, salesItem, refId, transDate, inventoryAcct, cost, unitcost, CType(quantity, Decimal), transAcctId, jobId, jobName)
 		End If
+		System.IO.File.Delete(tempFileName)
 	End Sub
 	''' <summary>
 	''' Writes a one-item adjustment XML file, overwriting any earlier content, and then imports
