@@ -296,6 +296,7 @@ Partial Public Class MISPTInterface
             ' window is always closed.
             If weLoggedOn Then LogOff(False)
             statusDisplay.Close()
+            System.IO.File.Delete(tfName)
         End Try
 
         Return errTable
@@ -476,6 +477,7 @@ Partial Public Class MISPTInterface
 
         ' Holds itemName only when the post-import lookup found the new item.
         AddInventoryItem = successItems
+        System.IO.File.Delete(xfilename)
         If weLoggedOn Then LogOff(False)
 
     End Function
