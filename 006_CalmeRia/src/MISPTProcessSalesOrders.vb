@@ -155,6 +155,8 @@ Partial Public Class MISPTProcessSalesOrders
                     frm.Close()
                     Cursor = Cursors.Default
                     acctXfc.LogOff()
+                    IO.File.Delete(SOTempFile)
+                    IO.File.Delete(SITempFile)
                 End Try
 
             End If
