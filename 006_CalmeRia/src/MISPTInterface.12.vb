@@ -115,6 +115,9 @@ Partial Public Class MISPTInterface
             ' of being thrown. Control then falls through to the fixed fallback ID below,
             ' which is also used when neither pass yields an ID.
             InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
+        Finally
+            System.IO.File.Delete(APAcctFile)
+            System.IO.File.Delete(APAcctFile2)
         End Try
 
         ' Use 2000 account if no acct found
@@ -308,6 +311,7 @@ Partial Public Class MISPTInterface
                     InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
                 End Try
             End If
+            System.IO.File.Delete(BillFileName)
         End If
 
     End Sub
@@ -495,6 +499,9 @@ Partial Public Class MISPTInterface
             InsertErrRow(errTable, 0, "", rmLocal.GetString("sptErrPrefix") & ex.Message, 0, "", "", False)
         Finally
             frm.Dispose()
+            System.IO.File.Delete(reqFileName)
+            System.IO.File.Delete(reqFileName2)
+            System.IO.File.Delete(reqFileName3)
         End Try
 
     End Sub
