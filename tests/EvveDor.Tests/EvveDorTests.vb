@@ -99,6 +99,25 @@ Public Class EvveDorTests
         Assert.Equal({ext & "setup1.sh -first", ext & "setup2.sh -second"}, fileList)
     End Sub
 
+    ' Run orders may come out of order or with gaps, and a program may have no parameters.
+    <Fact>
+    Public Sub PostInstallProgramsWithGapsOrNoParametersAreListedInRunOrder()
+        UnpackExtension(
+            <manifest>
+                <destinationRootSubdirectory>EXT</destinationRootSubdirectory>
+                <fileSet>
+                    <file runOrder="5" runParameters="-a -b">setup5.sh</file>
+                    <file runOrder="2">setup2.sh</file>
+                </fileSet>
+            </manifest>, "setup5.sh", "setup2.sh")
+        Dim fileList As New List(Of String)
+
+        CallStep(NewUpdater(), "CopyFiles", Global.EvveDor.EvveDor.ExtManifestName, install, fileList)
+
+        Dim ext As String = Path.Combine(install, "EXT") & Path.DirectorySeparatorChar
+        Assert.Equal({ext & "setup2.sh ", ext & "setup5.sh -a -b"}, fileList)
+    End Sub
+
     ' Started by the main program (NOWAIT, install root): with no Windows service manager here, stopping
     ' IIS finds no service, and the patch copies its files and starts its post-install program.
     <Fact>
