@@ -85,7 +85,7 @@ Public Class WindowsServiceController
 
   If svcInstance Is Nothing Then Exit Sub
 
-  Dim handle As System.Runtime.InteropServices.SafeHandle = svcInstance.ServiceHandle
+  Using handle As System.Runtime.InteropServices.SafeHandle = svcInstance.ServiceHandle
 
   If svcInstance.Status = ServiceControllerStatus.Running Then
 
@@ -97,6 +97,7 @@ Public Class WindowsServiceController
    needsRestart = True
 
   End If
+  End Using
 
  End Sub
 
