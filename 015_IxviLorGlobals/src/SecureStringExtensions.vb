@@ -22,6 +22,8 @@ Public Module SecureStringExtensions
                 result.AppendChar(item)
             Next
         Catch
+            If result IsNot Nothing Then result.Dispose()
+            Throw
         End Try
 
         Return result
