@@ -194,7 +194,7 @@ Public Class MIGlobalUtils
         If String.IsNullOrWhiteSpace(filePath) Then Throw New ArgumentNullException(Nothing, "Please provide a valid file path.")
         If Not String.IsNullOrWhiteSpace(ext) Then
             ext = ext.Replace(".", "").Trim()
-            If Not Text.RegularExpressions.Regex.IsMatch(filePath, "([A-Za-z]:\\[^/:\*\?<>\|]+\.\w{2,6})|(\\{2}[^/:\*\?<>\|]+\.\w{2,6})?." + ext) Then Throw New FormatException()
+            If Not Text.RegularExpressions.Regex.IsMatch(filePath, "([A-Za-z]:\\[^/:\*\?<>\|]+\.\w{2,6})|(\\{2}[^/:\*\?<>\|]+\.\w{2,6})") OrElse Not Text.RegularExpressions.Regex.IsMatch(filePath, "\.(?:" + ext + ")$", Text.RegularExpressions.RegexOptions.IgnoreCase) Then Throw New FormatException()
         ElseIf Not Text.RegularExpressions.Regex.IsMatch(filePath, "([A-Za-z]:\\[^/:\*\?<>\|]+\.\w{2,6})|(\\{2}[^/:\*\?<>\|]+\.\w{2,6})") Then
             Throw New FormatException()
         End If
