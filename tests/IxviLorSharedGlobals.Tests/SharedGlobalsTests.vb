@@ -81,6 +81,27 @@ Public Class SharedGlobalsTests
     End Sub
 
     <Fact>
+    Public Sub DataSetFilterEncodeLetsAFilterFindANameWithAQuote()
+        Dim names As New DataTable()
+        names.Columns.Add("Name")
+        names.Rows.Add("O'Neil")
+        Dim found = names.Select("Name LIKE '" & MIEncoding.DataSetFilterEncode("O'N") & "%'")
+        Assert.Equal({"O'Neil"}, found.Select(Function(r) CStr(r("Name"))))
+    End Sub
+
+    <Fact>
+    Public Sub GuidAndBinaryParametersRoundTripAndKeyTheCacheByValue()
+        Dim id As Guid = Guid.NewGuid()
+        Dim back = ToSqlParameterArray(ToMISqlParameterArrayList({New SqlParameter("@id", SqlDbType.UniqueIdentifier) With {.Value = id}}))
+        Assert.Equal(SqlDbType.UniqueIdentifier, back(0).SqlDbType)
+        Assert.Equal(id, back(0).Value)
+
+        Dim keyOf = Function(bytes As Byte()) New MIMemoryCacheKey("Load", "SELECT * FROM MIDOC WHERE hash = @h", currentDatabase:="ORG1", currentUserId:="U1",
+                                                                   commandParameters:={New SqlParameter("@h", bytes)}).Value
+        Assert.NotEqual(keyOf({1, 2}), keyOf({3, 4}))
+    End Sub
+
+    <Fact>
     Public Sub MIRegistrySetsAKeyOnceAndReportsWhatItChanged()
         Dim key As New MIRegistryKey With {.ParentHive = RegistryHive.CurrentUser, .SubKeyPath = "Software\IxviLorTests\Tls", .KeyName = "SecureProtocols", .KeyValue = &HA80}
         Try
