@@ -152,6 +152,28 @@ Public Class ClientGlobalsTests
     End Sub
 
     <Fact>
+    Public Sub MIAppSettingsAddsASettingToAMissingFileOrOneWithoutAppSettings()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "appsettings-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Try
+            Dim bare As String = IO.Path.Combine(dir, "bare.config")
+            IO.File.WriteAllText(bare, "<configuration><startup/></configuration>")
+            For Each config As String In {IO.Path.Combine(dir, "new.config"), bare}
+                Call New MIAppSettings(config).SetAppsetting("PageSize", "50")
+                Assert.Equal("50", New MIAppSettings(config).GetAppSetting("PageSize"))
+            Next
+        Finally
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub IsValidFileRefusesAPathWithAnotherExtension()
+        Assert.True(MIUtils.IsValidFile("C:\Reports\po1.pdf", "pdf", False))
+        Assert.Throws(Of FormatException)(Function() MIUtils.IsValidFile("C:\Reports\po1.exe", "pdf", False))
+    End Sub
+
+    <Fact>
     Public Sub MessageReplaceFillsThePlaceholdersOfAResourceText()
         Dim rm As New System.Resources.ResourceManager("IxviLor.ClientGlobals.ResENG", GetType(MIUtils).Assembly)
         Assert.Equal("Error: Database version (6.3.0.0) is wrong. The program is expecting database version (6.4.7.5).",
