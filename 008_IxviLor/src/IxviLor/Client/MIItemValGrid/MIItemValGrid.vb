@@ -327,6 +327,7 @@ Public Class MIItemValGrid
         newcolumn.Header.Caption = headerText
         'increase initial width of columns
         Dim columnWidth As SizeF = g.MeasureString(headerText, Me.Font)
+        g.Dispose()
         ' Width is the measured caption plus six pixels, but never less than 100. A caption
         ' measuring 80.4 gives 86 and is raised to 100, while one measuring 120.6 gives 127.
         newcolumn.Width = CInt(Math.Round(columnWidth.Width) + 6)
