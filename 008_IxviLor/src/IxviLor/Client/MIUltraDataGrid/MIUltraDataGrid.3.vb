@@ -337,6 +337,7 @@ Partial Public Class MIUltraDataGrid
                 col.Header.Fixed = True
             End If
         End If
+        g.Dispose()
     End Sub
 
     ''' <summary>
