@@ -336,6 +336,7 @@ Partial Public Class MIUltraDataGrid
             ApplySavedPinning()
             ApplySavedGrouping()
         End If
+        g.Dispose()
     End Sub
 
     ''' <summary>
