@@ -202,6 +202,7 @@ Namespace IxviLor.Client.MIUltraDataGrid
                 thisCol.Header.Appearance.Image = drillDownImage
                 thisCol.Width += 20
             End If 'If drillDown = True Then
+            g.Dispose()
 
         End Sub
 
