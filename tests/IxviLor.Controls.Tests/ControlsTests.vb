@@ -193,6 +193,7 @@ Public Class ControlsTests
         def.Rows.Add("descr", "char", "60", "0", "", "Description", "1")
         def.Rows.Add("qty", "numeric", "18", "4", "", "Stock Qty", "1")
         def.Rows.Add("extra", "numeric", "18", "4", "H", "Extra", "1")
+        def.Rows.Add("shipDate", "char", "8", "0", "D", "Ship Date", "1")
         def.ExtendedProperties("DESCRIPTION") = "Items"
         Dim file As String = IO.Path.GetTempFileName()
         defs.WriteXml(file, XmlWriteMode.WriteSchema)
@@ -274,6 +275,40 @@ Public Class ControlsTests
 
                 Assert.Equal(DialogResult.OK, qb.DialogResult)
                 Assert.Equal("[descr] LIKE '%bolt%' AND [qty] > 5", qb.queryString)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QueryBuilderRefusesTwoDateConditionsWithNoConnectiveBetween()
+        LoadItemDefs()
+        ContextManager.ManagedForms = New ArrayList
+        Dim shown As Integer = 0
+        Using closer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler closer.Tick, Sub()
+                                        For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
+                                            shown += 1
+                                            box.Close()
+                                        Next
+                                    End Sub
+            closer.Start()
+            Dim source As New MISourceComponent With {.ListCollection = New MyColClass}
+            source.ListCollection.Add(New MyStructureClass With {.TableName = "MIITEM"})
+            source.DS = Items()
+            ' An ISO date: text marked "D" in its definition.
+            source.DS.Tables("MIITEM").Columns.Add("shipDate", GetType(String))
+            Using qb As New GallaLio.MIQueryBuilder("MIITEM")
+                qb.SetContext(source, "MIITEM", Nothing, "Filter", True, Nothing, True)
+                qb.Show()
+                Find(Of Infragistics.Win.UltraWinEditors.UltraComboEditor)(qb, "cmbFieldName").Value = "shipDate"
+                Find(Of Infragistics.Win.UltraWinEditors.UltraComboEditor)(qb, "cmbNumOperator").Value = ">"
+                Find(Of Infragistics.Win.UltraWinEditors.UltraDateTimeEditor)(qb, "datePicker").Value = New Date(2026, 1, 5)
+                Find(Of Button)(qb, "btnAdd").PerformClick()
+                Find(Of Button)(qb, "btnAdd").PerformClick()
+                Dim before As Integer = shown
+                Find(Of Button)(qb, "btnDone").PerformClick()
+                Assert.Equal(before + 1, shown)
+                Assert.NotEqual(DialogResult.OK, qb.DialogResult)
             End Using
         End Using
     End Sub
