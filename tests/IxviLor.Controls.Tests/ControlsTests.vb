@@ -314,6 +314,14 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub QueryBuilderLooksUpASavedReportFilterWithoutAddingToTheUserConfig()
+        Dim reports As Xml.XmlElement = MIConfigManager.GetUserConfigSubNode("reports", MIConfigManager.GetUserConfigSettingNode("reportParamSettings"))
+        Dim report As Xml.XmlElement = MIConfigManager.GetUserConfigNamedSubNode("Sales", "report", reports)
+        Assert.Null(GallaLio.MIQueryBuilder.ReportFilterInfoNode("Sales", "fromDate"))
+        Assert.Null(report("parameters"))
+    End Sub
+
+    <Fact>
     Public Sub EditControlShowsAndReturnsItsValue()
         Using f As New Form, edit As New MIEditControl
             edit.ControlInfo.controlType = ControlType.TextBox
