@@ -322,6 +322,15 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub EditControlConvertersShowAnUnsetValueAsEmptyTextAndTakeText()
+        Dim info As System.ComponentModel.TypeConverter = System.ComponentModel.TypeDescriptor.GetConverter(GetType(IxviLor.Client.MIEditControl.ClassInfo))
+        Dim finder As System.ComponentModel.TypeConverter = System.ComponentModel.TypeDescriptor.GetConverter(GetType(IxviLor.Client.MIEditControl.ClassInfoFinder))
+        Assert.Equal("", info.ConvertTo(Nothing, GetType(String)))
+        Assert.Equal("", finder.ConvertTo(Nothing, GetType(String)))
+        Assert.True(info.CanConvertFrom(GetType(String)))
+    End Sub
+
+    <Fact>
     Public Sub EditControlShowsAndReturnsItsValue()
         Using f As New Form, edit As New MIEditControl
             edit.ControlInfo.controlType = ControlType.TextBox
