@@ -331,6 +331,38 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub CheckBoxGridWritesAToggleToTheFieldOfItsRow()
+        Dim ds As New DataSet
+        Dim t As DataTable = ds.Tables.Add("OPTS")
+        t.Columns.Add("a", GetType(Boolean))
+        t.Columns.Add("b", GetType(Boolean))
+        t.Rows.Add(False, False)
+        ' The source component's message boxes (no application server here) are closed.
+        Using closer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler closer.Tick, Sub()
+                                        For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
+                                            box.Close()
+                                        Next
+                                    End Sub
+            closer.Start()
+            Dim source As New MISourceComponent With {.ListCollection = New MyColClass}
+            source.ListCollection.Add(New MyStructureClass With {.TableName = "OPTS"})
+            source.DS = ds
+            Using f As New Form, grid As New IxviLor.Client.MICheckBoxGrid.MICheckBoxGrid
+                f.Controls.Add(grid)
+                f.Show()
+                ' "gone" is not in the table, so it has no row and b's row is row 1.
+                grid.SetContext(source, "OPTS", {"gone", "a", "b"}, {"Option", "On"})
+                grid.ShowGrid()
+                ' The user ticks b's box.
+                grid.CurrentCell = New DataGridCell(1, 1)
+                CType(grid.DataSource, DataSet).Tables("checkboxTable").Rows(1)("setting") = True
+                Assert.Equal({False, True}, {CBool(t.Rows(0)("a")), CBool(t.Rows(0)("b"))})
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EditControlShowsAndReturnsItsValue()
         Using f As New Form, edit As New MIEditControl
             edit.ControlInfo.controlType = ControlType.TextBox
