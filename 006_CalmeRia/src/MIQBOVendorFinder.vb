@@ -105,6 +105,7 @@ Public Class MIQBOVendorFinder : Inherits MIAccountingVendorFinder
 
     Private Sub _callback_ExceptionThrown() Handles _callback.ExceptionThrown
         _qboXfc.HandleServiceException(_callback.ExceptionDetails)
+        Me.Cursor = Cursors.Default
     End Sub
 
 #End Region
