@@ -473,7 +473,7 @@ Partial Public Class MIQBOInterface
                         ' capped to 100, ending after page 3. If _itemCount stays 0, the
                         ' division gives infinity, which is capped to 100, so one page is
                         ' fetched.
-                        pcntCmplt = CInt(Math.Min((itemPage * MaxRecordsReturnable) / _itemCount * 100, 100))
+                        pcntCmplt = CInt(Math.Min(Math.Floor((itemPage * MaxRecordsReturnable) / _itemCount * 100), 100))
                         itemPage += 1
                     Else
                         allItems = Nothing
