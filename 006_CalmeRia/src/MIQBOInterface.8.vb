@@ -79,7 +79,7 @@ Partial Public Class MIQBOInterface
                 ' With a page size of 100 and a count of 250, it reads 40, then 80, then 120
                 ' capped to 100, which ends the loop. If the count stays 0, the floating division
                 ' gives Infinity, Min returns 100, and only one page is fetched.
-                currentProgress = CInt(Math.Min((currentPage * MaxRecordsReturnable / _salesTransactionCount) * 100, 100))
+                currentProgress = CInt(Math.Min(Math.Floor((currentPage * MaxRecordsReturnable / _salesTransactionCount) * 100), 100))
                 currentPage += 1
             Else
                 salesTransactionsList = Nothing
