@@ -230,7 +230,7 @@ Public Class MIQBOptions
             acctXfc.FillSalesLocsCombo(cmbDefaultSite, False, chkAllowMultiLoc.Checked)
             Dim dataRow As DataRowView = CType(ey.Current, DataRowView)
             Dim defaultSite As String = IxviLor.ClientGlobals.MIConfigManager.GetOptionXML(dataRow, "QBDefaultSite", Nothing)
-            If Not defaultSite Is Nothing AndAlso cmbDefaultSite.Items.Contains(defaultSite) Then
+            If Not defaultSite Is Nothing AndAlso cmbDefaultSite.Items.OfType(Of Infragistics.Win.ValueListItem).Any(Function(listItem) listItem.DataValue = defaultSite) Then
                 cmbDefaultSite.Value = defaultSite
             End If
             canSetDefaultSite = True
