@@ -80,42 +80,26 @@ Public Class EvveDorTests
         Assert.True(File.Exists(Path.Combine(work, "abs", "tool.txt")))
     End Sub
 
+    ' Run orders may come out of order or with gaps, and a program may have no parameters.
     <Fact>
     Public Sub PostInstallProgramsAreListedInRunOrderWithTheirParameters()
         UnpackExtension(
             <manifest>
                 <destinationRootSubdirectory>EXT</destinationRootSubdirectory>
                 <fileSet>
+                    <file runOrder="5" runParameters="-a -b">setup5.sh</file>
                     <file runOrder="1" runParameters="-first">setup1.sh</file>
                     <file>readme.txt</file>
                     <file runOrder="2" runParameters="-second">setup2.sh</file>
+                    <file runOrder="3">setup3.sh</file>
                 </fileSet>
-            </manifest>, "setup1.sh", "readme.txt", "setup2.sh")
+            </manifest>, "setup5.sh", "setup1.sh", "readme.txt", "setup2.sh", "setup3.sh")
         Dim fileList As New List(Of String)
 
         CallStep(NewUpdater(), "CopyFiles", Global.EvveDor.EvveDor.ExtManifestName, install, fileList)
 
         Dim ext As String = Path.Combine(install, "EXT") & Path.DirectorySeparatorChar
-        Assert.Equal({ext & "setup1.sh -first", ext & "setup2.sh -second"}, fileList)
-    End Sub
-
-    ' Run orders may come out of order or with gaps, and a program may have no parameters.
-    <Fact>
-    Public Sub PostInstallProgramsWithGapsOrNoParametersAreListedInRunOrder()
-        UnpackExtension(
-            <manifest>
-                <destinationRootSubdirectory>EXT</destinationRootSubdirectory>
-                <fileSet>
-                    <file runOrder="5" runParameters="-a -b">setup5.sh</file>
-                    <file runOrder="2">setup2.sh</file>
-                </fileSet>
-            </manifest>, "setup5.sh", "setup2.sh")
-        Dim fileList As New List(Of String)
-
-        CallStep(NewUpdater(), "CopyFiles", Global.EvveDor.EvveDor.ExtManifestName, install, fileList)
-
-        Dim ext As String = Path.Combine(install, "EXT") & Path.DirectorySeparatorChar
-        Assert.Equal({ext & "setup2.sh ", ext & "setup5.sh -a -b"}, fileList)
+        Assert.Equal({ext & "setup1.sh -first", ext & "setup2.sh -second", ext & "setup3.sh ", ext & "setup5.sh -a -b"}, fileList)
     End Sub
 
     ' Started by the main program (NOWAIT, install root): with no Windows service manager here, stopping

@@ -205,6 +205,27 @@ Public Class ControlsTests
         Return CType(parent.Controls.Find(name, True).Single(), T)
     End Function
 
+    ''' <summary>Closes, and counts, the message boxes that open: the source component's (with no
+    ''' application server here) and the forms' own.</summary>
+    Private Shared Function BoxCloser(Optional counted As Action = Nothing) As System.Windows.Forms.Timer
+        Dim closer As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler closer.Tick, Sub()
+                                    For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
+                                        counted?.Invoke()
+                                        box.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Return closer
+    End Function
+
+    Private Shared Function SourceOf(ds As DataSet, table As String) As MISourceComponent
+        Dim source As New MISourceComponent With {.ListCollection = New MyColClass}
+        source.ListCollection.Add(New MyStructureClass With {.TableName = table})
+        source.DS = ds
+        Return source
+    End Function
+
     <Fact>
     Public Sub FinderShowsTheCallersRowsFindsByKeyAndReturnsTheSelectedKey()
         LoadItemDefs()
@@ -238,20 +259,9 @@ Public Class ControlsTests
         LoadItemDefs()
         ' The list is thread-static: the program's UI thread has it, the test's thread gets its own.
         ContextManager.ManagedForms = New ArrayList
-        ' Message boxes (the source component's, with no application server here, and the
-        ' builder's own) are counted and closed.
         Dim shown As Integer = 0
-        Using closer As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler closer.Tick, Sub()
-                                        For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
-                                            shown += 1
-                                            box.Close()
-                                        Next
-                                    End Sub
-            closer.Start()
-            Dim source As New MISourceComponent With {.ListCollection = New MyColClass}
-            source.ListCollection.Add(New MyStructureClass With {.TableName = "MIITEM"})
-            source.DS = Items()
+        Using closer As System.Windows.Forms.Timer = BoxCloser(Sub() shown += 1)
+            Dim source As MISourceComponent = SourceOf(Items(), "MIITEM")
             Using qb As New GallaLio.MIQueryBuilder("MIITEM")
                 qb.SetContext(source, "MIITEM", Nothing, "Filter", True, Nothing, True)
                 qb.Show()
@@ -284,17 +294,8 @@ Public Class ControlsTests
         LoadItemDefs()
         ContextManager.ManagedForms = New ArrayList
         Dim shown As Integer = 0
-        Using closer As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler closer.Tick, Sub()
-                                        For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
-                                            shown += 1
-                                            box.Close()
-                                        Next
-                                    End Sub
-            closer.Start()
-            Dim source As New MISourceComponent With {.ListCollection = New MyColClass}
-            source.ListCollection.Add(New MyStructureClass With {.TableName = "MIITEM"})
-            source.DS = Items()
+        Using closer As System.Windows.Forms.Timer = BoxCloser(Sub() shown += 1)
+            Dim source As MISourceComponent = SourceOf(Items(), "MIITEM")
             ' An ISO date: text marked "D" in its definition.
             source.DS.Tables("MIITEM").Columns.Add("shipDate", GetType(String))
             Using qb As New GallaLio.MIQueryBuilder("MIITEM")
@@ -337,17 +338,8 @@ Public Class ControlsTests
         t.Columns.Add("a", GetType(Boolean))
         t.Columns.Add("b", GetType(Boolean))
         t.Rows.Add(False, False)
-        ' The source component's message boxes (no application server here) are closed.
-        Using closer As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler closer.Tick, Sub()
-                                        For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
-                                            box.Close()
-                                        Next
-                                    End Sub
-            closer.Start()
-            Dim source As New MISourceComponent With {.ListCollection = New MyColClass}
-            source.ListCollection.Add(New MyStructureClass With {.TableName = "OPTS"})
-            source.DS = ds
+        Using closer As System.Windows.Forms.Timer = BoxCloser()
+            Dim source As MISourceComponent = SourceOf(ds, "OPTS")
             Using f As New Form, grid As New IxviLor.Client.MICheckBoxGrid.MICheckBoxGrid
                 f.Controls.Add(grid)
                 f.Show()
