@@ -946,7 +946,7 @@ Public Class MIEditControl
     Protected Sub DisposetxtBox()
         If Not txtBox Is Nothing Then
             If Not txtBox.Appearance Is Nothing Then
-                txtBox.Appearance.Dispose()
+                If Not txtBox.Appearance Is appearance Then txtBox.Appearance.Dispose()
                 txtBox.Appearance = Nothing
             End If
             DisposeControl(txtBox)
@@ -956,7 +956,7 @@ Public Class MIEditControl
     Protected Sub DisposeMS()
         If Not MS Is Nothing Then
             If Not MS.Appearance Is Nothing Then
-                MS.Appearance.Dispose()
+                If Not MS.Appearance Is appearance Then MS.Appearance.Dispose()
                 MS.Appearance = Nothing
             End If
             DisposeControl(MS)
@@ -966,11 +966,11 @@ Public Class MIEditControl
     Protected Sub DisposeNC()
         If Not NC Is Nothing Then
             If Not NC.Appearance Is Nothing Then
-                NC.Appearance.Dispose()
+                If Not NC.Appearance Is appearance Then NC.Appearance.Dispose()
                 NC.Appearance = Nothing
             End If
             If Not NC.ButtonAppearance Is Nothing Then
-                NC.ButtonAppearance.Dispose()
+                If Not NC.ButtonAppearance Is buttonAppearance Then NC.ButtonAppearance.Dispose()
                 NC.ButtonAppearance = Nothing
             End If
             DisposeControl(NC)
@@ -1127,7 +1127,9 @@ Public Class MIEditControl
         Me.Controls.Clear()
 
         ' lbBox
-        Me.lbBox.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        If Not (Me.lbBox.Font.Name = "Arial" AndAlso Me.lbBox.Font.Size = 8.25! AndAlso Me.lbBox.Font.Style = System.Drawing.FontStyle.Regular) Then
+            Me.lbBox.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        End If
         Me.lbBox.Name = "lbBox"
         Me.lbBox.TabIndex = 0
 
@@ -1140,6 +1142,7 @@ Public Class MIEditControl
         appearanceLB.BackColor = SystemColors.ControlLightLight
         appearanceLB.ForeColor = SystemColors.InfoText
 
+        If Not Me.lbBox.Appearance Is Nothing Then Me.lbBox.Appearance.Dispose()
         Me.lbBox.Appearance = appearanceLB
         Me.lbBox.BorderStyleInner = Infragistics.Win.UIElementBorderStyle.Solid
         Me.lbBox.Text = TransformationTxt
@@ -2201,6 +2204,8 @@ Public Class MIEditControl
             End Select
 
         Catch ex As Exception
+            Me.ResumeLayout(False)
+            Throw
         End Try
 
     End Sub
