@@ -318,7 +318,9 @@ Public Class MIPermissionsTree
                 ix = CInt(subNode.Tag)
                 If ix >= 0 Then
                     ' The row's array must reach the highest tag used. Tag 90 sits in byte 11, so
-                    ' at least 12 bytes are needed, or Item throws.
+                    ' at least 12 bytes are needed, or Item throws. Greying left by the rules is
+                    ' cleared first, except on the tag-0 right, so BeforeCheck lets the new state in.
+                    If ix > 0 Then subNode.ForeColor = oneNode.ForeColor
                     subNode.Checked = (permissions.Item(ix) = True)
                 End If
             Next
