@@ -222,7 +222,7 @@ Public Class MIPivotDataGrid
                 Dim sArray As String() = s.Split(" ")
                 s = ""
                 For Each word As String In sArray
-                    If Not (word.Length = 1 And Char.IsDigit(word, 0)) Then
+                    If Not (word.Length = 1 AndAlso Char.IsDigit(word, 0)) Then
                         s &= word & " "
                     End If
                 Next
@@ -599,9 +599,9 @@ Public Class MIPivotDataGrid
                     Dim bIsSrcCur As Boolean
                     ' Whether a value is currency is decided by the field name in row 0 of the
                     ' column, so a whole grid column is treated the same way.
-                    If IsCurrencyColumn(fieldNames(0, c), precision, bIsSrcCur) Then
-                        If showingInSrcCur AndAlso bIsSrcCur Then
-                            ' selected display currency option IS source and field IS source so 
+                    If IsCurrencyColumn(fieldNames(0, c), precision, bIsSrcCur) AndAlso Not IsDBNull(sourceRow.Item(fieldName)) Then
+                        If showingInSrcCur = bIsSrcCur Then
+                            ' selected display currency option matches the field's currency so 
                             ' move source value to grid
                             gridRow.Item(sourceToGridMap(fieldName)) = sourceRow.Item(fieldName)
                         Else
@@ -660,9 +660,9 @@ Public Class MIPivotDataGrid
                     ' entry, so the edit stays in the grid only.
                     If propertyName Is Nothing Then Exit Sub
                     rowView = CType(myCM.Current, DataRowView)
-                    If IsCurrencyColumn(Me.ActiveCell.Column.Key, precision, bIsSrcCur) Then
-                        If showingInSrcCur AndAlso bIsSrcCur Then
-                            ' selected display currency option IS source and field IS source so 
+                    If IsCurrencyColumn(Me.ActiveCell.Column.Key, precision, bIsSrcCur) AndAlso Not IsDBNull(e.ProposedValue) Then
+                        If showingInSrcCur = bIsSrcCur Then
+                            ' selected display currency option matches the field's currency so 
                             ' put grid value to source
                             rowView.Row.Item(propertyName) = e.ProposedValue
                         Else
@@ -949,6 +949,7 @@ Public Class MIPivotDataGrid
 
             ' Also hooks the source table's ColumnChanged event. UpdateFieldX ignores those events
             ' because their table name differs from the grid table's.
+            RemoveHandler mySourceTable.ColumnChanged, New System.Data.DataColumnChangeEventHandler(AddressOf UpdateFieldX)
             AddHandler mySourceTable.ColumnChanged, New System.Data.DataColumnChangeEventHandler(AddressOf UpdateFieldX)
             initializingLayout = False
 
@@ -1124,7 +1125,7 @@ Public Class MIPivotDataGrid
                 End If
             Case Keys.Tab
                 ' only check for the last row
-                If Me.ActiveRow.Index = Me.Rows.Count - 1 Then
+                If Not Me.ActiveRow Is Nothing AndAlso Not Me.ActiveCell Is Nothing AndAlso Me.ActiveRow.Index = Me.Rows.Count - 1 Then
                     If Me.ActiveCell.Column.Index = Me.ActiveRow.Band.Columns.Count - 1 Then
                         MyBase.OnKeyDown(e)
                         Exit Sub
@@ -1216,6 +1217,7 @@ Public Class MIPivotDataGrid
                 ' Setup the grid column to be editable as a source currency field
                 '   if the user chose to see the data in source currency
                 precision = Nothing
+                bIsSrcCur = False
                 If IsCurrencyColumn(currGridCol.Key, precision, bIsSrcCur) Then
                     If bIsSrcCur Then
                         SetCurrencyColumnStyle(currGridCol.Key, decimalPrecision, culture)
@@ -1244,6 +1246,7 @@ Public Class MIPivotDataGrid
                 ' Make sure all source currency fields are set back to the "heavy" font - reset them here
                 '   as non-editable source fields
                 precision = Nothing
+                bIsSrcCur = False
                 If IsCurrencyColumn(currGridCol.Key, precision, bIsSrcCur) Then
                     If bIsSrcCur Then
                         SetCurrencyColumnStyle(currGridCol.Key, precision, Nothing)
