@@ -454,6 +454,7 @@ Partial Public Class MIUltraDataGrid
                 Next
 
             Catch ex As Exception
+                table_col = table_col.Where(Function(colC) colC IsNot Nothing).ToArray()
 
 
 
