@@ -292,7 +292,7 @@ Namespace IxviLor.Client.MIUltraDataGrid
                                     ' entry that names the finder table and contains the clicked
                                     ' column supplies the parameters.
                                     For Each key As String In keyList
-                                        If key.Contains("@" & col.FinderTable) Then
+                                        If key.EndsWith("@" & col.FinderTable, StringComparison.Ordinal) Then
                                             Dim prefixlessKeyList() As String = key.Split("@")(0).Split(",")
                                             If Array.IndexOf(prefixlessKeyList, colName) >= 0 Then
                                                 ReDim params(prefixlessKeyList.Length - 1)
@@ -372,7 +372,7 @@ Namespace IxviLor.Client.MIUltraDataGrid
                             ' does not replace the lookup result.
                             e.Cell.CancelUpdate()
                             Me.PerformAction(UltraGridAction.ExitEditMode)
-                            Me.myCM.EndCurrentEdit()
+                            If Me.myCM IsNot Nothing Then Me.myCM.EndCurrentEdit()
                             ' Only the first returned value goes into the cell.
                             UpdateCellValueAfterFind(e.Cell, finderDialog.FoundValue(0))
                         End If
@@ -387,15 +387,17 @@ Namespace IxviLor.Client.MIUltraDataGrid
                             Case 1
                                 'Text type
                                 If e.Cell.Column.Key.StartsWith("custFld") Then
-                                    Dim inputForm As New MITextInput(MITextInput.textInputMode.multiLine, e.Cell.Column.Header.Caption, CStr(e.Cell.Value), "Text")
+                                    Dim inputForm As New MITextInput(MITextInput.textInputMode.multiLine, e.Cell.Column.Header.Caption, If(IsDBNull(e.Cell.Value), "", CStr(e.Cell.Value)), "Text")
                                     ' The cell changes only when the dialog returns OK.
                                     If inputForm.ShowDialog() = DialogResult.OK Then e.Cell.Value = inputForm.inputText
+                                    inputForm.Dispose()
                                     Exit Sub
                                 End If
                             Case 4
                                 If e.Cell.Column.Key.StartsWith("custFld") Then
-                                    Dim bf As New FileBrowseOrOpen(CStr(e.Cell.Value), e.Cell.Column.Header.Caption)
+                                    Dim bf As New FileBrowseOrOpen(If(IsDBNull(e.Cell.Value), "", CStr(e.Cell.Value)), e.Cell.Column.Header.Caption)
                                     If bf.ShowDialog() = DialogResult.OK Then e.Cell.Value = bf.filePath
+                                    bf.Dispose()
                                     Exit Sub
                                 End If
                         End Select
