@@ -19,8 +19,8 @@ Partial Public Class MIUltraDataGrid
         _rendering = True
         Me.DisplayLayout.Bands(0).SortedColumns.Clear()
         If Not preserveSaved AndAlso _
-           Not Me.TopLevelControl Is Nothing AndAlso _
-           Not String.IsNullOrEmpty(_defaultParent) Then
+           (Not Me.TopLevelControl Is Nothing OrElse _
+            Not String.IsNullOrEmpty(_defaultParent)) Then
             Dim defaultQualifier As String = CStr(Me.Tag)
             Dim theControl As String
             If Me.TopLevelControl Is Nothing Then
