@@ -337,7 +337,7 @@ Public Class Finder
                         ' absent or the page size is 1, the operator is ">". Filter-expression
                         ' values skip this step.
                         zoomfilter = String.Format("{0}.{1} {2} '{3}'", InfoFinder.FinderDataTable, KeyMembers(0).ColumnName, _
-                                    If((iMaxPageSize = 1 OrElse Not bExact), ">", ">="), InitialSelectedValue(0))
+                                    If((iMaxPageSize = 1 OrElse Not bExact), ">", ">="), InitialSelectedValue(0).ToString.Replace("'", "''"))
 
                     End If
                 ElseIf InitialSelectedValue.Length = KeyMembers.Length Then
@@ -368,8 +368,8 @@ Public Class Finder
                             Dim equalKeySign As Integer = zoomCriteria.IndexOf(KeyMembers(k).ColumnName)
                             ' Finds the first "=", ">" or "<" after the column name. Tracing
                             ' "locId = 'MAIN' AND x=1": the name is at 0 and "=" at 6; the space
-                            ' loop moves to 7; the next space is at 14. Substring(7, 7) is "
-                            ' 'MAIN'", and trimming spaces and then quotes leaves MAIN.
+                            ' loop moves to 7; the next space is at 14. Substring(8, 6) is
+                            ' "'MAIN'", and trimming spaces and then quotes leaves MAIN.
                             equalKeySign = zoomCriteria.IndexOfAny("=><", equalKeySign + KeyMembers(k).ColumnName.Length)
                             ' skip a second operator character such as in ">="
                             If zoomCriteria.Chars(equalKeySign + 1) = "=" Or zoomCriteria.Chars(equalKeySign + 1) = ">" Then
@@ -380,16 +380,15 @@ Public Class Finder
                                 equalKeySign += 1
                             End While
                             Dim EndOfKey As Integer = zoomCriteria.IndexOf(" ", equalKeySign + 1)
-                            ' When no space follows the value, the end index is the last
-                            ' character, so the substring stops one character short of the end;
-                            ' for a quoted value that drops the closing quote.
+                            ' When no space follows the value, the end index is the text
+                            ' length, so the substring runs to the end of the text.
                             If EndOfKey < 0 Then
-                                EndOfKey = zoomCriteria.Length - 1
+                                EndOfKey = zoomCriteria.Length
                             End If
                             If equalKeySign = -1 Then
                                 equalKeySign = 0
                             End If
-                            Dim keyValue As String = zoomCriteria.Substring(equalKeySign, EndOfKey - equalKeySign).Trim(" "c).Trim("'"c)
+                            Dim keyValue As String = zoomCriteria.Substring(equalKeySign + 1, EndOfKey - equalKeySign - 1).Trim(" "c).Trim("'"c)
                             ' Converts the text to the key column's type. Boolean, Int32 and
                             ' Decimal are parsed, and Convert throws FormatException on text that
                             ' does not parse; any other type keeps the string.
@@ -575,7 +574,7 @@ Public Class Finder
                 For Each row As UltraGridRow In MiUltraDataGrid1.Rows
                     If Not IsDBNull(row.Cells(InfoFinder.ReturnFields(0)).Value) Then
                         If Not IsDBNull(InitialSelectedValue(0)) Then
-                            If CStr(row.Cells(InfoFinder.ReturnFields(0)).Value).Trim = InitialSelectedValue(0).Trim Then
+                            If CStr(row.Cells(InfoFinder.ReturnFields(0)).Value).Trim = CStr(InitialSelectedValue(0)).Trim Then
                                 MiUltraDataGrid1.ActiveRow = row
                                 ' activate the row if MiUltraGrid.RowSelectors = False
                                 MiUltraDataGrid1.Selected.Rows.Add(row)
@@ -632,7 +631,7 @@ Public Class Finder
                     For iFoundRow = 0 To myDataView.Count - 1
 
                         Dim Drv As DataRowView = myDataView.Item(iFoundRow)
-                        If Drv.Item("bomItem") = InitialSelectedValue(0) AndAlso Drv.Item("bomRev") = InitialSelectedValue(0) AndAlso Drv.Item("opCode") = InitialSelectedValue(1) Then
+                        If Drv.Item("bomItem") = InitialSelectedValue(0) AndAlso Drv.Item("bomRev") = InitialSelectedValue(1) AndAlso Drv.Item("opCode") = InitialSelectedValue(2) Then
                             bFound = True
                             Exit For
                         End If
@@ -746,12 +745,14 @@ Public Class Finder
 
         'retrieve the key from the detail form's current record
         Dim values() As Object = formType.InvokeMember("CurrentRecordKeys", System.Reflection.BindingFlags.GetProperty, Nothing, detailForm, Nothing)
+        detailForm.Dispose()
 
-        ' An empty first key means no record was saved: the first page is reloaded with the filter
-        ' and the dialog stays open. Otherwise the returned keys fill FoundValue, which needs at
-        ' least as many keys as there are ReturnFields, and the dialog closes with OK.
+        ' An empty first key means no record was saved: when the finder fetches its own data the
+        ' first page is reloaded with the filter, and the dialog stays open. Otherwise the returned
+        ' keys fill FoundValue, which needs at least as many keys as there are ReturnFields, and
+        ' the dialog closes with OK.
         If values(0) = "" Then 'if the value didn't come out, then refresh.
-            FinderSource.GetFirst(InfoFinder.FinderDataTable, MIConfigManager.GetPageSize, InfoFinder.FinderFilter)
+            If myContextDS Is Nothing Then FinderSource.GetFirst(InfoFinder.FinderDataTable, MIConfigManager.GetPageSize, InfoFinder.FinderFilter)
         Else  ' if it's good, then return it to the calling form
             ReDim FoundValue(InfoFinder.ReturnFields.Length - 1)
             For idx As Integer = 0 To InfoFinder.ReturnFields.Length - 1
