@@ -116,13 +116,13 @@ Public Class FileBrowseTextBox
         End Get
         Set(ByVal Value As Integer)
 
-            ' The border panel is placed after the label, with its width taken from TextBox1.Left
-            ' before the text box moves below. The inner panel and the text box sit 1 pixel inside
+            ' The border panel is placed after the label and stretches from its own new left edge
+            ' to the browse button. The inner panel and the text box sit 1 pixel inside
             ' the border on each side, as in the designer layout (border 96 to 216, inner 97 wide
             ' 118).
             Label1.Width = Value
             panelBorder.Left = Label1.Left + Label1.Width
-            panelBorder.Width = cmdBrowse.Left - TextBox1.Left
+            panelBorder.Width = cmdBrowse.Left - panelBorder.Left
             panelInner.Left = panelBorder.Left + 1
             panelInner.Width = panelBorder.Width - 2
             TextBox1.Left = panelBorder.Left + 1
