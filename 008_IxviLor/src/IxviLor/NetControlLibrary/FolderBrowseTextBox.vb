@@ -47,7 +47,7 @@ Public Class FolderBrowseTextBox
         Set(ByVal Value As Integer)
             Me.Label1.Width = Value
             Me.panelBorder.Left = Me.Label1.Left + Me.Label1.Width
-            Me.panelBorder.Width = Me.cmdBrowse.Left - Me.TextBox1.Left
+            Me.panelBorder.Width = Me.cmdBrowse.Left - (Me.panelBorder.Left + 1)
             Me.panelInner.Left = Me.panelBorder.Left + 1
             Me.panelInner.Width = Me.panelBorder.Width - 2
             Me.TextBox1.Left = Me.panelBorder.Left + 1
