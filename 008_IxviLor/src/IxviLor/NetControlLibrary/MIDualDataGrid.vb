@@ -330,9 +330,12 @@ Public Class MIDualDataGrid
                 ' same record can be reselected afterwards.
                 Dim uppermostKey As DataColumn() = Me.gridSource.DS.Tables(Me.upperTable).PrimaryKey
                 Dim uppermostKeyVal(uppermostKey.Length - 1) As Object
-                For i As Integer = 0 To uppermostKey.Length - 1
-                    uppermostKeyVal(i) = UpperDataGrid.ActiveRow.Cells(uppermostKey(i).ColumnName).Value
-                Next
+                Dim hadActiveRow As Boolean = UpperDataGrid.ActiveRow IsNot Nothing
+                If hadActiveRow Then
+                    For i As Integer = 0 To uppermostKey.Length - 1
+                        uppermostKeyVal(i) = UpperDataGrid.ActiveRow.Cells(uppermostKey(i).ColumnName).Value
+                    Next
+                End If
                 Dim currentPage As Integer = UpperFindToolbar.GetCurrentPage()
                 UpperFindToolbar.DoReset(False, Nothing)
                 UpperFindToolbar.DoSavedFind(False, Nothing, Nothing)
@@ -342,7 +345,7 @@ Public Class MIDualDataGrid
                 ' Only the first primary-key column is compared; if no loaded row matches, nothing
                 ' is selected.
                 For Each row As Infragistics.Win.UltraWinGrid.UltraGridRow In UpperDataGrid.Rows
-                    If row.Cells(uppermostKey(0).ColumnName).Value = uppermostKeyVal(0) Then
+                    If hadActiveRow AndAlso row.Cells(uppermostKey(0).ColumnName).Value = uppermostKeyVal(0) Then
                         UpperDataGrid.ActiveRow = row
                         UpperDataGrid.Selected.Rows.Add(row)
                         Exit For
