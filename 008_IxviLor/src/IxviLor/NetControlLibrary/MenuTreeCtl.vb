@@ -102,9 +102,9 @@ Public Class MenuTreeCtl
 				End If
 
 				'The following only applies to theI-CIM datafile adds confirm screens
-				If CheckForCheckBoxes Then
+				If CheckForCheckBoxes AndAlso nodx IsNot Nothing Then
 					' Clears the state-image bits of nodx, the latest top-level node, so it shows
-					' no checkbox; this runs once per entry, hidden ones included.
+					' no checkbox; once nodx is set this runs once per entry, hidden ones included.
 					Dim item As New TVITEM
 					item.hItem = nodx.Handle
 					item.mask = TVIF_STATE
