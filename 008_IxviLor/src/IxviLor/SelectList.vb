@@ -218,13 +218,15 @@ Public Class SelectList
         End If
 
         ' For this table the lookup list always gains "itemId@MIITEM>track", appended after a ";"
-        ' when other lookups exist. If LookupFields already contains it, ImplicitList is not
-        ' assigned here.
+        ' when other lookups exist. If LookupFields already contains it, ImplicitList takes
+        ' LookupFields as is.
         If InfoFinder.FinderDataTable = "MISLNH" Then
             If InfoFinder.LookupFields Is Nothing OrElse InfoFinder.LookupFields.Trim.Length = 0 Then
                 TableList.ImplicitList = "itemId@MIITEM>track"
             ElseIf Not InfoFinder.LookupFields.Contains("itemId@MIITEM>track") Then
                 TableList.ImplicitList = InfoFinder.LookupFields & ";itemId@MIITEM>track"
+            Else
+                TableList.ImplicitList = InfoFinder.LookupFields
             End If
         Else
             TableList.ImplicitList = InfoFinder.LookupFields
