@@ -88,6 +88,9 @@ Public Class MICustomFieldsPanel
         nextLocation.Y = 0
 
         MainPanel.SuspendLayout()
+        For Each oldPanel As Panel In controlSets.Values
+            oldPanel.Dispose()
+        Next
         MainPanel.Controls.Clear()
         MainPanel.BackColor = Color.Transparent
         custColNames.Clear()
@@ -104,10 +107,12 @@ Public Class MICustomFieldsPanel
 
         Dim LabelWidth As Integer
 
-        ' Measures every label in the standard label font and keeps the widest; Max needs at least
-        ' one definition row, so a table with none throws here.
+        ' Measures every label in the standard label font and keeps the widest; a table with no
+        ' definition rows leaves the width at zero.
         Using g As Graphics = Me.CreateGraphics
-            LabelWidth = CInt(cols.Cast(Of DataRow).Max(Function(dr) g.MeasureString(dr("label").ToString(), standardLabel.Font).Width))
+            If cols.Length > 0 Then
+                LabelWidth = CInt(cols.Cast(Of DataRow).Max(Function(dr) g.MeasureString(dr("label").ToString(), standardLabel.Font).Width))
+            End If
         End Using
         ' Example: a widest label of 120.4 px becomes 120, plus 14 gives 134, above the 88 px
         ' sample, so labels get 134 px; the text editor then gets 303 - (134 - 88 + 7) = 250 px,
@@ -174,7 +179,7 @@ Public Class MICustomFieldsPanel
 
                     ' A missing or blank mask gives a plain text editor capped at 2000 characters;
                     ' any other mask gives a masked editor.
-                    If field("mask") Is Nothing OrElse field("mask").Trim.Length = 0 Then
+                    If IsDBNull(field("mask")) OrElse field("mask") Is Nothing OrElse field("mask").Trim.Length = 0 Then
                         Dim editor As Infragistics.Win.UltraWinEditors.UltraTextEditor = New Infragistics.Win.UltraWinEditors.UltraTextEditor
                         With editor
                             .Location = New Point(LabelWidth, standardLabel.Location.Y)
@@ -435,7 +440,7 @@ Public Class MICustomFieldsPanel
 
     Private Sub btnSend_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Prefixes the mailto scheme to the editor's text, so that text has to be an address.
-        MIUtils.OpenUrl("mailto: " & sender.Tag.Text)
+        MIUtils.OpenUrl("mailto:" & sender.Tag.Text)
     End Sub
 
     ''' <summary>
@@ -471,6 +476,7 @@ Public Class MICustomFieldsPanel
             ' the editor.
             Me.EndCurrentEdit()
         End If
+        dlog.Dispose()
 
     End Sub
 #End Region
