@@ -77,9 +77,8 @@ Public Class MIUltraToolbarsManager
             ' are left out of the saved set.
             If tool.ShortcutResolved <> Shortcut.None AndAlso _
                     Not _reservedKeyboardShortcuts.Contains(tool.ShortcutResolved) Then
-                ' Dictionary.Add throws ArgumentException if the same tool key is reached twice
-                ' within one toolbar's tree.
-                shortcutsDictionary.Add(tool.Key, CInt(tool.ShortcutResolved))
+                ' A tool key reached twice within one toolbar's tree keeps a single entry.
+                shortcutsDictionary(tool.Key) = CInt(tool.ShortcutResolved)
             End If
 
             If TypeOf tool Is PopupMenuTool Then
