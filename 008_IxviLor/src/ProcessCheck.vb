@@ -78,6 +78,10 @@ Public Class ProcessCheck
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        StopTimer()
+        RemoveHandler _myTimer.Elapsed, AddressOf CheckStatus
+        _myTimer.Dispose()
+
         ' Detaches from _uiSource so a later finalization no longer raises ProcessFinished.
         RemoveHandler _uiSource.ProcessFinalized, AddressOf ProcessFinalized
 
