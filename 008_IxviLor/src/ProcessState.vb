@@ -130,12 +130,12 @@ Public Class ProcessState
 
         Select Case Controltype
             Case 0
-                pbPercents.Value = _processCheck.StatusPercent
+                If _processCheck.StatusPercent >= 0 Then pbPercents.Value = _processCheck.StatusPercent
             Case 2
                 ' A negative StatusPercent means the process is pulsing, so the percent bar is
                 ' swapped for the marquee; the ElseIf shows the percent bar again whenever it is
                 ' hidden and the first test fails.
-                If _processCheck.StatusPercent < 0 AndAlso Not MarqueeBar.Visible Then
+                If _processCheck.StatusPercent < 0 Then
                     'The process is "pulsing". Without stopping the process give the illusion that it 
                     'is working by making the progressbar do the marqueeBar's cycle.
                     pbPercents.Enabled = False
@@ -150,7 +150,7 @@ Public Class ProcessState
                     pbPercents.Visible = True
                 End If
 
-                pbPercents.Value = _processCheck.StatusPercent
+                If _processCheck.StatusPercent >= 0 Then pbPercents.Value = _processCheck.StatusPercent
         End Select
 
         ' In mode 0 the label is disabled, so the text is never updated.
