@@ -118,8 +118,8 @@ Public Class DBBaseClass
 	  As Object
 		Dim mError As IxviLor.Server.MIError = MIError.getmError
 
-		' The key is computed even when useCache is False, because a successful result is stored
-		' under it further down whatever useCache says.
+		' The key is computed even when useCache is False, because a successful result other than
+		' a reader is stored under it further down whatever useCache says.
 		Dim cacheKey As String = New IxviLor.SharedGlobals.MIMemoryCacheKey("ExecuteQuery", CommandText, CommandType, tableName, CommandParms, currentDatabase, currentUserId, Nothing).Value
 		If useCache Then
 			Dim cachedValue As Object = IxviLor.SharedGlobals.MIMemoryCache.GetObject(Of Object)(cacheKey)
@@ -143,10 +143,10 @@ Public Class DBBaseClass
 		Dim retry As Boolean = False
 		Dim StartTime As DateTime = DateTime.Now
 		' The retry window closes 70 seconds after the first attempt starts; StopTime keeps that
-		' moment as a time of day, and StartTime is then reused as the current time at the bottom
-		' of the loop.
+		' moment as a full date and time, and StartTime is then reused as the current time at the
+		' bottom of the loop.
 		StartTime = StartTime.AddSeconds(70)
-		Dim StopTime As TimeSpan = StartTime.TimeOfDay
+		Dim StopTime As DateTime = StartTime
 		' Counts only retryable failures; the loop ends after the fifth one, so at most five
 		' attempts run, e.g. failures on attempts 1 to 4 repeat the query and a fifth failure ends
 		' it.
@@ -224,7 +224,7 @@ Public Class DBBaseClass
 					retry = False
 					ErrDescription = ex.Message
 				Finally
-					If ResultType <> IxviLor.Globals.gReturnType.adodr Then
+					If ResultType <> IxviLor.Globals.gReturnType.adodr OrElse ErrFound Then
 						' We don't want to close the connection here if we are receiving a reader because otherwise the reader closes as well.
 						mDbConn.closeCn()
 					End If
@@ -242,7 +242,7 @@ Public Class DBBaseClass
 				Exit Do
 			End If
 			StartTime = DateTime.Now
-		Loop While (StartTime.TimeOfDay < StopTime)
+		Loop While (StartTime < StopTime)
 
 		' Only the last error message is logged, together with the command text; earlier retried
 		' failures leave no log entry.
@@ -252,7 +252,9 @@ Public Class DBBaseClass
 		Else
 			' The sliding expiration is converted to whole seconds with Visual Basic rounding,
 			' e.g. 2.5 becomes 2 and 2.7 becomes 3.
-			IxviLor.SharedGlobals.MIMemoryCache.SetObject(Of Object)(cacheKey, queryOutput, mDbConn.mConfig.IsAzureServer, CType(cacheSlidingExpirationSeconds, Integer), updateCacheFilter)
+			If ResultType <> IxviLor.Globals.gReturnType.adodr Then
+				IxviLor.SharedGlobals.MIMemoryCache.SetObject(Of Object)(cacheKey, queryOutput, mDbConn.mConfig.IsAzureServer, CType(cacheSlidingExpirationSeconds, Integer), updateCacheFilter)
+			End If
 			Return queryOutput
 		End If
 #End Region
@@ -340,12 +342,12 @@ Public Class DBBaseClass
 				Try
 					Using dbCommand As IDbCommand = mDbConn.GetCommandObj(CommandText, CommandType, CommandParms, timeout)
 						mDbConn.openCn()
-						' On success the affected row count is returned as is, not 0;
-						' SqlCommand.ExecuteNonQuery reports -1 for statements that count no rows,
-						' which matches the failure value.
+						' On success the affected row count is returned (MIServerLicenseProvider
+						' reads it), and 0 for statements that count no rows, so that
+						' SqlCommand's -1 for them is not mistaken for a failure.
 						Dim retval As Integer = dbCommand.ExecuteNonQuery
 						dbCommand.Parameters.Clear()
-						Return retval
+						Return If(retval < 0, 0, retval)
 					End Using
 				Catch ex As Exception
 					If logError Then
@@ -430,6 +432,7 @@ Public Class DBBaseClass
 
 							bulkCopy.BulkCopyTimeout = 1200 'in seconds | Overriding default connection timeout limit, just in case there is a lot of data to copy.
 							bulkCopy.WriteToServer(dtChanges)
+							dtChanges.AcceptChanges()
 						End Using
 					End If
 				Finally
@@ -570,7 +573,7 @@ Public Class DBBaseClass
 				' Original values are used so a changed key or a deleted row still shows the key
 				' the database row had; a blank value is shown as '', e.g. keys captioned "Id" and
 				' "Code" holding 7 and "" give "Id 7, Code ''".
-				Str = CType(e.Row.Item(s, DataRowVersion.Original), String)
+				Str = CType(e.Row.Item(s, If(e.Row.HasVersion(DataRowVersion.Original), DataRowVersion.Original, DataRowVersion.Current)), String)
 				If (Str.Trim = "") Then Str = "''"
 				If (itr = 0) Then
 					' The first key column restarts the string, so nothing from the previous row
