@@ -207,14 +207,14 @@ Namespace DB
                     Return Nothing
                 Else
                     Dim i As Integer
-                    ' The key search is lowercased, so PWD= and Pwd= also match. connStr begins
-                    ' with mLogin, so a semicolon found in it lines up with mLogin positions. For
+                    ' The key search is lowercased, so PWD= and Pwd= also match. The semicolon is
+                    ' searched in mLogin itself; a last value without one runs to the end. For
                     ' "server=S;uid=U;PWD=abc;", i is 15, j is 22, and the result is Substring(19,
                     ' 3) = "abc".
                     i = mLogin.ToLower.IndexOf("pwd=")
                     If i < 0 Then Return Nothing
-                    Dim j As Integer = connStr.IndexOf(";", i)
-                    If j < 0 Then Return Nothing
+                    Dim j As Integer = mLogin.IndexOf(";", i)
+                    If j < 0 Then j = mLogin.Length
                     Return mLogin.Substring(i + 4, j - i - 4)
                 End If
             End Get
