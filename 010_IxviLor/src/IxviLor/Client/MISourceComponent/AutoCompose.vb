@@ -178,6 +178,7 @@ Public Class AutoCompose
                     ' and marks that slot checked with its read-write flag; for example, saved C
                     ' in the list A,B,C gives 2.
                     Index = Array.IndexOf(CType(Me.ExplicitCollection.Item(Tbl), Array), ExplicitName)
+                    If Index < 0 Then Continue For
                     Me.CheckedExplicitCollection.Item(Tbl)(Index) = True
                     ' ReadOnlyList is stored inverted, so ReadOnlyList False marks the slot
                     ' read-write.
@@ -568,6 +569,12 @@ Public Class AutoCompose
             If SelectedIndex <> -1 Then
                 Me.lbxSelect.Items.RemoveAt(SelectedIndex)
                 Me.ListTables.Remove(TableName)
+                Me.ReadWriteTableCollection.Remove(TableName)
+                Me.PageSizeTableCollection.Remove(TableName)
+                Me.ExplicitCollection.Remove(TableName)
+                Me.CheckedExplicitCollection.Remove(TableName)
+                Me.ReadWriteExplicitCollection.Remove(TableName)
+                Me.FilterTableCollection.Remove(TableName)
             End If
 
             'check between tablesList position
