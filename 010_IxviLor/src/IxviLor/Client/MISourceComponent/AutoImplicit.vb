@@ -253,7 +253,6 @@ Public Class AutoImplicit
                         Next
 
                         ReDim _strImplicitTables(T - 1)
-                    End If
 
                     L = 0
 
@@ -275,6 +274,7 @@ Public Class AutoImplicit
                         End If
 
                     Next
+                    End If
 
                     ' The rowVer column is dropped from every lookup table, so it is never offered
                     ' for selection.
@@ -333,7 +333,6 @@ Public Class AutoImplicit
                                 Next
 
                                 ReDim _strImplicitTables(T - 1)
-                            End If
 
                             n = 0
                             For k = 0 To dtTableDef.Rows.Count - 1
@@ -344,6 +343,7 @@ Public Class AutoImplicit
                                     n = n + 1
                                 End If
                             Next
+                            End If
 
                             strTmpImplicitsForHeader = strHeaderImplicitTables(i) & ">rowVer"
                             If tmpImplicitForExpHash.ContainsKey(strTmpImplicitsForHeader) = True Then
