@@ -31,8 +31,8 @@ Namespace IxviLor.Client.MISourceComponent
         End Function
         	''' <summary>
         	''' The incoming value is never given to AutoCompose, so the dialog always starts empty.
-        	''' The result is ComposeInfo on OK, and Nothing on cancel or when the host offers no
-        	''' editor service.
+        	''' The result is ComposeInfo on OK, the original value on cancel, and Nothing when the
+        	''' host offers no editor service.
         	''' </summary>
         	Public Overloads Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
             Dim svc As IWindowsFormsEditorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
@@ -41,7 +41,7 @@ Namespace IxviLor.Client.MISourceComponent
 			If svc.ShowDialog(X) = DialogResult.OK Then
                 Return X.ComposeInfo
             End If
-			Return Nothing
+			Return value
 		End Function
 	End Class
 
@@ -89,6 +89,7 @@ Namespace IxviLor.Client.MISourceComponent
             Dim x As DVSettings = New DVSettings(SetCollection)
             Dim i As Integer
             If x.ShowDialog() = DialogResult.OK Then
+                cs.OnComponentChanging(MyControl, Nothing)
                 ' Matching is by table name, and the first item with an equal TableName wins. Only
                 ' SelIndex and SelAcs are copied, so the SelString and RowFilter built by the
                 ' dialog stay in OrderKeyCol. For example, an Orders entry with SelIndex 2 and
@@ -102,9 +103,9 @@ Namespace IxviLor.Client.MISourceComponent
 						End If
 					Next
                 Next
+                cs.OnComponentChanged(MyControl, Nothing, Nothing, Nothing)
             End If
-            ' Raised whether or not OK was pressed.
-            cs.OnComponentChanged(MyControl, Nothing, Nothing, Nothing)
+            x.Dispose()
         End Sub
         ''' <summary>
         ''' AutoCompose is seeded with the current tables and LateRead when a list exists, and
@@ -126,6 +127,7 @@ Namespace IxviLor.Client.MISourceComponent
                 MyControl.LateRead = sc.DLateRead
                 changeService.OnComponentChanged(MyControl, Nothing, Nothing, Nothing)
             End If
+            sc.Dispose()
         End Sub
 		''' <summary>
 		''' Link editing needs at least one table. On OK, the whole ListCollection is replaced by
@@ -133,7 +135,7 @@ Namespace IxviLor.Client.MISourceComponent
 		''' </summary>
 		Private Sub OnFKListSelected(ByVal sender As Object, ByVal args As EventArgs)
 			Dim changeService As IComponentChangeService = GetService(GetType(IComponentChangeService))
-			If MyControl.ListCollection.Count < 1 Then
+			If MyControl.ListCollection Is Nothing OrElse MyControl.ListCollection.Count < 1 Then
 				MessageBox.Show("Select ListCollection")
 				Exit Sub
 			End If
@@ -143,13 +145,14 @@ Namespace IxviLor.Client.MISourceComponent
 				MyControl.ListCollection = sc.RetColInfo
 				changeService.OnComponentChanged(MyControl, Nothing, Nothing, Nothing)
 			End If
+			sc.Dispose()
 		End Sub
 		''' <summary>
 		''' Uses the same at-least-one-table guard as the FK verb and raises no change notification.
 		''' </summary>
 		Private Sub OnLoadDataSetSelected(ByVal sender As Object, ByVal args As EventArgs)
             'create Dataset
-            If MyControl.ListCollection.Count < 1 Then
+            If MyControl.ListCollection Is Nothing OrElse MyControl.ListCollection.Count < 1 Then
                 MessageBox.Show("Select ListCollection")
                 Exit Sub
             End If
