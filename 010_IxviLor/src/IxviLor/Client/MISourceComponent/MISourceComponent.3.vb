@@ -357,14 +357,6 @@ Partial Public Class MISourceComponent
             ' results.
             ErrorTable.Clear()
 
-            ' The old dataset is disposed here, so an exit on a server error below leaves m_DS as
-            ' an empty DataSet.
-            If m_DS IsNot Nothing Then
-                m_DS.Dispose()
-                m_DS = Nothing
-                m_DS = New DataSet
-            End If
-
             ' The "Errors" table is taken out of the data before Manager and the handlers see it,
             ' and becomes ErrorTable.
             If tmpDS.Tables.Contains("Errors") Then
@@ -391,6 +383,12 @@ Partial Public Class MISourceComponent
             ' they never show as pending user changes.
             UpdateFromISODateFields(tmpDS)
             tmpDS.AcceptChanges()
+            ' The old dataset is disposed only once the new one is ready to replace it.
+            If m_DS IsNot Nothing Then
+                m_DS.Dispose()
+                m_DS = Nothing
+                m_DS = New DataSet
+            End If
             m_DS = tmpDS
             ' Must come after m_DS is set, so the sorts and OrderKeyCol refer to the new tables.
             ResetManager()
@@ -492,10 +490,10 @@ Partial Public Class MISourceComponent
             If args.Row.RowState = DataRowState.Detached Then Exit Sub
             ' The column changed should check that it is not the key column
             Dim st() As String = Manager.DataViewSettings(args.Column.Table).Sort.Split(","c)
-            ' The match is exact, e.g. with sort "CODE,NAME" an edit to NAME raises
-            ' KeySourceChanging, while parts such as "NAME DESC" or " NAME" match no column.
+            ' Each part is trimmed and its direction word dropped, e.g. with sort
+            ' "CODE DESC, NAME DESC" an edit to NAME raises KeySourceChanging.
             For i As Integer = 0 To st.Length - 1
-                If args.Column.ColumnName = st(i) Then
+                If args.Column.ColumnName = st(i).Trim.Split(" "c)(0) Then
                     RaiseEvent KeySourceChanging(sender, args)
                     Exit Sub
                 End If
@@ -675,12 +673,16 @@ Partial Public Class MISourceComponent
                 Exit Try
             End If
             ' For a wrapped exception, the text before "--->" is split on ":" and the second piece
-            ' recorded, e.g. "System.Exception: Timeout ---> ..." records " Timeout "; that text
-            ' must hold a colon, or the indexing throws out of this handler.
+            ' recorded, e.g. "System.Exception: Timeout ---> ..." records " Timeout "; when that
+            ' text holds no colon, the whole message is recorded.
             Dim ind As Integer = ex.Message.IndexOf("--->")
             If ind > 0 Then
                 Dim errs() As String = ex.Message.Substring(0, ind).Split(":"c)
-                InsertErrRow(0, "", errs(1), 0, "")
+                If errs.Length > 1 Then
+                    InsertErrRow(0, "", errs(1), 0, "")
+                Else
+                    InsertErrRow(0, "", ex.Message, 0, "")
+                End If
             Else
                 InsertErrRow(0, "", ex.Message, 0, "")
             End If
