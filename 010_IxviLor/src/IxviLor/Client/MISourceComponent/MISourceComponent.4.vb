@@ -122,8 +122,9 @@ Namespace IxviLor.Client.MISourceComponent
             ' an unknown table, and Clear would then throw.
             Me.DS.Tables(T.TableName).Clear()
           Next
-          ' Unlike the paging methods, this merges the rows as received, with no ISO date
-          ' conversion and no AcceptChanges beforehand.
+          ' Like the paging methods, dates are converted and the rows accepted before the merge.
+          UpdateFromISODateFields(DS)
+          DS.AcceptChanges()
           Me.DS.Merge(DS)
           Me.DS.EnforceConstraints = True
         End If
@@ -146,6 +147,7 @@ Namespace IxviLor.Client.MISourceComponent
         Else
           Call InsertErrRow(0, "", Ex.Message, 0, "")
         End If
+        RestoreAfterFailedMerge(ReadName)
         Exit Sub
       End Try
 
@@ -240,6 +242,7 @@ Namespace IxviLor.Client.MISourceComponent
         Else
           Call InsertErrRow(0, "", Ex.Message, 0, "")
         End If
+        RestoreAfterFailedMerge(TableName)
 
       End Try
 
@@ -319,6 +322,7 @@ Namespace IxviLor.Client.MISourceComponent
         Else
           Call InsertErrRow(0, "", Ex.Message, 0, "")
         End If
+        RestoreAfterFailedMerge(TableName)
 
       End Try
 
@@ -401,6 +405,7 @@ Namespace IxviLor.Client.MISourceComponent
         Else
           Call InsertErrRow(0, "", Ex.Message, 0, "")
         End If
+        RestoreAfterFailedMerge(TableName)
 
       End Try
 
@@ -482,6 +487,7 @@ Namespace IxviLor.Client.MISourceComponent
         Else
           Call InsertErrRow(0, "", Ex.Message, 0, "")
         End If
+        RestoreAfterFailedMerge(TableName)
       End Try
 
     End Sub
@@ -665,8 +671,23 @@ Namespace IxviLor.Client.MISourceComponent
         Else
           Call InsertErrRow(0, "", Ex.Message, 0, "")
         End If
+        RestoreAfterFailedMerge(TableName)
       End Try
 
+    End Sub
+
+    Private Sub RestoreAfterFailedMerge(ByVal TableName As String)
+      ' Constraints are off only inside the merge block, so this acts only when the merge stopped
+      ' before they were turned back on.
+      If Me.DS Is Nothing OrElse Me.DS.EnforceConstraints Then Exit Sub
+      Try
+        Me.DS.EnforceConstraints = True
+      Catch
+        ' The violation was already recorded by the caller's error row.
+      End Try
+      If Not parentForm Is Nothing Then
+        parentForm.BindingContext(Me, TableName).ResumeBinding()
+      End If
     End Sub
 
     ''' <summary>
