@@ -204,6 +204,7 @@ Namespace IxviLor.Client.MISourceComponent
             End If
 
             Dim ret As New DataSet
+            Dim bindingSuspended As Boolean = False
             Try
                 ' Avoids the user being logged off while importing BOM and PO
                 MIUtils.ResetTimeoutTimer()
@@ -238,6 +239,7 @@ Namespace IxviLor.Client.MISourceComponent
                 If parentForm IsNot Nothing Then
                     parentForm.BindingContext(Me, TableName).SuspendBinding()
                 End If
+                bindingSuspended = True
 
                 ' Constraints are off while tables are emptied and refilled, so rows that are
                 ' briefly orphaned or duplicated during the merge do not throw.
@@ -262,6 +264,7 @@ Namespace IxviLor.Client.MISourceComponent
                 If parentForm IsNot Nothing Then
                     parentForm.BindingContext(Me, TableName).ResumeBinding()
                 End If
+                bindingSuspended = False
             Catch Excep As System.Net.WebException
                 InsertErrRow(0, "", Excep.Message, 703)
             Catch Excep As System.Exception
@@ -276,6 +279,8 @@ Namespace IxviLor.Client.MISourceComponent
                 Else
                     InsertErrRow(0, "", Excep.Message, 0)
                 End If
+            Finally
+                If bindingSuspended Then RestoreMergeState(TableName, String.IsNullOrWhiteSpace(groupByFields))
             End Try
         End Sub
 
@@ -284,6 +289,7 @@ Namespace IxviLor.Client.MISourceComponent
         ''' server returns; a server error leaves DS unchanged and is recorded in ErrorTable.
         ''' </summary>
         Public Sub ReadOne(ByVal tblName As String, ByVal fldValues() As Object, Optional ByVal useCache As Boolean = False, Optional ByVal cacheSlidingExpirationSeconds As Double = 5)
+            Dim bindingSuspended As Boolean = False
             Try
                 ' Avoids the user being logged off while importing BOM and PO
                 MIUtils.ResetTimeoutTimer()
@@ -309,10 +315,14 @@ Namespace IxviLor.Client.MISourceComponent
                 ' A Nothing result ends the call here, before binding is suspended or any table is
                 ' cleared.
                 If InvDS Is Nothing Then Exit Sub
+                For Each dt As DataTable In InvDS.Tables
+                    If Not DS.Tables.Contains(dt.TableName) Then Throw New DataException("Table " & dt.TableName & " is not in DS.")
+                Next
 
                 If parentForm IsNot Nothing Then
                     parentForm.BindingContext(Me, tblName).SuspendBinding()
                 End If
+                bindingSuspended = True
 
                 DS.EnforceConstraints = False
                 For Each dt As DataTable In InvDS.Tables
@@ -328,6 +338,7 @@ Namespace IxviLor.Client.MISourceComponent
                 If parentForm IsNot Nothing Then
                     parentForm.BindingContext(Me, tblName).ResumeBinding()
                 End If
+                bindingSuspended = False
 
             Catch Excep As System.Net.WebException
                 InsertErrRow(0, "", Excep.Message, 703)
@@ -344,6 +355,8 @@ Namespace IxviLor.Client.MISourceComponent
                     InsertErrRow(0, "", Excep.Message, 0)
                 End If
 
+            Finally
+                If bindingSuspended Then RestoreMergeState(tblName, True)
             End Try
         End Sub
 
@@ -354,6 +367,7 @@ Namespace IxviLor.Client.MISourceComponent
         ''' </summary>
         Public Sub ReadAll(ByVal tblName As String, ByVal fldValues As Object()(), Optional ByVal useCache As Boolean = False, Optional ByVal cacheSlidingExpirationSeconds As Double = 5)
             Dim InvDS As New DataSet
+            Dim bindingSuspended As Boolean = False
             Try
                 ' Avoids the user being logged off while importing BOM and PO
                 MIUtils.ResetTimeoutTimer()
@@ -365,6 +379,7 @@ Namespace IxviLor.Client.MISourceComponent
                 If parentForm IsNot Nothing Then
                     parentForm.BindingContext(Me, tblName).SuspendBinding()
                 End If
+                bindingSuspended = True
 
                 DS.EnforceConstraints = False
                 ' Only the target table is emptied, and only once, so each record merged in the
@@ -405,6 +420,7 @@ Namespace IxviLor.Client.MISourceComponent
                 If parentForm IsNot Nothing Then
                     parentForm.BindingContext(Me, tblName).ResumeBinding()
                 End If
+                bindingSuspended = False
 
             Catch Excep As System.Net.WebException
                 InsertErrRow(0, "", Excep.Message, 703)
@@ -420,6 +436,7 @@ Namespace IxviLor.Client.MISourceComponent
                     InsertErrRow(0, "", Excep.Message, 0)
                 End If
             Finally
+                If bindingSuspended Then RestoreMergeState(tblName, True)
                 InvDS = Nothing
             End Try
         End Sub
@@ -593,6 +610,17 @@ Namespace IxviLor.Client.MISourceComponent
                 ' switched off.
                 AllowEvents = True
             End Try
+        End Sub
+
+        Private Sub RestoreMergeState(ByVal bindName As String, ByVal enforce As Boolean)
+            Try
+                If enforce AndAlso DS IsNot Nothing Then DS.EnforceConstraints = True
+            Catch
+                ' The failure that left them off is already in ErrorTable.
+            End Try
+            If parentForm IsNot Nothing Then
+                parentForm.BindingContext(Me, bindName).ResumeBinding()
+            End If
         End Sub
 
 
