@@ -94,7 +94,7 @@ Partial Public Class MISrcDbManager
         Catch ex As Exception
             mErr.InsertErrRow(IxviLor.Globals.gErrLevels.Error, "MISrcDbManager", "RestoreBackup", "", String.Format("An error has occured while restoring the database. {0}", ex.Message), 0, "")
         Finally
-            _backupRestore.InProgress.AddOrUpdate(databaseName, True, Function(oldKey, oldValue)
+            _backupRestore.InProgress.AddOrUpdate(databaseName, False, Function(oldKey, oldValue)
                                                                           Return False
                                                                       End Function)
 
