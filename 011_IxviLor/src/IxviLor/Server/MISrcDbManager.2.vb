@@ -353,6 +353,7 @@ Partial Public Class MISrcDbManager
         ' early Return below.
         Dim alertsPaused = StopPushAlerts()
         Dim dbMaster = "master"
+        Dim restoreClaimed As Boolean = False
         Try
             Dim dirName As String = Path.GetDirectoryName(New FileInfo(backupPath).ToString())
             If MIGlobalUtils.IsValidDir(dirName, False) AndAlso Not Directory.Exists(dirName) Then
@@ -392,7 +393,7 @@ Partial Public Class MISrcDbManager
                         conn.closeCn()
                         ' Taking the database offline with ROLLBACK IMMEDIATE ends other sessions
                         ' so that RESTORE with REPLACE can overwrite it.
-                        strSQL = String.Format("ALTER DATABASE [{0}] SET OFFLINE WITH ROLLBACK IMMEDIATE; 
+                        strSQL = String.Format("IF DB_ID(@dbName) IS NOT NULL ALTER DATABASE [{0}] SET OFFLINE WITH ROLLBACK IMMEDIATE; 
                                        RESTORE DATABASE [{1}] FROM DISK='{2}' WITH", dbName.Replace("]", "]]"), dbName.Replace("]", "]]"), backupPath.Replace("'", "''"))
                         dataDir = GetDBInstanceDir(False, alternateConnectionString)
                         Dim logicalName, fileExt, newFilePath As String
@@ -401,7 +402,7 @@ Partial Public Class MISrcDbManager
                             fileExt = Path.GetExtension(physicalName)
                             ' changingOrgId is set when the backup's data file name differs from
                             ' the target name; this tells UpdateOrgIds to rewrite the org id rows.
-                            If fileExt.ToUpper() = ".MDF" AndAlso Path.GetFileNameWithoutExtension(physicalName).ToUpper() <> dbName Then
+                            If fileExt.ToUpper() = ".MDF" AndAlso Path.GetFileNameWithoutExtension(physicalName).ToUpper() <> dbName.ToUpper() Then
                                 changingOrgId = True
                             End If
                             ' Every file is moved into the instance data folder under the target
@@ -415,17 +416,19 @@ Partial Public Class MISrcDbManager
                         ' option; with no files at all the statement ends in WITH REPLACE.
                         strSQL &= " REPLACE"
                         strSQL = strSQL.TrimEnd(",".ToCharArray())
-                        Me("master", alternateConnectionString, "").ExecuteNonQuery(strSQL, CommandType.Text, Nothing, 3600, True, True, True)
+                        Dim dbNameParam() As SqlParameter = {New SqlParameter("@dbName", SqlDbType.NVarChar, 128) With {.Value = dbName}}
+                        Me("master", alternateConnectionString, "").ExecuteNonQuery(strSQL, CommandType.Text, dbNameParam, 3600, True, True, True)
                         ' Runs against the newly restored database, only after the restore
                         ' statement has succeeded.
                         UpdateOrgIds(changingOrgId, dbName)
                     End If
                 Case ".bacpac"
-                    ' Only one bacpac restore may run for each database name: this checks the
-                    ' InProgress flag that is set further below, and the early Return still runs
+                    ' Only one bacpac restore may run for each database name: this claims the
+                    ' InProgress flag in one atomic step, and the early Return still runs
                     ' the Finally block.
                     Dim restoreInProgress As Boolean = False
-                    _backupRestore.InProgress.TryGetValue(dbName, restoreInProgress)
+                    restoreClaimed = _backupRestore.InProgress.TryAdd(dbName, True) OrElse _backupRestore.InProgress.TryUpdate(dbName, True, False)
+                    restoreInProgress = Not restoreClaimed
                     If restoreInProgress Then
                         mErr.InsertErrRow(1, "MISrcDbManager", "RestoreBackup", "", "A database restore is already in progress.", 0, Nothing)
                         wrkDs.Merge(mErr.errTable)
@@ -473,18 +476,21 @@ Partial Public Class MISrcDbManager
                         ' restore ends.
                         wrkDs.Merge(mErr.errTable)
                         Return wrkDs
+                    Else
+                        _backupRestore.InProgress.TryUpdate(dbName, False, True)
                     End If
                 Case Else
                     Dim cParam = String.Format("db: {0}", dbMaster)
                     mErr.InsertErrRow(1, "MISrcDbManager", "RestoreBackup", cParam, "Database File is not a supported type!", 0, Nothing)
-                    ' An unknown extension also clears the InProgress flag for this database.
-                    _backupRestore.InProgress.AddOrUpdate(dbName, False, Function(oldKey, oldValue) False)
+                    ' An unknown extension records an idle InProgress flag only when none is stored yet.
+                    _backupRestore.InProgress.TryAdd(dbName, False)
             End Select
         Catch ex As Exception
             ' An exception at any stage is logged at level 1 against master, and the merged error
             ' table is returned.
             Dim cParam = String.Format("db: {0}", dbMaster)
             mErr.InsertErrRow(1, "MISrcDbManager", "RestoreBackup", cParam, "", 0, ex.Message)
+            If restoreClaimed Then _backupRestore.InProgress.TryUpdate(dbName, False, True)
         Finally
             conn.closeCn()
             If alertsPaused Then StartPushAlerts()
@@ -584,7 +590,7 @@ Partial Public Class MISrcDbManager
                     MaxSizeInBytes =  DATABASEPROPERTYEX(@dbName, 'MaxSizeInBytes') 
                     {0}
                 FROM sys.database_files;", strAzureFields)
-        Dim params As New List(Of SqlClient.SqlParameter) From {New SqlClient.SqlParameter("@dbName", SqlDbType.NVarChar, 12) With {.Value = dbName}}
+        Dim params As New List(Of SqlClient.SqlParameter) From {New SqlClient.SqlParameter("@dbName", SqlDbType.NVarChar, 128) With {.Value = dbName}}
         Return Me(dbName, decryptedConnectionString, "").ExecuteQuery(gReturnType.DS, strSQL, CommandType.Text, "GetDatabaseProperties", params.ToArray(), False, 5.0, 360, Nothing, Nothing, Nothing)
     End Function
 
