@@ -410,7 +410,7 @@ Namespace IxviLor.Server
         Try
           ' The version is raised only when a script targets a higher version than any earlier
           ' script. It is written inside the transaction, so it commits or rolls back together
-          ' with the schema changes. Exceptions in this block are ignored and the loop continues.
+          ' with the schema changes. Exceptions in this block roll back the transaction and end the run.
           If sequenceInfo.Value.ToVersion > toVersion Then
             toVersion = sequenceInfo.Value.ToVersion
 
@@ -431,6 +431,14 @@ Namespace IxviLor.Server
             End If
           End If
         Catch ex As Exception
+          err.InsertErrRow(2, "MISrcDbManager", "UpdateVersion", "db: " & dbToMigrate, "", 0, ex.Message)
+          'Notify ProcessManager
+          MIProcessManager.SetProcessCanceled(key)
+          MIProcessManager.DeleteName(key)
+          'Rollback the transaction
+          cmt.RollbackTrans()
+          resultDs.Merge(err.errTable)
+          Return (resultDs)
         End Try
       Next
 
