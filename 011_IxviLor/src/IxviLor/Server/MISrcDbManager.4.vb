@@ -148,10 +148,15 @@ Namespace IxviLor.Server
                     If Not String.IsNullOrEmpty(item.Value.SqlFile) Then
                         Dim cmds() As String = DBScripts.Utils.GetCommands(item.Value.SqlFile)
                         If IsNothing(cmds) Then
-                            ' When GetCommands returns Nothing, counting ends without adding SQL
-                            ' commands. versionFound is already True, so the downgrade still
-                            ' proceeds.
-                            Exit For
+                            ' When GetCommands returns Nothing, the downgrade is canceled before
+                            ' any schema step runs.
+                            Dim tableName As String = "db: " & dbName
+                            errObj.InsertErrRow(ErrorTypes.MISC_GENERIC_ERR, "MISrcDbManager", "ConvertDB", tableName, _
+                            "The SQL commands for this conversion could not be read.", 0)
+                            MIProcessManager.SetProcessCanceled(sProcessName)
+                            MIProcessManager.DeleteName(sProcessName)
+                            sReturnDs.Merge(errObj.errTable)
+                            Return sReturnDs
                         End If
                         stepTotal += cmds.Length
                     End If
@@ -342,7 +347,7 @@ Namespace IxviLor.Server
                 End If
                 Dim dataScripts() As String = DBScripts.Utils.GetCommands(item.Value.SqlFile)
                 Try
-                    iCurPercentComplete += perStepIncreaseno
+                    iCurPercentComplete += perStepIncreaseno * dataScripts.Length
                     updateMsg = "Converting tables..."
                     RaiseEvent progressUpdate(updateMsg, iCurPercentComplete)
                     ' Update process status
@@ -351,8 +356,7 @@ Namespace IxviLor.Server
                         Return sReturnDs
                     End If
                     ' All commands from the SQL file go to ExecuteNonQuery as one list. The SQL
-                    ' step advances progress by a single share, even though the count gave it one
-                    ' share per command.
+                    ' step advances progress by one share per command, matching the count.
                     Me(dbName).ExecuteNonQuery(dataScripts.ToList, True, Nothing, gnDefaultTimeOut, True, True, True)
                     Exit For
                 Catch ex As Exception
