@@ -117,6 +117,7 @@ Partial Public Class MISrcDbManager
         Catch ex As Exception
             mErr.InsertErrRow(1, "MISrcDbManager", "ResetWebServices", "", "", 0, ex.Message)
         End Try
+        tDS.Merge(mErr.errTable)
         Return tDS
     End Function
 
@@ -141,8 +142,8 @@ Partial Public Class MISrcDbManager
         Dim tParams As String() = param.Split(",")
         If tParams.Length < 3 Then Return tDS
         Dim tDB As String = tParams(0)
-        Dim tWhere As String = tParams(1)
-        Dim tTable As String = tParams(2)
+        Dim tWhere As String = String.Join(",", tParams, 1, tParams.Length - 2)
+        Dim tTable As String = tParams(tParams.Length - 1)
         Dim tSQL = "SELECT * FROM " & tTable
         If tWhere.Length > 0 Then tSQL = tSQL & " WHERE " & tWhere
         Dim NewTable As DataTable = MI_DBManager(tDB, Nothing, "").ExecuteQuery(gReturnType.tDataTable, tSQL, CommandType.Text, tTable, Nothing, False,
@@ -202,6 +203,8 @@ Partial Public Class MISrcDbManager
             Else
                 If tParams(3) = "1" Then
                     tDS = CType(MI_DBManager(tDB, tUser, "").ExecuteQuery(gReturnType.tDataSet, tSQL, CommandType.Text, "ReturnData", Nothing, False, 5, 360, Nothing, Nothing, Nothing), DataSet)
+                Else
+                    MI_DBManager(tDB, tUser, "").ExecuteNonQuery(tSQL, CommandType.Text, Nothing, 360, True, True, True)
                 End If
             End If
         Catch ex As Exception
@@ -219,7 +222,7 @@ Partial Public Class MISrcDbManager
         Dim oldestDate As DateTime = DateTime.MaxValue
         Dim oldestBackupName As String = ""
 
-        Dim backupNameExpr As New Regex($"{orgId.ToUpper}-[0-9]\{fileExtension}")
+        Dim backupNameExpr As New Regex($"{orgId.ToUpper}-[0-9]\{fileExtension}", RegexOptions.IgnoreCase)
         For Each backupInfo In From backupEntry In BUs.Tables("BackupInfo") Where backupNameExpr.IsMatch(backupEntry.Field(Of String)("name"))
             numberOfBackups += 1
             If CType(backupInfo("date"), DateTime) < oldestDate Then
