@@ -191,6 +191,7 @@ Partial Public Class MISrcDbManager
       Next
       db(orgId, Nothing, "").ExecuteNonQuery(stmts, False, Nothing, 360, True, True, True)
     Catch ex As Exception
+      Me.mErr.InsertErrRow(1, "MISrcDbManager", "GetFedCurrencyRates", String.Format("db: {0}", orgId), "", 0, ex.Message)
     End Try
 
     rtnTable.Merge(rstTable)
