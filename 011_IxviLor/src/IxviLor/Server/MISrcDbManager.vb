@@ -45,7 +45,7 @@ Partial Public Class MISrcDbManager
         If mSession IsNot Nothing AndAlso mSession.ClientMAC IsNot Nothing Then
             Dim conId As String = IxviLorDBConfig.GetConnectionID(dbName, mSession.sUserId, mSession.ClientMAC, mSession.IDWithoutHyphens)
             _dbClasses = (From kv In _dbClasses
-                          Where kv.Key = conId
+                          Where Not kv.Key.StartsWith(conId, StringComparison.Ordinal)
                           Select kv).ToDictionary(Function(kv As KeyValuePair(Of String, DBBaseClass)) kv.Key,
                                                   Function(kv As KeyValuePair(Of String, DBBaseClass)) kv.Value)
         End If
