@@ -192,6 +192,7 @@ Namespace IxviLor.Server
             End If
 
             Dim iLoop As Integer, tableToFlush As Object
+            tblName = tblName.ToUpper
 
             For iLoop = 0 To mComposeInfo.Length - 1
                 bDoIt = False
@@ -483,7 +484,7 @@ Namespace IxviLor.Server
 
                         tblClass.mComposeInfo = mComposeInfo
 
-                        If (tblClass.GetProtocol = gTableProtocol.ts_Detail) Then
+                        If (tblClass.GetProtocol = gTableProtocol.ts_Detail) AndAlso dt.Rows.Count > 0 Then
                             '------------------------------------------
                             'This is a detail table, if it has a datetime
                             'field, update with post time
@@ -507,6 +508,8 @@ Namespace IxviLor.Server
                         If Not (rs Is Nothing) Then
                             retDs.Merge(rs)
                         End If
+                        tblClass.Dispose()
+                        tblClass = Nothing
                     Next
                 Else
                     '---------------------------------------------------
@@ -566,7 +569,7 @@ Namespace IxviLor.Server
                 retDs.Merge(Me.mErr.errTable)
             Else
                 tblClass.mComposeInfo = mComposeInfo
-                If (tblClass.GetProtocol = gTableProtocol.ts_Detail) Then
+                If (tblClass.GetProtocol = gTableProtocol.ts_Detail) AndAlso dt.Rows.Count > 0 Then
                     '------------------------------------------
                     'This is a detail table, if it has a datetime
                     'field, update with post time
@@ -576,7 +579,11 @@ Namespace IxviLor.Server
                         Dim calcExpr As String = CType(dr("CALCEXPR"), String).Trim.ToLower
                         If calcExpr.StartsWith("convert(datetime,") Then
                             Dim colName As String = CType(dr("CALCEXPR"), String).Trim.Substring(17).TrimEnd(")"c).Trim
-                            dt.Rows(0).Item(dr("COLUMN_NAME")) = IxviLor.Globals.MIGlobalUtils.ConvertFromISODateString(CType(dt.Rows(0)(colName), String))
+                            If Not IsDBNull(dt.Rows(0)(colName)) Then
+                                dt.Rows(0).Item(dr("COLUMN_NAME")) = IxviLor.Globals.MIGlobalUtils.ConvertFromISODateString(CType(dt.Rows(0)(colName), String))
+                            Else
+                                dt.Rows(0).Item(dr("COLUMN_NAME")) = DBNull.Value
+                            End If
                         End If
                     Next
                 End If
@@ -599,6 +606,7 @@ Namespace IxviLor.Server
         Public Function GetTableClass(tblName As String, Optional permissionOverrides As IxviLor.Globals.gPermissions() = Nothing, Optional op As Integer = Nothing, Optional createProcessOnInit As Boolean = False) As Object
             'loop thru the table defs to find the Fklist (if any)
             Dim fkList As String = Nothing
+            tblName = tblName.ToUpper
             Dim iLoop As Integer
             For iLoop = 0 To mComposeInfo.Length - 1
                 If mComposeInfo(iLoop).TableName = tblName Then
@@ -833,6 +841,11 @@ Namespace IxviLor.Server
                     sLocalDM.commitTrans()
                     sInfoFrame?.commitTrans()
                 End If
+                For Each lst As ArrayList In {hList, dList, nList}
+                    For Each o In lst
+                        o.Dispose()
+                    Next
+                Next
             End Try
 
             If onlyErrorsTbl Then
@@ -1195,6 +1208,8 @@ Namespace IxviLor.Server
             Dim obj As Object
             Dim FKList As String = Nothing
 
+            tblName = tblName.ToUpper
+
             'replaced @ with key value
             If filter IsNot Nothing AndAlso filter.Contains("@") Then
                 If mComposeInfo.Length > 0 Then
@@ -1203,8 +1218,6 @@ Namespace IxviLor.Server
                     End If
                 End If
             End If
-
-            tblName = tblName.ToUpper
 
             '---------------------------------------------------------------------
             'Don't know what to expect as the return type from the create call
