@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Globalization
 Imports System.Xml
 Imports System.Xml.Linq
 Imports System.Security.AccessControl
@@ -212,23 +213,22 @@ Public Class MISettings
         Try
             Dim xmlConfigInstallDir As String = GetValue(SettingName.ClientInstallDir.ToString)
             Dim regPath As String = ("SOFTWARE\\IXVILOR\\SBM\\6.4")
-            Dim registryEntry = Registry.LocalMachine.OpenSubKey(regPath, True)
+            Dim registryEntry = Registry.LocalMachine.OpenSubKey(regPath)
             If registryEntry Is Nothing Then
                 'Handle 32 v 64 bit.
                 Dim regPath32Wow As String = ("SOFTWARE\\WOW6432NODE" + regPath.Substring(8))
                 ' "SOFTWARE" is eight characters, so Substring(8) keeps everything after it and
                 ' the fallback path becomes SOFTWARE\\WOW6432NODE\\IXVILOR\\SBM\\6.4.
-                registryEntry = Registry.LocalMachine.OpenSubKey(regPath32Wow, True)
+                registryEntry = Registry.LocalMachine.OpenSubKey(regPath32Wow)
             End If
 
             If registryEntry IsNot Nothing Then
                 Dim regInstallDir As String = registryEntry.GetValue(SettingName.ClientInstallDir.ToString)
-                ' The update runs only when the XML already holds a value that differs; with no
-                ' XML value the null-conditional Equals gives Nothing, Not applies after the =
-                ' comparison, and If treats the resulting Nothing as False.
+                registryEntry.Close()
+                ' The update runs when the XML has no value or one that differs ignoring case.
                 If (Not String.IsNullOrWhiteSpace(regInstallDir)) Then
                     ' check if directory has changed
-                    If Not xmlConfigInstallDir?.Equals(regInstallDir, StringComparison.OrdinalIgnoreCase) = True Then
+                    If Not String.Equals(xmlConfigInstallDir, regInstallDir, StringComparison.OrdinalIgnoreCase) Then
                         ' update config xml install dir 
                         SetValue(SettingName.ClientInstallDir, regInstallDir)
 
@@ -460,6 +460,9 @@ Public Class MISettings
                         End If
                     End If
                 Next
+                RegInfoEntry?.Close()
+                CompanyInfoEntry?.Close()
+                registryEntry.Close()
             End If
 
         Catch ex As Exception
@@ -476,10 +479,10 @@ Public Class MISettings
     Private Shared Sub CopyFromRegistry()
         Try
             Dim regPath As String = "SOFTWARE" + "\\IXVILOR\\SBM\\"
-            Dim registryEntry = Registry.LocalMachine.OpenSubKey(regPath, True)
+            Dim registryEntry = Registry.LocalMachine.OpenSubKey(regPath)
             If (registryEntry Is Nothing) Then
                 Dim regPath32 As String = ("SOFTWARE\\WOW6432NODE" + "\\IXVILOR\\SBM\\")
-                registryEntry = Registry.LocalMachine.OpenSubKey(regPath32, True)
+                registryEntry = Registry.LocalMachine.OpenSubKey(regPath32)
             End If
 
             If (registryEntry Is Nothing) Then
@@ -489,6 +492,7 @@ Public Class MISettings
             Dim names() = registryEntry.GetSubKeyNames()
 
             If (names Is Nothing OrElse names.Length < 1) Then
+                registryEntry.Close()
                 Return
             End If
 
@@ -497,9 +501,10 @@ Public Class MISettings
             ' Subkey names that parse as Decimal are kept and the rest dropped, e.g. 6.3, 6.4 and
             ' Tools give 6.3 and 6.4, so 6.4 is chosen; with no numeric subkey nothing is
             ' imported.
-            Dim values As Decimal() = Array.ConvertAll(names, Function(str As String) New With {.IsInt = Decimal.TryParse(str, number), .Value = number}).Where(Function(result) result.IsInt).Select(Function(result) result.Value).ToArray()
+            Dim values As Decimal() = Array.ConvertAll(names, Function(str As String) New With {.IsInt = Decimal.TryParse(str, NumberStyles.Number, CultureInfo.InvariantCulture, number), .Value = number}).Where(Function(result) result.IsInt).Select(Function(result) result.Value).ToArray()
 
             If (values Is Nothing OrElse values.Length < 1) Then
+                registryEntry.Close()
                 Return
             End If
 
@@ -507,10 +512,12 @@ Public Class MISettings
 
             ' The chosen key is reopened from max.ToString(), e.g. 6.4 gives "6.4", and read-only
             ' because values are only read here.
-            registryEntry = registryEntry.OpenSubKey(max.ToString())
+            Dim versionEntry = registryEntry.OpenSubKey(max.ToString(CultureInfo.InvariantCulture))
+            registryEntry.Close()
+            registryEntry = versionEntry
 
-            Dim RegInfoEntry = registryEntry.OpenSubKey("RegInfo", True)
-            Dim CompanyInfoEntry = registryEntry.OpenSubKey("CompanyInfo", True)
+            Dim RegInfoEntry = registryEntry.OpenSubKey("RegInfo")
+            Dim CompanyInfoEntry = registryEntry.OpenSubKey("CompanyInfo")
             Dim RegInfoPrefix As String = SettingName.RegInfo_SBMVersion.ToString.Split("_")(0)
             Dim CompanyInfoPrefix As String = SettingName.CompanyInfo_Company.ToString.Split("_")(0)
             Dim name, cleanname, val As String
@@ -531,6 +538,9 @@ Public Class MISettings
                     SetValue(name, val)
                 End If
             Next
+            RegInfoEntry?.Close()
+            CompanyInfoEntry?.Close()
+            registryEntry?.Close()
         Catch ex As Exception
             'Do not stop program if this fails.
         End Try
