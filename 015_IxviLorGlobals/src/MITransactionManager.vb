@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 
 ''' <summary>
 ''' Process-wide list of open SqlTransactions with at most one per organisation and user pair. They
-''' are held in a shared Hashtable that each method creates on first use and then guards with
+''' are held in a shared Hashtable that is created once with the class and then guarded with
 ''' SyncLock on the table itself.
 ''' </summary>
 Public Class MITransactionManager
@@ -11,7 +11,7 @@ Public Class MITransactionManager
     ''' Keys are orgId and userId joined by a pipe, e.g. org A and user U1 give "A|U1"; values are
     ''' the SqlTransaction objects.
     ''' </summary>
-    Private Shared TxnList As Hashtable
+    Private Shared TxnList As Hashtable = New Hashtable
 
     ' adds transaction to the list ensuring that it doesn't duplicate an entry
     ' Returns true if the txn was successfully added TxnList, false otherwise
@@ -174,8 +174,8 @@ Public Class MITransactionManager
                 Dim i As Integer
                 For i = 0 To allList.Length - 1
                     orgName = allList(i)
-                    ' Matches by string prefix against the whole "orgId|userId" key.
-                    If orgName.StartsWith(orgId) Then
+                    ' Matches keys whose org part, up to the pipe, equals orgId.
+                    If orgName.StartsWith(orgId & "|") Then
                         orgList.Add(orgName)
                     End If
                 Next i
