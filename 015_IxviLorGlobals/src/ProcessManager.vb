@@ -5,7 +5,7 @@
 ''' SyncLock on it.
 ''' </summary>
 Public Class MIProcessManager
-    Private Shared ProcessList As Hashtable
+    Private Shared ProcessList As Hashtable = New Hashtable
     ''' <summary>
     ''' Holds the tick count of the last accepted UpdateStatus call and is shared by all job names.
     ''' </summary>
@@ -333,7 +333,7 @@ Public Class MIProcessManager
         ' Reached when the carry ran through the whole id. For "99" with sz 3, the characters
         ' shift right and a 1 goes at position 0, giving "100". With no room, "99" with sz 2 comes
         ' back as "00" and the result is False.
-        If isBo = False And freeLen > 0 Then
+        If isBo = False And freeLen > 0 AndAlso id.Length > 0 AndAlso Char.IsDigit(alsId(endPos)) Then
             ReDim Preserve alsId(id.Length)
             For cVal = id.Length To endPos + 1 Step -1
                 alsId(cVal) = alsId(cVal - 1)
