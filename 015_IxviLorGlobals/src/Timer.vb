@@ -30,6 +30,7 @@ Public Class Timer
     <Diagnostics.Conditional("MITimingFlag")> Public Shared Sub ResetTime()
         startTime = DateAndTime.Timer
         timeMarkNum = 0
+        If timings Is Nothing Then timings = New ArrayList
         timings.Clear()
         elapsedTime = 0
     End Sub
@@ -53,6 +54,7 @@ Public Class Timer
         Dim endTime As Double = DateAndTime.Timer
         ' DateAndTime.Timer gives seconds since midnight, so with startTime 100.0 and a mark at
         ' 100.5 the duration is 0.5 and elapsedTime grows by 0.5.
+        If timings Is Nothing Then timings = New ArrayList
         Dim duration As Double = endTime - startTime
         elapsedTime += duration
         timings.Add(label.PadRight(30) & ": " & duration.ToString & " , " & elapsedTime.ToString)
@@ -86,6 +88,7 @@ Public Class Timer
                 dsPart &= dt.Rows.Count.ToString & " " & dt.TableName
             Next
         End If
+        If timings Is Nothing Then timings = New ArrayList
 
         Dim endTime As Double = DateAndTime.Timer
         Dim duration As Double = endTime - startTime
