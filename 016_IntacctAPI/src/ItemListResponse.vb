@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.Xml.Linq
 Imports Toolkit
 
@@ -75,11 +76,11 @@ Public Class ItemListResponse
             Dim elmCostMethod = itemElement.Elements(XName.Get("costmethod", "")).ElementAtOrDefault(0)
             If elmCostMethod IsNot Nothing Then
                 costMethod = elmCostMethod.Value.GetEnumValue(Of Item.CostMethods)()
-                ' The standard cost is read only when costmethod is present, and that branch
-                ' needs a standardcost element, because Value on the Nothing from
-                ' ElementAtOrDefault throws. Text that is not a valid decimal leaves
-                ' standardCost at 0, since TryParse writes 0 on failure.
-                Decimal.TryParse(itemElement.Elements(XName.Get("standardcost", "")).ElementAtOrDefault(0).Value, standardCost)
+                ' The standard cost is read only when costmethod is present. A missing
+                ' standardcost element gives Nothing from the Value axis property, and that or
+                ' text that is not a valid decimal leaves standardCost at 0, since TryParse
+                ' writes 0 on failure.
+                Decimal.TryParse(itemElement.Elements(XName.Get("standardcost", "")).Value, NumberStyles.Number, CultureInfo.InvariantCulture, standardCost)
             End If
             Dim elmItemType = itemElement.Elements(XName.Get("itemtype", "")).ElementAtOrDefault(0)
             If elmItemType IsNot Nothing Then
@@ -89,23 +90,23 @@ Public Class ItemListResponse
             End If
             ' A blank or missing stdcost becomes Decimal.MinValue, which stays distinct from a
             ' stored zero cost, while blank or missing quantity fields become 0. Non-empty
-            ' text goes through Decimal.Parse with the current culture and throws if it is not
+            ' text goes through Decimal.Parse with the invariant culture and throws if it is not
             ' a number, so reorder text 5 gives 5 and an empty reorder gives 0. ToList builds
             ' the rows here rather than when Locations is read.
             Dim itemLocations = (From l In itemElement.Elements(XName.Get("whslineitems", "")).Elements(XName.Get("whslineitem", "")) Select New Item.Location() With {
                                          .ID = l.Elements(XName.Get("whsid", "")).Value,
-                                         .StandardCost = If(l.Elements(XName.Get("stdcost", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("stdcost", "")).Value), Decimal.MinValue),
-                                         .ReorderPoint = If(l.Elements(XName.Get("reorder", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("reorder", "")).Value), 0),
-                                         .MinOrderQty = If(l.Elements(XName.Get("minorderqty", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("minorderqty", "")).Value), 0),
-                                         .MaxOrderQty = If(l.Elements(XName.Get("maxorderqty", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("maxorderqty", "")).Value), 0),
-                                         .MinStockQty = If(l.Elements(XName.Get("minstock", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("minstock", "")).Value), 0),
-                                         .MaxStockQty = If(l.Elements(XName.Get("maxstock", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("maxstock", "")).Value), 0)
+                                         .StandardCost = If(l.Elements(XName.Get("stdcost", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("stdcost", "")).Value, CultureInfo.InvariantCulture), Decimal.MinValue),
+                                         .ReorderPoint = If(l.Elements(XName.Get("reorder", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("reorder", "")).Value, CultureInfo.InvariantCulture), 0),
+                                         .MinOrderQty = If(l.Elements(XName.Get("minorderqty", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("minorderqty", "")).Value, CultureInfo.InvariantCulture), 0),
+                                         .MaxOrderQty = If(l.Elements(XName.Get("maxorderqty", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("maxorderqty", "")).Value, CultureInfo.InvariantCulture), 0),
+                                         .MinStockQty = If(l.Elements(XName.Get("minstock", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("minstock", "")).Value, CultureInfo.InvariantCulture), 0),
+                                         .MaxStockQty = If(l.Elements(XName.Get("maxstock", "")).Value <> "", Decimal.Parse(l.Elements(XName.Get("maxstock", "")).Value, CultureInfo.InvariantCulture), 0)
                                          }).ToList
-            ' An empty or missing quantity becomes 0; any other text is converted to the
-            ' Quantity property's type when it is assigned.
+            ' An empty or missing quantity becomes 0; any other text goes through Decimal.Parse
+            ' with the invariant culture.
             Dim itemComponents = (From c In itemElement.Elements(XName.Get("complineitems", "")).Elements(XName.Get("complineitem", "")) Select New Item.Component() With {
                                          .Id = c.Elements(XName.Get("componentkey", "")).Value,
-                                         .Quantity = If(String.IsNullOrEmpty(c.Elements(XName.Get("quantity", "")).Value), 0, c.Elements(XName.Get("quantity", "")).Value)
+                                         .Quantity = If(String.IsNullOrEmpty(c.Elements(XName.Get("quantity", "")).Value), 0, Decimal.Parse(c.Elements(XName.Get("quantity", "")).Value, CultureInfo.InvariantCulture))
                                          }).ToList
             ' Arguments are positional, so ID, name, type, standard cost, cost method,
             ' standard unit, extended description and record number must stay in the order the
