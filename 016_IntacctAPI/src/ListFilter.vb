@@ -146,6 +146,7 @@ Public Class ListFilter
 		' LINQ to XML copies elements that already have a parent, so other's tree is left
 		' unchanged.
 		_xml = newFilter
+		_current = _xml
 
 		Return Me
     End Function
