@@ -58,7 +58,7 @@ Public Class ReadCurrenciesByQueryResponse
                        ' Each field takes the text of its first matching child, or Nothing
                        ' when that child is absent. IsBaseCurrency is True only for the exact
                        ' text "T", so "t" or "true" give False. Alignment is read from the
-                       ' element named AlIGNMENT exactly. Because the If expression is typed
+                       ' element named ALIGNMENT exactly. Because the If expression is typed
                        ' Integer, text that is not an integer gives 0; for example, an empty
                        ' element yields Alignment 0.
                        Return New Currency With {
@@ -72,7 +72,7 @@ Public Class ReadCurrenciesByQueryResponse
                            .DecimalSeparator = c.Elements("DECIMAL_SEP").Value,
                            .ThousandSeparator = c.Elements("THOUSAND_SEP").Value,
                            .IsBaseCurrency = (c.Elements("ISBASECURR").Value = "T"),
-                           .Alignment = If(Integer.TryParse(c.Elements("AlIGNMENT").Value, Nothing), Integer.Parse(c.Elements("AlIGNMENT").Value), Nothing)
+                           .Alignment = If(Integer.TryParse(c.Elements("ALIGNMENT").Value, Nothing), Integer.Parse(c.Elements("ALIGNMENT").Value), Nothing)
                        }
                    End Function).ToList()
     End Sub
