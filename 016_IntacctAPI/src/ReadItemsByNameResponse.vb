@@ -46,18 +46,18 @@ Public Class ReadItemsByNameResponse
 						costElement = xitem.Elements("AVERAGE_COST").ElementAtOrDefault(0)
 				End Select
 				' Unparsable cost text leaves cost at 0, since TryParse writes 0 when it fails.
-				Decimal.TryParse(costElement.Value, cost)
+				If costElement IsNot Nothing Then Decimal.TryParse(costElement.Value, cost)
 			End If
 
 			Dim itemWarehouseInfo As New List(Of Item.Location)
 			For Each iwi In xitem.Elements("WAREHOUSEINFO").Elements("itemwarehouseinfo")
 				' Keeps the entries whose start date is not after now, sorts them by the start
-				' date text in descending order, and takes the standard cost of the first; for
+				' date in descending order, and takes the standard cost of the first; for
 				' example, entries starting on two past dates and one future date give the cost of
 				' the later past date.
 				Dim latestCost = iwi.Elements("STDCOSTENTRIES").
 					Where(Function(sce) CDate(sce.Elements("EFFECTIVE_START_DATE").Value) <= Date.Now).
-					OrderByDescending(Function(sce) sce.Elements("EFFECTIVE_START_DATE").Value).Select(Function(sce) sce.Elements("STANDARD_COST").Value).FirstOrDefault()
+					OrderByDescending(Function(sce) CDate(sce.Elements("EFFECTIVE_START_DATE").Value)).Select(Function(sce) sce.Elements("STANDARD_COST").Value).FirstOrDefault()
 
 				' -1 marks that no effective cost entry was found; it is used only when the
 				' warehouse row has no STANDARD_COST text of its own.
