@@ -18,6 +18,7 @@ Public Class ReadSOTransactionResponse : Inherits ReadObjectsResponseBase
 	End Property
 
 	Protected Friend Overrides Sub ParseResult(ByVal xml As XDocument, ByVal controlID As String)
+		MyBase.ParseResult(xml, controlID)
 		Dim dDate As Date
 		Dim dDec As Decimal
 		Dim result As XElement = GetResultElement(xml, controlID)
