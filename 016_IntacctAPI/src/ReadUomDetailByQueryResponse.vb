@@ -22,13 +22,15 @@ Public Class ReadUomDetailByQueryResponse : Inherits ReadObjectsByQueryResponseB
 
 		Dim result As XElement = GetResultElement(xml, controlID)
 
+		Dim uomName As String = "uomdetail"
 		If result.Descendants("uomdetail").Count() = 0 Then ' older versions
-			result.Descendants("UOMDETAIL")
+			uomName = "UOMDETAIL"
 		End If
-		' Only lowercase uomdetail elements match. A CONVFACTOR that fails to parse, including a
+		' Lowercase uomdetail elements match, or uppercase UOMDETAIL ones when no lowercase ones
+		' exist. A CONVFACTOR that fails to parse, including a
 		' missing one, gives Decimal.MaxValue: text 12 yields 12, while an empty value yields
 		' Decimal.MaxValue.
-		Dim uom As IEnumerable(Of UnitOfMeasure) = (From u In result.Descendants("uomdetail")
+		Dim uom As IEnumerable(Of UnitOfMeasure) = (From u In result.Descendants(uomName)
 					Select New UnitOfMeasure() With
 					{
 						.Name = u.Elements("UNIT").Value,
