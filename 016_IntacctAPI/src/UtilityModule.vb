@@ -26,9 +26,9 @@ Public Module UtilityModule
 
         'Conver the string to byte array
         Dim bytes As Byte()
-        ' ASCII encoding turns any non-ASCII character into "?", so the byte count equals the
+        ' UTF-8 encoding keeps non-ASCII characters, so the byte count may exceed the
         ' character count.
-        bytes = (New ASCIIEncoding).GetBytes(payload)
+        bytes = (New UTF8Encoding(False)).GetBytes(payload)
 
         'Set the Content Length
         myRequest.ContentLength = bytes.Length
