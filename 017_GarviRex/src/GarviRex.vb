@@ -157,7 +157,7 @@ Public Partial Class GarviRex
     Private Sub DeterminePatchModules()
         Dim patchFolder As DirectoryInfo = New DirectoryInfo(myFolder)
         Dim manifestFiles As FileInfo() = patchFolder.GetFiles("*manifest.xml")
-        Dim manifestNames As String() = manifestFiles.Select(Function(f) f.Name).ToArray()
+        Dim manifestNames As String() = manifestFiles.Select(Function(f) f.Name.ToLower()).ToArray()
         Dim hasManufacturing As Boolean = manifestNames.Contains(webserviceManifestName.ToLower())
         Dim hasExtension As Boolean = manifestNames.Contains(extManifestName.ToLower())
 
@@ -380,7 +380,7 @@ Public Partial Class GarviRex
 
     Private Function IsWin7OrHigher() As Boolean
         Dim OS As OperatingSystem = Environment.OSVersion
-        Return (OS.Platform = PlatformID.Win32NT AndAlso (OS.Version.Major >= 6) AndAlso (OS.Version.Minor >= 1))
+        Return (OS.Platform = PlatformID.Win32NT AndAlso (OS.Version.Major > 6 OrElse OS.Version.Major = 6 AndAlso OS.Version.Minor >= 1))
     End Function
 
     ''' <summary>
@@ -592,7 +592,9 @@ Public Partial Class GarviRex
             End If
             ' If neither key opened, miRegKey is Nothing here and the call throws, which the Catch
             ' turns into False.
-            Return miRegKey.GetValue("Value1") IsNot Nothing
+            Using miRegKey
+                Return miRegKey.GetValue("Value1") IsNot Nothing
+            End Using
         Catch
             Return False
         End Try
@@ -628,9 +630,9 @@ Public Partial Class GarviRex
     ''' without a name or publish URL throws into the Catch. The Catch shows the message and counts
     ''' an error, which suppresses the migration tool and the success message.
     ''' </summary>
-    Private Async Sub ConfirmWebService()
+    Private Sub ConfirmWebService()
         Try
-            _armClient = Await ArmClient.Create(Application.StartupPath, False)
+            _armClient = Task.Run(Function() ArmClient.Create(Application.StartupPath, False)).GetAwaiter.GetResult()
             Using confirmForm As ConfirmServerForm = New ConfirmServerForm(_armClient)
                 confirmForm.ShowDialog()
                 _resourceGroupName = confirmForm.ResourceGroupName
