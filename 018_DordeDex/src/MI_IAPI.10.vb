@@ -744,9 +744,9 @@ Partial Public Class MI_IAPI
         If Not bBinTracking Then Return Nothing
         Dim dr() As DataRow
         If quantity = 0D Then
-            dr = srcItemInfo.DS.Tables("MIBINQ").Select("itemId = '" & itemId & "' AND locId = '" & location & "' AND qStk > " & quantity.ToString)
+            dr = srcItemInfo.DS.Tables("MIBINQ").Select("itemId = '" & itemId.Replace("'", "''") & "' AND locId = '" & location.Replace("'", "''") & "' AND qStk > " & quantity.ToString)
         Else
-            dr = srcItemInfo.DS.Tables("MIBINQ").Select("itemId = '" & itemId & "' AND locId = '" & location & "' AND qStk >= " & quantity.ToString)
+            dr = srcItemInfo.DS.Tables("MIBINQ").Select("itemId = '" & itemId.Replace("'", "''") & "' AND locId = '" & location.Replace("'", "''") & "' AND qStk >= " & quantity.ToString(Globalization.CultureInfo.InvariantCulture))
         End If
         If dr IsNot Nothing AndAlso dr.Length > 0 Then
             Return ConvertToString(dr(0)("binId"))
