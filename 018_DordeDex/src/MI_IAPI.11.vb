@@ -270,7 +270,7 @@ Partial Public Class MI_IAPI
                 'one issue is all the ticket transfer production issues showing up in binMILOGD when they move from one bin to another within the same WIP location
                 'that happens because of the speed of ticket transfers intermixed in barcode scans when scanning bins
                 'to prevent this, we need to take the quanites within this transaction adn go through the detail type changes here
-                Dim dRows() As DataRow = mySrc.ProcDS.Tables("MILOGD").Select("tranDate = '" & ConvertToString(dRow.Item("tranDate")) & "' AND userId = '" & ConvertToString(dRow.Item("userId")) & "' AND entry = " & ConvertToInteger(dRow.Item("entry")))
+                Dim dRows() As DataRow = mySrc.ProcDS.Tables("MILOGD").Select("tranDate = '" & ConvertToString(dRow.Item("tranDate")) & "' AND userId = '" & ConvertToString(dRow.Item("userId")).Replace("'", "''") & "' AND entry = " & ConvertToInteger(dRow.Item("entry")))
                 ' Reset for each header, so the return-receipt pairing below only compares
                 ' detail rows of one transaction.
                 Dim lastSLTItemInfo As ItemInfo = Nothing
@@ -558,7 +558,7 @@ Partial Public Class MI_IAPI
                 ' it needs at least two entries for the header.
                 If lItemInfos.Count > 0 Then
                     ' We pick up the record here to assign the lSLT parameters since they aren't available in the original MILOGH record.
-                    If ConvertToInternalSLTransactionType(dRow.Item("type")) = gSLTransTypes.kRcptExecuteTransfer Then
+                    If ConvertToInternalSLTransactionType(dRow.Item("type")) = gSLTransTypes.kRcptExecuteTransfer AndAlso lItemInfos.Count > 1 Then
                         'KLUDGE PATCH
                         'we try to transfer an item from one bin to another, the second item has to be the receive portion of that transaction
                         lItemInfos(0).location2 = lItemInfos(1).location
@@ -568,8 +568,8 @@ Partial Public Class MI_IAPI
                         itemList.Add(lItemInfos(0))
 
                     Else
-                        ' Any other header appends all its entries in the order the detail
-                        ' rows produced them.
+                        ' Any other header, or one with a single entry, appends all its
+                        ' entries in the order the detail rows produced them.
                         itemList.AddRange(lItemInfos)
                     End If
                 End If
