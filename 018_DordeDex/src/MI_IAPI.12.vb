@@ -170,13 +170,13 @@ Partial Public Class MI_IAPI
         End If
 
         ' see if the field is a read only field - no sense trying to set
-        If mapForUpdate AndAlso colDef.ReadOnlyColumn AndAlso dr(DbCol) <> newValue Then
+        If mapForUpdate AndAlso colDef.ReadOnlyColumn AndAlso ValueDifferent(dr(DbCol), newValue) Then
             Throw New ArgumentException(String.Format("{0} cannot be changed through the table update API (readonly)", fillKeyValuePair.Key))
         End If
 
         ' On inserts (mapForUpdate False) key columns can be set freely. During an update they
         ' must keep their current value.
-        If mapForUpdate AndAlso colDef.IsKey AndAlso dr(DbCol) <> newValue Then
+        If mapForUpdate AndAlso colDef.IsKey AndAlso ValueDifferent(dr(DbCol), newValue) Then
             Throw New ArgumentException(String.Format("{0} cannot be changed through the table update API (Key column)", fillKeyValuePair.Key))
         End If
 
