@@ -80,7 +80,7 @@ Partial Public Class MI_IAPI
                     If myRow("COLUMN_NAME").ToString.ToLower.Equals("rowver") _
                         OrElse myRow("COLUMN_NAME").ToString.ToLower.Equals("rcheck") _
                         OrElse myRow("TYPE_NAME").ToString.ToLower.Equals("text") _
-                        OrElse myRow("ATTRIBUTES").ToString.LastIndexOf("E") > 0 _
+                        OrElse myRow("ATTRIBUTES").ToString.LastIndexOf("E") >= 0 _
                         OrElse (myRow("ATTRIBUTES").ToString.LastIndexOf("K") < 0 _
                         AndAlso myRow("ATTRIBUTES").ToString.LastIndexOf("D") > 0) Then ' K record flags the primary key. (D record flags anything deprecated)
                         Dim col As DataColumn = ret.Columns(myRow("COLUMN_NAME").ToString())
