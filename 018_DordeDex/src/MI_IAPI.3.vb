@@ -496,8 +496,8 @@ Partial Public Class MI_IAPI
 
     ''' <summary>
     ''' Returns the custom field definitions data set. A session is opened only when a
-    ''' connection object exists and no one is logged on. Exceptions yield Nothing, and no error
-    ''' is added.
+    ''' connection object exists and no one is logged on. Exceptions yield Nothing, and the
+    ''' message is added via AddError.
     ''' </summary>
     Public Function GetCustomFieldDefs() As DataSet
         ClearErrors()
@@ -516,6 +516,7 @@ Partial Public Class MI_IAPI
         Try
             Return MITblDefManager.GetCustomFieldDefsDS()
         Catch ex As Exception
+            AddError(ex.Message)
             Return Nothing
         Finally
             If doLogOff Then
@@ -545,6 +546,7 @@ Partial Public Class MI_IAPI
         Try
             Return MITblDefManager.GetTableDef(tableId, True)
         Catch ex As Exception
+            AddError(ex.Message)
             Return Nothing
         Finally
             If doLogOff Then
@@ -617,6 +619,7 @@ Partial Public Class MI_IAPI
 
             Return arrTables
         Catch ex As Exception
+            AddError(ex.Message)
             Return Nothing
         Finally
             If doLogOff Then
