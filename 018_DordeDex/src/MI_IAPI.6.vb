@@ -122,8 +122,8 @@ Partial Public Class MI_IAPI
             row("type") = gTransTypes.gTransTypePOXchk
             row("inverseDir") = reverse
             row("qty") = qty
-            ' The bin column is written only when a bin is given. Otherwise it keeps whatever
-            ' value the reused row already holds.
+            ' The bin column is written only when a bin is given. The row is the blank one that
+            ' EnsureSrcXCHK has just added, so no earlier receipt's bin is left in it.
             If binNo IsNot Nothing Then row("binId") = binNo
 
             ' The first flush is keyed on the PO line column and runs before any serial/lot
@@ -523,7 +523,7 @@ Partial Public Class MI_IAPI
 
         Dim bLoggedOn As Boolean
         ' result starts as HasErrors, so any exit before CheckTransactionResults reports
-        ' failure. The cancel branch in the Finally block only applies to a Completed result.
+        ' failure. The cancel branch in the Finally block only applies to a result that is not Completed.
         Dim result As TransactionResult = TransactionResult.HasErrors
 
 
@@ -766,8 +766,8 @@ Partial Public Class MI_IAPI
             End Using
 
         Catch ex As Exception
-            ' An exception adds its message and sets HasErrors. That result also keeps the
-            ' cancel branch below from running.
+            ' An exception adds its message and sets HasErrors. That result also lets the
+            ' cancel branch below run.
             AddError(ex.Message)
             result = TransactionResult.HasErrors
         Finally
@@ -775,9 +775,9 @@ Partial Public Class MI_IAPI
             ' path.
             ReleaseOtherThreads()
 
-            ' If the row is still in Await mode while the result is Completed, it is switched
+            ' If the row is still in Await mode while the result is not Completed, it is switched
             ' to Cancel and processed once more without waiting.
-            If src IsNot Nothing AndAlso ConversionUtilities.ConvertToInternalMIXCHKDBMode(src.DS.Tables(table).Rows(0).Item("dbMode")) = gMIXCHKDBMode.gMIXCHKDBModeAwait AndAlso result = TransactionResult.Completed Then
+            If src IsNot Nothing AndAlso ConversionUtilities.ConvertToInternalMIXCHKDBMode(src.DS.Tables(table).Rows(0).Item("dbMode")) = gMIXCHKDBMode.gMIXCHKDBModeAwait AndAlso result <> TransactionResult.Completed Then
                 src.DS.Tables(table).Rows(0).Item("dbMode") = gMIXCHKDBMode.gMIXCHKDBModeCancel
                 src.ProcessTable(table, 0, True, False, Nothing)
             End If
