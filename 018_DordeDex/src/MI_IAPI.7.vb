@@ -235,9 +235,9 @@ Partial Public Class MI_IAPI
                                 If srcXMOPC.DS.Tables.Contains("MIMOH") AndAlso
                                         bCanUpdateSalesOrders Then
 
-                                    ' If the loaded MIMOH row belongs to a different MO, the table
-                                    ' is reread for moId. A matching row is used as it stands.
-                                    If srcXMOPC.DS.Tables("MIMOH").Rows(0)("mohId") <> moId Then
+                                    ' If no MIMOH row is loaded or it belongs to a different MO, the
+                                    ' table is reread for moId. A matching row is used as it stands.
+                                    If srcXMOPC.DS.Tables("MIMOH").Rows.Count = 0 OrElse srcXMOPC.DS.Tables("MIMOH").Rows(0)("mohId") <> moId Then
                                         ' Reads the single MIMOH record keyed by the formatted
                                         ' moId into the same component.
                                         srcXMOPC.ReadOne("MIMOH", {moId}, False, 5)
