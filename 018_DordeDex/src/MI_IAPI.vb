@@ -285,6 +285,7 @@ Partial Public Class MI_IAPI
                 ' All accounting-module work in Logon runs between WaitForOtherThreads and
                 ' ReleaseOtherThreads.
                 WaitForOtherThreads()
+                Try
                 eAccountingInterface = GetAccountingModuleOption("acctModule")
                 ' When the interface cannot be loaded, or loads as Nothing, the sales flags keep
                 ' whatever values they already held.
@@ -302,7 +303,9 @@ Partial Public Class MI_IAPI
                         End If
                     End Using
                 End If
+                Finally
                 ReleaseOtherThreads()
+                End Try
             End If
             Return True
         Catch ex As Exception
@@ -324,12 +327,15 @@ Partial Public Class MI_IAPI
         If connection IsNot Nothing AndAlso (loggedOn Or useForce) Then
             If useAccountingInterface AndAlso useForce Then
                 WaitForOtherThreads()
+                Try
                 If CanLoadAccountingInterface() Then
                     Using acctInterface = LoadAccountingInterface()
                         If acctInterface IsNot Nothing Then acctInterface.LogOff(True)
                     End Using
                 End If
+                Finally
                 ReleaseOtherThreads()
+                End Try
             End If
             DoLogoff()
         End If
