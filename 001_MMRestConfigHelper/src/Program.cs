@@ -46,6 +46,7 @@ namespace MMRestConfigHelper
             }
 
             myForm.ShowDialog();
+            myForm.Dispose();
         }
 
         void Exit(object sender, EventArgs e)
