@@ -10,23 +10,32 @@ namespace AlneDex.Classes
 {
     public static class TransferToSales
     {
+        private static readonly object transferLock = new object();
+
         public static void SendRequestThroughEXTAppConnector(APISession api, SalesTransferTransactionDefinitionMSMQ requestData, out HttpStatusCode code, out string message, out List<ExpandoObject> res)
         {
+            MessageQueue requestQueue = null;
+            MessageQueue responseQueue = null;
+            System.Messaging.Message msg = null;
+            System.Messaging.Message response = null;
+            bool lockTaken = false;
             try
             {
                 //We need to logoff the api session as soon as the payload is ready
                 api.Logoff(false);
 
+                System.Threading.Monitor.Enter(transferLock, ref lockTaken);
+
                 string queueLabelTemplate = "IxviLor {0} Queue for integration between desktop accounting and IxviLor Manufacturing EXT";
-                MessageQueue requestQueue = getMessageQueue(@".\Private$\IxviLorRequest" ,string.Format(queueLabelTemplate, "Request"));
+                requestQueue = getMessageQueue(@".\Private$\IxviLorRequest" ,string.Format(queueLabelTemplate, "Request"));
                 requestQueue.Formatter = new XmlMessageFormatter(new Type[] { typeof(SalesTransferTransactionDefinitionMSMQ) });
 
-                MessageQueue responseQueue = getMessageQueue(@".\Private$\IxviLorResponse" ,string.Format(queueLabelTemplate, "Response"));
+                responseQueue = getMessageQueue(@".\Private$\IxviLorResponse" ,string.Format(queueLabelTemplate, "Response"));
                 responseQueue.Formatter = new XmlMessageFormatter(new Type[] { typeof(MMResponse) });
 
                 TimeSpan waitTime = new TimeSpan(0, 0, 90);
 
-                System.Messaging.Message msg = new System.Messaging.Message();
+                msg = new System.Messaging.Message();
                 msg.Label = "Sales Transfer Request";
                 requestData.CompanyName = api.CompanyName;
                 requestData.UserID = api.userID;
@@ -36,7 +45,7 @@ namespace AlneDex.Classes
 
                 requestQueue.Send(msg);
 
-                System.Messaging.Message response = responseQueue.Receive(waitTime);
+                response = responseQueue.Receive(waitTime);
                 MMResponse response_MMResponse = (MMResponse)response.Body;
 
                 code = response_MMResponse.Code;
@@ -52,6 +61,11 @@ namespace AlneDex.Classes
             }
             finally
             {
+                if (response != null) response.Dispose();
+                if (msg != null) msg.Dispose();
+                if (responseQueue != null) responseQueue.Dispose();
+                if (requestQueue != null) requestQueue.Dispose();
+                if (lockTaken) System.Threading.Monitor.Exit(transferLock);
                 api.LogBackOn(true);
             }
 
