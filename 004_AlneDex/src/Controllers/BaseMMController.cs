@@ -480,7 +480,7 @@ namespace AlneDex.Controllers {
             if (src.ErrorTable.Rows.Count != 0) {
                 str = src.ErrorTable.Rows[0]["ERRMSG"].ToString();
                 if (src.ErrorTable.Rows[0]["EXCEPTION_MSG"].ToString().Length > 0) {
-                    str = " - " + src.ErrorTable.Rows[0]["EXCEPTION_MSG"];
+                    str += " - " + src.ErrorTable.Rows[0]["EXCEPTION_MSG"];
                 }
             }
 
@@ -741,7 +741,9 @@ namespace AlneDex.Controllers {
                     code = HttpStatusCode.OK;
                 }
             }
-            return Response(code, message, FormatDataTableForResults(mapping, new List<string>(), "", src?.DS?.Tables[table], mapType), errors);
+            var response = Response(code, message, FormatDataTableForResults(mapping, new List<string>(), "", src?.DS?.Tables[table], mapType), errors);
+            src?.Dispose();
+            return response;
         }
 
         protected static IList<SubQuery> PrepareFilter(List<SubQuery> data, Dictionary<string, TableColDef> mapping, bool ignoreBadMappings = false) {
@@ -774,7 +776,7 @@ namespace AlneDex.Controllers {
                         Operand = q.Operand
                     };
                     switch (mapType) {
-                        case MapFormat.GenericDatabase: subQuery.Field = q.Field; break;
+                        case MapFormat.GenericDatabase: if (lookupDictionary.ContainsValue(q.Field)) { subQuery.Field = q.Field; } break;
                         case MapFormat.GenericMapping: if (lookupDictionary.ContainsKey(q.Field)) { subQuery.Field = lookupDictionary[q.Field]; } break;
                         default: throw new ArgumentException("Invalid MapFormat");
                     }
@@ -825,7 +827,7 @@ namespace AlneDex.Controllers {
 
                 var pagingType = queryOptions?.PagingType ?? PagingType.First;
                 var pageSize = queryOptions?.PageSize ?? 25;
-                var src = new MISourceComponent();
+                MISourceComponent src = null;
                 try {
                     switch (pagingType) {
                         case PagingType.First:
@@ -862,7 +864,7 @@ namespace AlneDex.Controllers {
                     data = FormatDataTableForResults(resultSetDef, dt, mapType, api);
                 }
                 finally {
-                    src.Dispose();
+                    src?.Dispose();
                 }
             }
 
