@@ -125,6 +125,10 @@ namespace AlneDex.Controllers
             if (api != null)
             {
                 MOQuanities moQuanities = GetWOQuantites(data.WoID?.ToUpper(), data.WoLine, api);
+                if (moQuanities == null)
+                {
+                    return Response(HttpStatusCode.BadRequest, "Work order line not found");
+                }
                 // This is the shortfall beyond WIP: 10 requested with 3 in WIP and 4 reserved
                 // checks 3 under FromReserve, or 7 otherwise.
                 decimal allocateQty = data.Quantity - moQuanities.WIPQuantity;
@@ -178,6 +182,10 @@ namespace AlneDex.Controllers
             if (api != null)
             {
                 MOQuanities moQuanities = GetWOQuantites(data.WoID?.ToUpper(), data.WoLine, api);
+                if (moQuanities == null)
+                {
+                    return Response(HttpStatusCode.BadRequest, "Work order line not found", returnBinSLT);
+                }
 
                 // The WIP part is the smaller of WIP and requested: 10 requested with 3 in WIP
                 // gives 3.
@@ -210,7 +218,7 @@ namespace AlneDex.Controllers
 
                         if (wipCompleteQty > 0)
                         {
-                            callResult = api.CompleteWorkOrder(data.WoID, data.WoLine, wipCompleteQty, data.TransactionDate, MI_IAPI.CompleteStockUsage.ReservedToFin, data.Reverse, data.Comment, data.ABuild, data.BinNo, data.SerialLotList, ccHandle);
+                            callResult = api.CompleteWorkOrder(data.WoID?.ToUpper(), data.WoLine, wipCompleteQty, data.TransactionDate, MI_IAPI.CompleteStockUsage.ReservedToFin, data.Reverse, data.Comment, data.ABuild, data.BinNo?.ToUpper(), data.SerialLotList, ccHandle);
                             // If no WIP call ran, the handle is still 0, so this call's log entry
                             // becomes the handle for the regular call.
                             if (ccHandle == 0)
