@@ -267,7 +267,7 @@ namespace AlneDex.Controllers
             MOTransactionDefinition moDef = new MOTransactionDefinition
             {
                 MoID = StringGetField("mohId", data, map, mapType),
-                Quantity = (decimal)IntGetField("qty", data, map, mapType),
+                Quantity = DecimalGetField("qty", data, map, mapType),
                 Reverse = BoolGetField("inverseDir", data, map, mapType),
                 Bin = StringGetField("binId", data, map, mapType),
                 SalesLocation = StringGetField("xvarICLoc", data, map, mapType),
@@ -298,7 +298,7 @@ namespace AlneDex.Controllers
             {
                 WoID = StringGetField("wohId", data, map, mapType),
                 WoLine = IntGetField("wodId", data, map, mapType),
-                Quantity = (decimal)IntGetField("qty", data, map, mapType),
+                Quantity = DecimalGetField("qty", data, map, mapType),
                 Reverse = BoolGetField("inverseDir", data, map, mapType),
                 BinNo = StringGetField("binId", data, map, mapType),
                 TransactionDate = DateGetField("date", data, map, mapType),
@@ -324,6 +324,18 @@ namespace AlneDex.Controllers
             // Any value whose text is not a whole integer, such as "2.5", an empty string or a
             // missing field, gives 0.
             if (int.TryParse(GetField(dbName, data, map, mapType)?.ToString(), out int value))
+            {
+                return value;
+            }
+            return 0;
+        }
+
+        /// <summary>
+        /// Un-Type safe retrieval of a decimal from the record.
+        /// </summary>
+        private decimal DecimalGetField(string dbName, IDictionary<string, object> data, IDictionary<string, ProcessTableColDef> map, MapFormat mapType)
+        {
+            if (decimal.TryParse(GetField(dbName, data, map, mapType)?.ToString(), out decimal value))
             {
                 return value;
             }
@@ -357,12 +369,12 @@ namespace AlneDex.Controllers
         /// <param name="mapType">The type of mapping used.</param>
         private bool BoolGetField(string dbName, IDictionary<string, object> data, IDictionary<string, ProcessTableColDef> map, MapFormat mapType)
         {
-            // A non-null value is unboxed directly as bool, so it must already be a boolean and
-            // not text such as "true".
+            // A non-null value is read from its text, so a boolean or text such as "true" is
+            // accepted.
             object value = GetField(dbName, data, map, mapType);
             if (value != null)
             {
-                return ((bool)value);
+                return bool.TryParse(value.ToString(), out bool result) && result;
             }
             return false;
         }
@@ -499,7 +511,7 @@ namespace AlneDex.Controllers
                 // from the full mapping where IsKey is true.
                 List<KeyValuePair<string, TableColDef>> keys = def.Mapping.Where(m => m.Value.IsKey == true)?.ToList();
                 IDictionary<string, object> record = data.Record;
-                if (keys.Count==1 && !record.ContainsKey(keys.First().Key) || string.IsNullOrWhiteSpace(record[keys.First().Key]?.ToString()))
+                if (keys.Count > 0 && (!record.ContainsKey(keys.First().Key) || string.IsNullOrWhiteSpace(record[keys.First().Key]?.ToString())))
                 {
                     HttpStatusCode hstatus = HttpStatusCode.BadRequest;
                     string status = "Failure";
@@ -593,7 +605,7 @@ namespace AlneDex.Controllers
                     string exportField = field.IDField + "@" + field.RefTable + ">" + field.RefField + ";";
                     // Duplicates are detected by a substring check on the text built so far, so an
                     // identical entry appears only once.
-                    if (!joinData.Contains(exportField))
+                    if (!(";" + joinData).Contains(";" + exportField))
                         joinData += exportField;
                 }
             }
