@@ -27,6 +27,10 @@ namespace AlneDex.Controllers.MasterFiles
                 var msg = "Failure";
                 var status = HttpStatusCode.BadRequest;
                 var api = SetupSession(ref status, ref msg);
+                if (api == null)
+                {
+                    return Response(status, msg);
+                }
                 var keys = api.GenerateKeys("MIPIBH", Mappings.MIPIBH);
                 foreach(var entry in Mappings.MIPIBH)
                 {
