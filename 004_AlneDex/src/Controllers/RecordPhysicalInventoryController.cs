@@ -136,7 +136,7 @@ namespace AlneDex.Controllers
                 BuildBinSLTResponse(ref binSLTPairs, session);
             }
 
-            return Response(code, msg);
+            return Response(code, msg, binSLTPairs);
         }
         
     }
