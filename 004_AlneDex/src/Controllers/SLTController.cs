@@ -388,16 +388,16 @@ namespace AlneDex.Controllers
                     return res.Cast<object>().Skip(s1).Cast<ExpandoObject>().ToList();
 
                 case PagingType.Next:
-                    // LotId is read at run time through dynamic. A null key sorts before every
-                    // string, so Next with no key returns the first pageSize items that have a
-                    // LotId.
-                    return res.Cast<dynamic>().Where(r => String.Compare(r.LotId, key, StringComparison.InvariantCultureIgnoreCase) > 0).Take(pageSize).Cast<ExpandoObject>().ToList();
+                    // LotId (or ParentLotID for parent rows) is read by name. A null key sorts
+                    // before every string, so Next with no key returns the first pageSize items
+                    // that have a LotId.
+                    return res.Where(r => String.Compare(GetPageLotId(r), key, StringComparison.InvariantCultureIgnoreCase) > 0).Take(pageSize).ToList();
 
                 case PagingType.Previous:
                     // Takes every item below the key, then keeps only the last pageSize of them,
                     // so the page ends just before the key. With a null key, no item compares
                     // lower.
-                    var i = res.Cast<dynamic>().Where(r => String.Compare(r.LotId, key, StringComparison.InvariantCultureIgnoreCase) < 0).ToList();
+                    var i = res.Where(r => String.Compare(GetPageLotId(r), key, StringComparison.InvariantCultureIgnoreCase) < 0).ToList();
                     int s = i.Count - pageSize;
                     if (s < 0)
                     {
@@ -409,6 +409,17 @@ namespace AlneDex.Controllers
                     // Any other paging type is treated as First.
                     return res.Cast<object>().Take(pageSize).Cast<ExpandoObject>().ToList();
             }
+        }
+
+        private static string GetPageLotId(ExpandoObject row)
+        {
+            var d = (IDictionary<string, object>)row;
+            object v;
+            if (!d.TryGetValue("LotId", out v))
+            {
+                d.TryGetValue("ParentLotID", out v);
+            }
+            return v?.ToString();
         }
 
         /// <summary>
@@ -446,11 +457,11 @@ namespace AlneDex.Controllers
                         message = "Create SLT Successful";
                         httpStatus = HttpStatusCode.OK;
                     }
-                    // Both bounds start from the first MISLNH row of DS, not ProcDS, so at least
-                    // one row must exist. The loop then widens them using case-insensitive
-                    // comparison.
-                    firstSL = List.DS.Tables["MISLNH"].Rows[0]["lotId"].ToString();
-                    lastSL = List.DS.Tables["MISLNH"].Rows[0]["lotId"].ToString();
+                    // Both bounds start from the first MISLNH row of DS, not ProcDS, or stay
+                    // null when there are no rows. The loop then widens them using
+                    // case-insensitive comparison.
+                    firstSL = List.DS.Tables["MISLNH"].Rows.Count > 0 ? List.DS.Tables["MISLNH"].Rows[0]["lotId"].ToString() : null;
+                    lastSL = firstSL;
                     foreach (System.Data.DataRow res in List.DS.Tables["MISLNH"].Rows)
                     {
                         if (String.Compare(res["lotId"].ToString(), firstSL, StringComparison.InvariantCultureIgnoreCase) < 0)
