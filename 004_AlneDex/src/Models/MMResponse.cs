@@ -50,7 +50,7 @@ namespace AlneDex.Models
                 return _data;
             }
 
-            set { _data = value.ToList(); }
+            set { _data = value == null ? null : value.ToList(); }
         }
 
     }
