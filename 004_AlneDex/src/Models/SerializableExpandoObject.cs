@@ -81,14 +81,27 @@ namespace AlneDex.Models
 
         private void readXml(XmlReader reader, ref IDictionary<string, object> sExpando, string sRoot)
         {
+            reader.MoveToContent();
+            bool isEmpty = reader.IsEmptyElement;
             reader.ReadStartElement(sRoot);
-            while (!reader.Name.Equals(sRoot))
+            if (isEmpty)
+            {
+                return;
+            }
+            while (reader.MoveToContent() != XmlNodeType.EndElement)
             {
                 Type type;
                 string key = reader.Name;
                 reader.MoveToAttribute("type");
-                type = Type.GetType(reader.ReadContentAsString());
+                string typeName = reader.ReadContentAsString();
                 reader.MoveToContent();
+                if (typeName == "nil")
+                {
+                    sExpando[key] = null;
+                    reader.Skip();
+                    continue;
+                }
+                type = GetTypeFromName(typeName);
                 if (type.GetInterface("System.IConvertible") != null)
                 {
                     sExpando[key] = reader.ReadElementContentAs(type, null);
@@ -96,7 +109,7 @@ namespace AlneDex.Models
                 //{ SerializableExpandoObject cannot be serialized using the XmlSerializer.}
                 else if (type == typeof(SerializableExpandoObject))
                 {
-                    IDictionary<string, object> subExpando = new Dictionary<string, object>();
+                    IDictionary<string, object> subExpando = new SerializableExpandoObject();
                     readXml(reader.ReadSubtree(), ref subExpando, key);
                     sExpando[key] = subExpando;
                     reader.Read();
@@ -107,6 +120,7 @@ namespace AlneDex.Models
                     sExpando[key] = xs.Deserialize(reader);
                 }
             }
+            reader.ReadEndElement();
         }
 
         public void WriteXml(XmlWriter writer)
