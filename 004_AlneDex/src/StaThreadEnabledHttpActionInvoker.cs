@@ -53,7 +53,7 @@ namespace AlneDex
                 }
             }
             
-            return TaskFactoryExtensions.StartNewSta(Task.Factory, () => { try { return fb(context, cancellationToken).Result; } catch (Exception) { return new HttpResponseMessage(); } }, authorization);
+            return TaskFactoryExtensions.StartNewSta(Task.Factory, () => fb(context, cancellationToken).GetAwaiter().GetResult(), authorization);
 
         }
 
