@@ -47,10 +47,10 @@ namespace IxviLor.Arm.Client
 
         private void TenantIdTextBox_TextChanged(object sender, EventArgs e)
         {
-            // 36 is the length of a hyphenated GUID; OK enables once the text reaches it, and the
-            // button's DialogResult then closes the dialog.
-            if (TenantIdTextBox.Text.Length < TenantIdLength) return;
-            OkAddTenantButton.Enabled = true;
+            // 36 is the length of a hyphenated GUID; OK enables only while the text reaches it and
+            // parses as a GUID, and the button's DialogResult then closes the dialog.
+            if (TenantIdTextBox.Text.Length < TenantIdLength) { OkAddTenantButton.Enabled = false; return; }
+            OkAddTenantButton.Enabled = Guid.TryParse(TenantIdTextBox.Text, out var _);
         }
     }
 }
