@@ -60,11 +60,15 @@ namespace IxviLor.Arm.Client
         /// </summary>
         private IPublicClientApplication _publicClientApplication;
         /// <summary>
-        /// Holds the base64 "user:password" credential for Kudu Basic auth. The first successful
-        /// GetKuduToken call fills it, and every later call returns it without another
-        /// publish-profile request, whatever resource group or app name is passed.
+        /// Holds the base64 "user:password" credential for Kudu Basic auth. A successful
+        /// GetKuduToken call fills it, and later calls for the same resource group and app name
+        /// return it without another publish-profile request.
         /// </summary>
         private string _kuduToken;
+        /// <summary>
+        /// Resource group and app name that _kuduToken was taken for.
+        /// </summary>
+        private string _kuduTokenAppKey;
 
         /// <summary>
         /// Format template whose {0} is the web app name, which becomes the first label of the scm
@@ -519,7 +523,7 @@ namespace IxviLor.Arm.Client
                                                     : response.Headers.GetValues("Location");
                                 // Polling waits the number of seconds given by Retry-After before
                                 // each status request, so this call can take minutes to return.
-                                return await GetAsyncStatus<Task<ClientResult>>(locations.FirstOrDefault(),
+                                return await GetAsyncStatus<object>(locations.FirstOrDefault(),
                                                                  Convert.ToInt32(response.Headers.GetValues("Retry-After").FirstOrDefault())).ConfigureAwait(false);
 
                             default:
@@ -985,7 +989,7 @@ namespace IxviLor.Arm.Client
                                 var locations = response.Headers.TryGetValues("Azure-AsyncOperation", out var azureAsyncOperationLocations)
                                                     ? azureAsyncOperationLocations
                                                     : response.Headers.GetValues("Location");
-                                return await GetAsyncStatus<Task<ClientResult>>(locations.FirstOrDefault(),
+                                return await GetAsyncStatus<object>(locations.FirstOrDefault(),
                                                                  Convert.ToInt32(response.Headers.GetValues("Retry-After").FirstOrDefault())).ConfigureAwait(false);
 
                             case System.Net.HttpStatusCode.NoContent:
@@ -1994,10 +1998,9 @@ namespace IxviLor.Arm.Client
                         // in that session were tagged with it as InstallationId.
                         var sessionId = authenticationResult.ClaimsPrincipal.Claims.FirstOrDefault(c => c.Type == "sid")?.Value;
                         var resourcesResult = await GetResources(filter: $"tagName eq 'InstallationId' and tagValue eq '{sessionId}'").ConfigureAwait(false);
-                        // Any exception in this loop, including one from reading Value of a failed
-                        // lookup, is swallowed by the catch below, which moves on to the next
-                        // tenant profile.
-                        if (resourcesResult.Value.Any())
+                        // Any exception in this loop is swallowed by the catch below, which moves
+                        // on to the next tenant profile.
+                        if (resourcesResult.Value?.Any() == true)
                         {
                             // ClientIPAddress and SessionId are set only once a subscription with
                             // tagged resources is found.
@@ -2135,9 +2138,8 @@ namespace IxviLor.Arm.Client
         /// <returns></returns>
         private async Task<ClientResult<string>> GetKuduToken(string resourceGroupName, string appServiceName)
         {
-            // A cached credential is returned at once, without checking which app it was taken
-            // for.
-            if (!string.IsNullOrEmpty(_kuduToken))
+            // A cached credential is returned at once when it was taken for the same app.
+            if (!string.IsNullOrEmpty(_kuduToken) && _kuduTokenAppKey == resourceGroupName + "/" + appServiceName)
             {
                 return ClientResult.Ok(_kuduToken);
             }
@@ -2167,6 +2169,7 @@ namespace IxviLor.Arm.Client
                 // password "p" gives "u:p", which encodes to "dTpw", and non-ASCII characters are
                 // replaced during encoding.
                 _kuduToken = Convert.ToBase64String(Encoding.ASCII.GetBytes(credentials.Username + ":" + credentials.Password));
+                _kuduTokenAppKey = resourceGroupName + "/" + appServiceName;
 
                 // Stored in _kuduToken before returning, so later calls skip the publish-profile
                 // request.
@@ -2358,16 +2361,20 @@ namespace IxviLor.Arm.Client
                 using (var request = new HttpRequestMessage(HttpMethod.Get, requestUri))
                 {
                     request.Headers.Authorization = new AuthenticationHeaderValue("Basic", kuduCredentials.Value);
-                    // ResponseHeadersRead returns once the headers arrive. The response is not
-                    // disposed here so the content stream stays readable, and the caller owns and
-                    // must dispose the returned stream.
+                    // ResponseHeadersRead returns once the headers arrive. On success the response
+                    // is not disposed here so the content stream stays readable, and the caller
+                    // owns and must dispose the returned stream.
                     var response = await _httpClient.SendAsync(request, HttpCompletionOption.ResponseHeadersRead).ConfigureAwait(false);
-                    // A 200 returns the live content stream, and any other status reports the
-                    // request path and reason phrase.
-                    return response.StatusCode == System.Net.HttpStatusCode.OK
-                               ? ClientResult.Ok(await response.Content.ReadAsStreamAsync().ConfigureAwait(false))
-                               : ClientResult.Fail<Stream>(string.Format(_resourceManager.GetString("GetFileError") ?? "{0}, {1}", requestUri.AbsolutePath,
-                                                                         response.ReasonPhrase));
+                    if (response.StatusCode != System.Net.HttpStatusCode.OK)
+                    {
+                        using (response)
+                        {
+                            return ClientResult.Fail<Stream>(string.Format(_resourceManager.GetString("GetFileError") ?? "{0}, {1}", requestUri.AbsolutePath,
+                                                                           response.ReasonPhrase));
+                        }
+                    }
+                    // A 200 returns the live content stream.
+                    return ClientResult.Ok(await response.Content.ReadAsStreamAsync().ConfigureAwait(false));
                 }
             }
             catch (Exception ex)
