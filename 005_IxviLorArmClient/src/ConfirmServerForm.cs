@@ -37,6 +37,8 @@ namespace IxviLor.Arm.Client
 
         private async void OkConfirmationButton_Click(object sender, EventArgs e)
         {
+            if (ResourcesComboBox.SelectedItem == null)
+                return;
             ResourceName = ((Entities.Resource)ResourcesComboBox.SelectedItem).Name;
             // The form closes even if the profile fetch failed, so FtpNetworkCredential and
             // FtpPublishUrl then keep their previous values, which are null unless the caller set
@@ -52,6 +54,8 @@ namespace IxviLor.Arm.Client
 
         private async void ResourceGroupsComboBox_SelectionChangeCommitted(object sender, EventArgs e)
         {
+            if (ResourceGroupsComboBox.SelectedItem == null)
+                return;
             ResourceGroupName = ((Entities.ResourceGroup)ResourceGroupsComboBox.SelectedItem).Name;
 
             await LoadResources();
