@@ -115,6 +115,13 @@ namespace IxviLor.Arm.Client
                 AccountTypePanel.Enabled = false;
                 SignOutButton.Enabled = true;
             }
+            else
+            {
+                await _armClient.SignOut(_account);
+                _account = null;
+                ResetSubscriptionPanel();
+                accountTypeRadioButton.Checked = false;
+            }
         }
 
         /// <summary>
@@ -244,6 +251,8 @@ namespace IxviLor.Arm.Client
             ShowWaiting();
 
             // Get all Subscriptions the logged - in identity has access to
+            SubscriptionComboBox.DataSource = null;
+            NextButton.Enabled = false;
             var subscriptions = await _armClient.GetSubscriptions();
             // On failure, focus returns to the tenant list so that the user can choose another
             // tenant.
