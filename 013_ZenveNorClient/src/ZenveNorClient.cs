@@ -148,14 +148,13 @@ namespace ZenveNor.Client
                     }
                 }
 
-                if (SetAccessCtrl(path))
-                {
-                    File.WriteAllText(path, msg, Encoding.UTF8);
-                }
+                SetAccessCtrl(path);
+                File.WriteAllText(path, msg, Encoding.UTF8);
             }
             catch (Exception ex)
             {
                 Log("WriteOfflineFile: ", ex);
+                throw;
             }
 
             return path;
@@ -351,12 +350,13 @@ namespace ZenveNor.Client
                 }
 
 
-                if (!cs.Contains("database="))
+                cs = cs.TrimEnd().TrimEnd(';') + ";";
+                if (cs.IndexOf("database=", StringComparison.OrdinalIgnoreCase) < 0)
                 {
                     cs = cs + "database=" + SystemDbName + ";";
                 }
 
-                if (!cs.Contains("pooling="))
+                if (cs.IndexOf("pooling=", StringComparison.OrdinalIgnoreCase) < 0)
                 {
                     cs = cs + "pooling=false;";
                 }
@@ -364,6 +364,7 @@ namespace ZenveNor.Client
             catch (Exception ex)
             {
                 Log(nameof(GetConStr) + ": ", ex);
+                cs = null;
             }
 
             Log("In GetConStr conStr length : " + (cs?.Length ?? 0), LogLevel.Info);
@@ -1026,7 +1027,7 @@ namespace ZenveNor.Client
             }
             catch (Exception ex)
             {
-                Log("GetAppSettingSection: Error getting app settings from config path B.", ex, LogLevel.Info);
+                Debugger.Log(1, "GetAppSettingSection", "Error getting app settings from config path B. " + ex);
             }
 
             return ret;
