@@ -58,6 +58,8 @@ Public Class DBTests
         config.dbName = "C1"
         Assert.Equal("server=S2;uid=u2;pwd=p2;database=C1;pooling=false;", config.connStr)
         Assert.Equal("u2", IxviLorDBConfig.GetUsernameFromConnectionString(config.connStr))
+        ' A login whose last value, the password, has no closing semicolon.
+        Assert.Equal("p3", New IxviLorDBConfig("C1", False, "server=S3;uid=u3;pwd=p3").dbPwd)
     End Sub
 
     <Fact>
