@@ -24,14 +24,11 @@ Partial Public Class MISrcDbManager
             Dim backupDir As String = MISettings.GetValue(MISettings.SettingName.BackupDir, Nothing)
             If String.IsNullOrWhiteSpace(backupDir) Then backupDir = GetDBInstanceDir(True, alternateConnectionString)
             If DatabaseIsOnAzureServer(alternateConnectionString) OrElse azureSettings.UseAzureFileStorageAccount Then
-                Dim opInProgress As Boolean = False
-                _backupRestore.InProgress.TryGetValue(dbName, opInProgress)
-                If opInProgress Then
+                Dim fileName As String = Path.Combine(backupDir, GetNextBackupFilename(dbName, ".bacpac"))
+                Dim masterConnectionString As String = IxviLorDBConn.getDbConn("master", True, alternateConnectionString, "").mConfig.connStr
+                If Not (_backupRestore.InProgress.TryAdd(dbName, True) OrElse _backupRestore.InProgress.TryUpdate(dbName, True, False)) Then
                     mErr.InsertErrRow(1, "MISrcDbManager", "BackupDB", "", "A database backup or restore is already in progress.", 0, Nothing)
                 Else
-                    Dim fileName As String = Path.Combine(backupDir, GetNextBackupFilename(dbName, ".bacpac"))
-                    Dim masterConnectionString As String = IxviLorDBConn.getDbConn("master", True, alternateConnectionString, "").mConfig.connStr
-                    _backupRestore.InProgress.AddOrUpdate(dbName, True, Function(oldKey, oldValue) True)
                     Dim backupThread As New Thread(Sub() BackupToBacpac(fileName, dbName, masterConnectionString, azureSettings))
                     backupThread.Start()
                 End If
