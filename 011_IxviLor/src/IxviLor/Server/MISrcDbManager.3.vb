@@ -375,7 +375,7 @@ Namespace IxviLor.Server
           Dim commands() As String = DBScripts.Utils.GetCommands(sequenceInfo.Value.SqlFile)
 
           Try
-            progress += proportion
+            progress += proportion * commands.Length
             statusMessage = "Converting tables..."
             RaiseEvent progressUpdate(statusMessage, Math.Round(progress, 0))
             If Not MIProcessManager.UpdateStatus(key, Math.Round(progress, 0), statusMessage) Then
@@ -385,8 +385,8 @@ Namespace IxviLor.Server
             End If
 
 
-            ' The whole command list goes through one call, so progress moves by a single step for
-            ' the file even though the counting pass counted each command.
+            ' The whole command list goes through one call; progress moves by one step per command,
+            ' as the counting pass counted them.
             cmt.ExecuteNonQuery(commands.ToList(), True, Nothing, 360, True, False, False)
             If err.errTable.Rows.Count() > 0 Then
               MIProcessManager.SetProcessCanceled(key)
