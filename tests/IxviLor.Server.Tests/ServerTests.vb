@@ -67,6 +67,39 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub RawReadTableAndSQLExecuteSendTheWholeStatementToTheServer()
+        LogIn("MISBMM64")
+        Dim read As DataSet = New MISrcDbManager().SrcDbAdminService("CO1,orgId IN ('A','B'),MIORGS", gAdminOps.RawReadTable, Nothing)
+        Assert.Contains(ErrorMessages(read), Function(m) m.EndsWith("SELECT * FROM MIORGS WHERE orgId IN ('A','B')"))
+
+        ' A return type other than 1 runs the statement without reading rows.
+        Dim run As DataSet = New MISrcDbManager().SrcDbAdminService("CO1||DELETE MITEMP|0", gAdminOps.SqlExecute, Nothing)
+        Assert.Contains(ErrorMessages(run), Function(m) m.StartsWith("The database reported an error.") AndAlso m.Contains("DELETE MITEMP"))
+    End Sub
+
+    <Fact>
+    Public Sub BackupDBOfALowerCaseCompanyWithTenBackupsEnds()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        IO.Directory.CreateDirectory(dir)
+        For n = 0 To 9
+            IO.File.WriteAllText(IO.Path.Combine(dir, String.Format("co1-{0}.dat", n)), "")
+        Next
+        Dim savedDir As String = MISettings.GetValue(MISettings.SettingName.BackupDir)
+        MISettings.SetValue(MISettings.SettingName.BackupDir, dir)
+        Try
+            Dim backup = Tasks.Task.Run(Function()
+                                      LogIn("co1")
+                                      Return New MISrcDbManager().SrcDbAdminService("co1", gAdminOps.BackupDB, Nothing)
+                                  End Function)
+            Assert.True(backup.Wait(TimeSpan.FromSeconds(30)))
+            Assert.Contains(ErrorMessages(backup.Result), Function(m) m.Contains("BACKUP DATABASE [co1]"))
+        Finally
+            If savedDir Is Nothing Then MISettings.RemoveSetting(MISettings.SettingName.BackupDir) Else MISettings.SetValue(MISettings.SettingName.BackupDir, savedDir)
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SourceCallsOnATableWhoseClassCannotBeLoadedReturnTheLoadError()
         LogIn("CO1")
         Dim info As New gInfoTable With {.TableName = "miitem"}
