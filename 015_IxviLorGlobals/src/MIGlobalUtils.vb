@@ -19,12 +19,13 @@ Public Class MIGlobalUtils
         ElseIf TypeOf sqlValue Is String Then
             Return $"'{sqlValue.ToString().Replace("'", "''")}'"
         ElseIf TypeOf sqlValue Is Date Then
-            If dateFormat Is Nothing Then Return $"'{sqlValue}'"
+            If dateFormat Is Nothing Then Return $"'{CDate(sqlValue).ToString("s", Globalization.CultureInfo.InvariantCulture)}'"
             Return $"'{CDate(sqlValue).ToString(dateFormat)}'"
         End If
 
         'This handles Byte, Short, Integer, Long, Single, Double, Decimal, and Boolean types.
-        Return CStr(sqlValue)
+        If TypeOf sqlValue Is Boolean Then Return If(CBool(sqlValue), "1", "0")
+        Return Convert.ToString(sqlValue, Globalization.CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>
@@ -65,14 +66,20 @@ Public Class MIGlobalUtils
     Public Shared Function WindowsMachineID() As String
         Const key As String = "SOFTWARE\\Microsoft\\Cryptography"
         Dim RegistryKey As Microsoft.Win32.RegistryKey
+        Dim baseKey As Microsoft.Win32.RegistryKey = Nothing
         If Environment.Is64BitOperatingSystem Then
-            RegistryKey =
-                Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine,
-                                                        Microsoft.Win32.RegistryView.Registry64).OpenSubKey(key)
+            baseKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine,
+                                                              Microsoft.Win32.RegistryView.Registry64)
+            RegistryKey = baseKey.OpenSubKey(key)
         Else
             RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(key)
         End If
-        Return CType(RegistryKey.GetValue("MachineGuid"), String)
+        Try
+            Return CType(RegistryKey.GetValue("MachineGuid"), String)
+        Finally
+            RegistryKey?.Dispose()
+            baseKey?.Dispose()
+        End Try
         'HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Cryptography 
     End Function
 
