@@ -129,7 +129,9 @@ Public Class IntacctServiceTests
                               <ENABLE_LOT_CATEGORY>true</ENABLE_LOT_CATEGORY>
                           </item></data>))
 
-        Dim order = CType(_service.GetResult(Of ReadSOTransactionResponse)(reply, read), ReadSOTransactionResponse).Transactions.Single()
+        Dim orders = CType(_service.GetResult(Of ReadSOTransactionResponse)(reply, read), ReadSOTransactionResponse)
+        Assert.Equal(1, orders.Count)
+        Dim order = orders.Transactions.Single()
         Assert.Equal({"7", "1001", "Sales Order-1001", "PO5", "Sales Order", "Pending", "C1"}, {order.Record, order.ID, order.FullId, order.Reference, order.Type, order.State, order.CustomerId})
         Assert.Equal(New Date(2024, 4, 5), order.Due)
         Dim line = order.Items.Single()
@@ -144,6 +146,27 @@ Public Class IntacctServiceTests
         Assert.Equal(2.5D, item.Cost)
         Assert.True(item.LotTracked)
         Assert.False(item.SerialTracked)
+    End Sub
+
+    <Fact>
+    Public Sub ItemListIsReadWithAPeriodWhateverTheCulture()
+        Dim saved = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+        Try
+            Dim func As New GetItemList()
+            Dim items = CType(_service.GetResult(Of ItemListResponse)(GatewayReply(Result(func,
+                <data listtype="item" count="2">
+                    <icitem><itemid>B</itemid><costmethod>Standard</costmethod></icitem>
+                    <icitem><itemid>A</itemid><costmethod>Standard</costmethod><standardcost>2.5</standardcost>
+                        <whslineitems><whslineitem><whsid>W1</whsid><stdcost>1.25</stdcost><reorder>0.5</reorder></whslineitem></whslineitems>
+                        <complineitems><complineitem><componentkey>B</componentkey><quantity>1.5</quantity></complineitem></complineitems>
+                    </icitem>
+                </data>)), func), ItemListResponse).Items
+            Assert.Equal({"A:2.5", "B:0"}, items.Select(Function(i) $"{i.ID}:{i.Cost.ToString(CultureInfo.InvariantCulture)}"))
+            Assert.Equal({1.25D, 0.5D, 1.5D}, {items(0).Locations.Single().StandardCost, items(0).Locations.Single().ReorderPoint, items(0).Components.Single().Quantity})
+        Finally
+            Thread.CurrentThread.CurrentCulture = saved
+        End Try
     End Sub
 
     <Fact>
