@@ -340,10 +340,10 @@ Public Class ItemTotalsResponse
     End Property
 
     Protected Friend Overrides Sub ParseResult(ByVal xml As System.Xml.Linq.XDocument, ByVal controlID As String)
-        ' An empty or missing quantity becomes 0; any other text is converted to Decimal by
-        ' VB's implicit conversion. For example, onhand "12.5" with no onorder element gives
-        ' OnHand 12.5 and OnOrder 0.
-        Dim itemtotals As IEnumerable(Of ItemTotal) = From i In GetResultElement(xml, controlID).Descendants("itemtotal") Select New ItemTotal With {.Id = i.Elements("itemid").Value, .Warehouse = i.Elements("warehouseid").Value, .OnHand = If(Not String.IsNullOrEmpty(i.Elements("onhand").Value), i.Elements("onhand").Value, 0), .OnOrder = If(Not String.IsNullOrEmpty(i.Elements("onorder").Value), i.Elements("onorder").Value, 0), .OnHold = If(Not String.IsNullOrEmpty(i.Elements("onhold").Value), i.Elements("onhold").Value, 0)}
+        ' An empty or missing quantity becomes 0; any other text is read as a Decimal in the
+        ' invariant culture, as Intacct writes it. For example, onhand "12.5" with no onorder
+        ' element gives OnHand 12.5 and OnOrder 0.
+        Dim itemtotals As IEnumerable(Of ItemTotal) = From i In GetResultElement(xml, controlID).Descendants("itemtotal") Select New ItemTotal With {.Id = i.Elements("itemid").Value, .Warehouse = i.Elements("warehouseid").Value, .OnHand = If(Not String.IsNullOrEmpty(i.Elements("onhand").Value), Decimal.Parse(i.Elements("onhand").Value, Globalization.CultureInfo.InvariantCulture), 0), .OnOrder = If(Not String.IsNullOrEmpty(i.Elements("onorder").Value), Decimal.Parse(i.Elements("onorder").Value, Globalization.CultureInfo.InvariantCulture), 0), .OnHold = If(Not String.IsNullOrEmpty(i.Elements("onhold").Value), Decimal.Parse(i.Elements("onhold").Value, Globalization.CultureInfo.InvariantCulture), 0)}
         For Each total In itemtotals
             ' For a repeated item and warehouse pair, the first row is kept and later ones are
             ' ignored: rows for item A in W1 with onhand 5 and then 7 keep 5.
@@ -497,7 +497,7 @@ Public Class POBillListResponse
         ' one item, and a non-numeric amount becomes 0.
         _bills = (From b As XElement In resultElement.Descendants("bill") Select New POBill With {
                       .ID = b.Elements("billno").Value, .PONumber = b.Elements("ponumber").Value, .Created = New DateTime(If(Not Integer.TryParse(b.Elements("datecreated").Elements("year").Value, y), Date.MinValue.Year, y), If(Not Integer.TryParse(b.Elements("datecreated").Elements("month").Value, y), Date.MinValue.Month, y), If(Not Integer.TryParse(b.Elements("datecreated").Elements("day").Value, y), Date.MinValue.Day, y)), .Due = New DateTime(If(Not Integer.TryParse(b.Elements("datedue").Elements("year").Value, y), Date.MaxValue.Year, y), If(Not Integer.TryParse(b.Elements("datedue").Elements("month").Value, y), Date.MaxValue.Month, y), If(Not Integer.TryParse(b.Elements("datedue").Elements("day").Value, y), Date.MaxValue.Day, y)), .Term = b.Elements("termname").Value, .VendorId = b.Elements("vendorid").Value, .BaseCurrency = b.Elements("basecurr").Value, .Currency = b.Elements("currency").Value,
-                      .Items = (From li As XElement In b.Descendants("billitems") Select New POBill.Item With {.Amount = If(Double.TryParse(li.Elements("amount").Value, val), val, 0), .GLAccountNo = li.Elements("glaccountno").Value}).ToList
+                      .Items = (From li As XElement In b.Descendants("billitems") Select New POBill.Item With {.Amount = If(Double.TryParse(li.Elements("amount").Value, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, val), val, 0), .GLAccountNo = li.Elements("glaccountno").Value}).ToList
                   }).ToList
     End Sub
 End Class
