@@ -140,8 +140,8 @@ End Class
                               .ID = i.Elements("ITEMID").Value,
                               .Description = i.Elements("ITEMDESC").Value,
                               .Location = i.Elements("WAREHOUSE.LOCATION_NO").Value,
-                              .QuantityConverted = If(Decimal.TryParse(i.Elements("QTY_CONVERTED").Value, Nothing), Decimal.Parse(i.Elements("QTY_CONVERTED").Value), Nothing),
-                              .Quantity = If(Decimal.TryParse(i.Elements("QUANTITY").Value, Nothing), Decimal.Parse(i.Elements("QUANTITY").Value), Nothing) - .QuantityConverted, 'Quantity is the originally ordered quantity, but officially lines now contain quantity remaining. Originally ordered = Quantity + Converted (Invoice or Partial Converted)
+                              .QuantityConverted = If(Decimal.TryParse(i.Elements("QTY_CONVERTED").Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, Nothing), Decimal.Parse(i.Elements("QTY_CONVERTED").Value, Globalization.CultureInfo.InvariantCulture), Nothing),
+                              .Quantity = If(Decimal.TryParse(i.Elements("QUANTITY").Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, Nothing), Decimal.Parse(i.Elements("QUANTITY").Value, Globalization.CultureInfo.InvariantCulture), Nothing) - .QuantityConverted, 'Quantity is the originally ordered quantity, but officially lines now contain quantity remaining. Originally ordered = Quantity + Converted (Invoice or Partial Converted)
                               .Unit = i.Elements("UNIT").Value,
                               .Line = i.Elements("LINE_NO").Value,
                               .UOMGroupKey = i.Elements("ITEM.UOMGRPKEY").Value
