@@ -39,15 +39,15 @@ Public Class ReadItemWarehouseInfoByQueryResponse
 															Select New ItemWarehouseInfo() With {
 																.ItemID = iwi.Elements("ITEMID").Value,
 																.WarehouseID = iwi.Elements("WAREHOUSEID").Value,
-																.OnHand = If(Not String.IsNullOrEmpty(iwi.Elements("WONHAND").Value), iwi.Elements("WONHAND").Value, 0),
-																.OnOrder = If(Not String.IsNullOrEmpty(iwi.Elements("WONORDER").Value), iwi.Elements("WONORDER").Value, 0),
-																.OnHold = If(Not String.IsNullOrEmpty(iwi.Elements("WONHOLD").Value), iwi.Elements("WONHOLD").Value, 0),
-																.StandardCost = If(Not String.IsNullOrEmpty(iwi.Elements("STANDARD_COST").Value), iwi.Elements("STANDARD_COST").Value, Decimal.MinValue),
-																.ReorderPoint = If(Not String.IsNullOrEmpty(iwi.Elements("REORDER_POINT").Value), iwi.Elements("REORDER_POINT").Value, 0),
-																.MinOrderQty = If(Not String.IsNullOrEmpty(iwi.Elements("MIN_ORDER_QTY").Value), iwi.Elements("MIN_ORDER_QTY").Value, 0),
-																.MaxOrderQty = If(Not String.IsNullOrEmpty(iwi.Elements("MAX_ORDER_QTY").Value), iwi.Elements("MAX_ORDER_QTY").Value, 0),
-																.MinStockQty = If(Not String.IsNullOrEmpty(iwi.Elements("MIN_STOCK").Value), iwi.Elements("MIN_STOCK").Value, 0),
-																.MaxStockQty = If(Not String.IsNullOrEmpty(iwi.Elements("MAX_STOCK").Value), iwi.Elements("MAX_STOCK").Value, 0)
+																.OnHand = If(Not String.IsNullOrEmpty(iwi.Elements("WONHAND").Value), Decimal.Parse(iwi.Elements("WONHAND").Value, Globalization.CultureInfo.InvariantCulture), 0),
+																.OnOrder = If(Not String.IsNullOrEmpty(iwi.Elements("WONORDER").Value), Decimal.Parse(iwi.Elements("WONORDER").Value, Globalization.CultureInfo.InvariantCulture), 0),
+																.OnHold = If(Not String.IsNullOrEmpty(iwi.Elements("WONHOLD").Value), Decimal.Parse(iwi.Elements("WONHOLD").Value, Globalization.CultureInfo.InvariantCulture), 0),
+																.StandardCost = If(Not String.IsNullOrEmpty(iwi.Elements("STANDARD_COST").Value), Decimal.Parse(iwi.Elements("STANDARD_COST").Value, Globalization.CultureInfo.InvariantCulture), Decimal.MinValue),
+																.ReorderPoint = If(Not String.IsNullOrEmpty(iwi.Elements("REORDER_POINT").Value), Decimal.Parse(iwi.Elements("REORDER_POINT").Value, Globalization.CultureInfo.InvariantCulture), 0),
+																.MinOrderQty = If(Not String.IsNullOrEmpty(iwi.Elements("MIN_ORDER_QTY").Value), Decimal.Parse(iwi.Elements("MIN_ORDER_QTY").Value, Globalization.CultureInfo.InvariantCulture), 0),
+																.MaxOrderQty = If(Not String.IsNullOrEmpty(iwi.Elements("MAX_ORDER_QTY").Value), Decimal.Parse(iwi.Elements("MAX_ORDER_QTY").Value, Globalization.CultureInfo.InvariantCulture), 0),
+																.MinStockQty = If(Not String.IsNullOrEmpty(iwi.Elements("MIN_STOCK").Value), Decimal.Parse(iwi.Elements("MIN_STOCK").Value, Globalization.CultureInfo.InvariantCulture), 0),
+																.MaxStockQty = If(Not String.IsNullOrEmpty(iwi.Elements("MAX_STOCK").Value), Decimal.Parse(iwi.Elements("MAX_STOCK").Value, Globalization.CultureInfo.InvariantCulture), 0)
 															}).ToList()
 	End Sub
 End Class
