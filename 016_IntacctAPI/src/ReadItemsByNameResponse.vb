@@ -46,7 +46,7 @@ Public Class ReadItemsByNameResponse
 						costElement = xitem.Elements("AVERAGE_COST").ElementAtOrDefault(0)
 				End Select
 				' Unparsable cost text leaves cost at 0, since TryParse writes 0 when it fails.
-				If costElement IsNot Nothing Then Decimal.TryParse(costElement.Value, cost)
+				If costElement IsNot Nothing Then Decimal.TryParse(costElement.Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, cost)
 			End If
 
 			Dim itemWarehouseInfo As New List(Of Item.Location)
@@ -61,17 +61,17 @@ Public Class ReadItemsByNameResponse
 
 				' -1 marks that no effective cost entry was found; it is used only when the
 				' warehouse row has no STANDARD_COST text of its own.
-				Dim defaultCost As Decimal = If(latestCost Is Nothing, -1, Decimal.Parse(latestCost))
+				Dim defaultCost As Decimal = If(latestCost Is Nothing, -1, Decimal.Parse(latestCost, Globalization.CultureInfo.InvariantCulture))
 				' Each empty numeric field becomes 0, while non-empty text goes through
 				' Decimal.Parse and throws if it is not a number.
 				itemWarehouseInfo.Add(New Item.Location() With {
 					.ID = iwi.Elements("WAREHOUSEID").Value,
-					 .StandardCost = If(String.IsNullOrEmpty(iwi.Elements("STANDARD_COST").Value), defaultCost, Decimal.Parse(iwi.Elements("STANDARD_COST").Value)),
-					 .ReorderPoint = If(String.IsNullOrEmpty(iwi.Elements("REORDER_POINT").Value), 0, Decimal.Parse(iwi.Elements("REORDER_POINT").Value)),
-					 .MinOrderQty = If(String.IsNullOrEmpty(iwi.Elements("MIN_ORDER_QTY").Value), 0, Decimal.Parse(iwi.Elements("MIN_ORDER_QTY").Value)),
-					 .MaxOrderQty = If(String.IsNullOrEmpty(iwi.Elements("MAX_ORDER_QTY").Value), 0, Decimal.Parse(iwi.Elements("MAX_ORDER_QTY").Value)),
-					 .MinStockQty = If(String.IsNullOrEmpty(iwi.Elements("MIN_STOCK").Value), 0, Decimal.Parse(iwi.Elements("MIN_STOCK").Value)),
-					 .MaxStockQty = If(String.IsNullOrEmpty(iwi.Elements("MAX_STOCK").Value), 0, Decimal.Parse(iwi.Elements("MAX_STOCK").Value))
+					 .StandardCost = If(String.IsNullOrEmpty(iwi.Elements("STANDARD_COST").Value), defaultCost, Decimal.Parse(iwi.Elements("STANDARD_COST").Value, Globalization.CultureInfo.InvariantCulture)),
+					 .ReorderPoint = If(String.IsNullOrEmpty(iwi.Elements("REORDER_POINT").Value), 0, Decimal.Parse(iwi.Elements("REORDER_POINT").Value, Globalization.CultureInfo.InvariantCulture)),
+					 .MinOrderQty = If(String.IsNullOrEmpty(iwi.Elements("MIN_ORDER_QTY").Value), 0, Decimal.Parse(iwi.Elements("MIN_ORDER_QTY").Value, Globalization.CultureInfo.InvariantCulture)),
+					 .MaxOrderQty = If(String.IsNullOrEmpty(iwi.Elements("MAX_ORDER_QTY").Value), 0, Decimal.Parse(iwi.Elements("MAX_ORDER_QTY").Value, Globalization.CultureInfo.InvariantCulture)),
+					 .MinStockQty = If(String.IsNullOrEmpty(iwi.Elements("MIN_STOCK").Value), 0, Decimal.Parse(iwi.Elements("MIN_STOCK").Value, Globalization.CultureInfo.InvariantCulture)),
+					 .MaxStockQty = If(String.IsNullOrEmpty(iwi.Elements("MAX_STOCK").Value), 0, Decimal.Parse(iwi.Elements("MAX_STOCK").Value, Globalization.CultureInfo.InvariantCulture))
 					 })
 			Next
 
