@@ -49,7 +49,7 @@ Public Class ReadItemsByQueryResponse
 					Case Item.CostMethods.LIFO
 						costElement = xitem.Elements("AVERAGE_COST").ElementAtOrDefault(0)
 				End Select
-				If costElement IsNot Nothing Then Decimal.TryParse(costElement.Value, cost)
+				If costElement IsNot Nothing Then Decimal.TryParse(costElement.Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, cost)
 			End If
 
 			' UNDEFINED is kept only when there is no ITEMTYPE element at all; an empty one is
