@@ -52,8 +52,8 @@ Public Class ReadSOTransactionResponse : Inherits ReadObjectsResponseBase
 									   .ID = i.Elements("ITEMID").Value,
 									   .Description = i.Elements("ITEMDESC").Value,
 									   .Location = i.Elements("WAREHOUSE").Elements("LOCATION_NO").Value,
-									   .Quantity = If(Decimal.TryParse(i.Elements("QUANTITY").Value, dDec), Decimal.Parse(i.Elements("QUANTITY").Value), Decimal.Zero),
-									   .QuantityConverted = If(Decimal.TryParse(i.Elements("QTY_CONVERTED").Value, dDec), Decimal.Parse(i.Elements("QTY_CONVERTED").Value), Decimal.Zero),
+									   .Quantity = If(Decimal.TryParse(i.Elements("QUANTITY").Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, dDec), Decimal.Parse(i.Elements("QUANTITY").Value, Globalization.CultureInfo.InvariantCulture), Decimal.Zero),
+									   .QuantityConverted = If(Decimal.TryParse(i.Elements("QTY_CONVERTED").Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, dDec), Decimal.Parse(i.Elements("QTY_CONVERTED").Value, Globalization.CultureInfo.InvariantCulture), Decimal.Zero),
 									   .Unit = i.Elements("UNIT").Value,
 									   .Line = i.Elements("LINE_NO").Value
 								}).ToList
