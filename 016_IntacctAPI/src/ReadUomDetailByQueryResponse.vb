@@ -35,7 +35,7 @@ Public Class ReadUomDetailByQueryResponse : Inherits ReadObjectsByQueryResponseB
 					{
 						.Name = u.Elements("UNIT").Value,
 						.Group = u.Elements("GROUPNAME").Value,
-						.Factor = If(Decimal.TryParse(u.Elements("CONVFACTOR").Value, dUomFac), dUomFac, Decimal.MaxValue)
+						.Factor = If(Decimal.TryParse(u.Elements("CONVFACTOR").Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, dUomFac), dUomFac, Decimal.MaxValue)
 					})
 		' Running the deferred query appends each unit, and repeated calls keep the earlier
 		' entries.
