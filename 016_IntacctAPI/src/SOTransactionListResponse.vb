@@ -52,7 +52,7 @@ Public Class SOTransactionListResponse
 										   .ID = i.Elements("itemid").Value,
 										   .Description = i.Elements("itemdesc").Value,
 										   .Location = i.Elements("warehouseid").Value,
-										   .Quantity = If(Decimal.TryParse(i.Elements("quantity").Value, dInt), Decimal.Parse(i.Elements("quantity").Value), Decimal.Zero),
+										   .Quantity = If(Decimal.TryParse(i.Elements("quantity").Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, dInt), Decimal.Parse(i.Elements("quantity").Value, Globalization.CultureInfo.InvariantCulture), Decimal.Zero),
 										   .Unit = i.Elements("unit").Value,
 										   .Line = i.Elements("line_no").Value
 									}).ToList
