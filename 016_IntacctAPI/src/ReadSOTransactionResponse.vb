@@ -23,17 +23,19 @@ Public Class ReadSOTransactionResponse : Inherits ReadObjectsResponseBase
 		Dim dDec As Decimal
 		Dim result As XElement = GetResultElement(xml, controlID)
 
+		Dim soName As String = "sodocument"
 		If result.Descendants("sodocument").Count() = 0 Then
-			result.Descendants("SODOCUMENT")
+			soName = "SODOCUMENT"
 		End If
-		' The query is deferred, so nothing is read until the loop below enumerates it once, and
-		' only upper-case SODOCUMENT elements match. Dates parse with the current culture; an
+		' The query is deferred, so nothing is read until the loop below enumerates it once.
+		' Lowercase sodocument elements match, or upper-case SODOCUMENT ones when no lowercase
+		' ones exist. Dates parse with the current culture; an
 		' unreadable WHENCREATED becomes Date.MinValue and an unreadable WHENDUE Date.MaxValue.
 		' Line items come from lowercase sodocumententry descendants, and each document's list is
 		' built when that document is produced. Location reads LOCATION_NO nested inside
 		' WAREHOUSE. A QUANTITY or QTY_CONVERTED that will not parse, such as an empty element,
 		' becomes zero.
-		Dim SOTran As IEnumerable(Of SOTransaction) = (From so In result.Descendants("SODOCUMENT")
+		Dim SOTran As IEnumerable(Of SOTransaction) = (From so In result.Descendants(soName)
 				  Select New SOTransaction() With
 				  {
 					  .Record = so.Elements("RECORDNO").Value,
