@@ -170,6 +170,7 @@ Public Class FilterExpression
         ' The new root holds just the combined group, which replaces this filter's previous root
         ' content.
         Me._xml = <filter><%= "" %><%= and_ %></filter>
+        _current = _xml
 
         Return Me
     End Function
