@@ -11,6 +11,7 @@ Public Class Timer
     <Diagnostics.Conditional("MITimingFlag")> Public Shared Sub ResetTime()
         startTime = Microsoft.VisualBasic.Timer
         timeMarkNum = 0
+        If timings Is Nothing Then timings = New ArrayList
         timings.Clear()
         elapsedTime = 0
     End Sub
@@ -24,6 +25,7 @@ Public Class Timer
         Dim stopTime As Double = Microsoft.VisualBasic.Timer
         Dim timeUsed As Double = stopTime - startTime
         elapsedTime += timeUsed
+        If timings Is Nothing Then timings = New ArrayList
         timings.Add(label.PadRight(30) & ": " & timeUsed.ToString & " , " & elapsedTime.ToString)
         timeMarkNum += 1
         startTime = stopTime
@@ -50,6 +52,7 @@ Public Class Timer
         Dim stopTime As Double = Microsoft.VisualBasic.Timer
         Dim timeUsed As Double = stopTime - startTime
         elapsedTime += timeUsed
+        If timings Is Nothing Then timings = New ArrayList
         timings.Add(label.PadRight(30) & ": " & timeUsed.ToString & " , " & elapsedTime.ToString)
         timeMarkNum += 1
         startTime = stopTime
