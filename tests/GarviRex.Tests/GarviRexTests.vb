@@ -54,14 +54,15 @@ Public Class GarviRexTests
     End Sub
 
     ' Calls one of the form's private steps as Load calls it, with the folders Load sets.
-    Private Sub CallStep(patchFolder As String, name As String, ParamArray args() As Object)
+    Private Function CallStep(patchFolder As String, name As String, ParamArray args() As Object) As Object
         closer = New System.Windows.Forms.Timer With {.Interval = 500, .Enabled = True}
         Dim form As New Global.GarviRex.GarviRex()
         Dim formType As Type = GetType(Global.GarviRex.GarviRex)
         formType.GetField("myFolder", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, patchFolder & Path.DirectorySeparatorChar)
         formType.GetField("rootFolder", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, install & Path.DirectorySeparatorChar)
         formType.GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, args)
-    End Sub
+        Return form
+    End Function
 
     <Fact>
     Public Sub StandAloneModeUnpacksThePatchAndItsManifestPlacesTheFiles()
@@ -159,6 +160,16 @@ Public Class GarviRexTests
             Function(d) d.Element(asm + "assemblyIdentity").Attribute("name").Value, Function(d) d.Element(asm + "bindingRedirect").Attribute("newVersion").Value)
         Assert.Equal("13.0.0.0", redirects("Newtonsoft.Json"))
         Assert.Equal("2.0.0.0", redirects("Site.Plugin"))
+    End Sub
+
+    ' A manifest whose name differs from the expected one only in letter case is the same file on Windows.
+    <Fact>
+    Public Sub ManifestIsFoundWhateverTheCaseOfItsName()
+        Dim patchFolder As String = Path.Combine(work, "patch")
+        Directory.CreateDirectory(patchFolder)
+        File.WriteAllText(Path.Combine(patchFolder, "Extmanifest.xml"), "<manifest/>")
+        Dim form As Object = CallStep(patchFolder, "DeterminePatchModules")
+        Assert.Equal("IxviLorExtension", GetType(Global.GarviRex.GarviRex).GetField("_patchModules", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form).ToString())
     End Sub
 
     ' With no Windows service manager here, stopping IIS finds no service; the extension's files are
