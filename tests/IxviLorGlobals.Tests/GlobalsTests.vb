@@ -56,6 +56,9 @@ Public Class GlobalsTests
         id = "99"
         Assert.True(MIProcessManager.GetNextId(id, 3))
         Assert.Equal("100", id)
+        id = "ABC"
+        Assert.False(MIProcessManager.GetNextId(id, 6))
+        Assert.Equal("ABC", id)
     End Sub
 
     <Fact>
