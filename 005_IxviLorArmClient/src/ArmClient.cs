@@ -673,7 +673,7 @@ namespace IxviLor.Arm.Client
                                                     : response.Headers.GetValues("Location");
                                 // The status URL and first wait come from the response headers
                                 // exactly as in the other create methods.
-                                return await GetAsyncStatus<Task<ClientResult>>(locations.FirstOrDefault(),
+                                return await GetAsyncStatus<object>(locations.FirstOrDefault(),
                                                                  Convert.ToInt32(response.Headers.GetValues("Retry-After").FirstOrDefault())).ConfigureAwait(false);
 
                             default:
@@ -884,7 +884,7 @@ namespace IxviLor.Arm.Client
                                 var locations = response.Headers.TryGetValues("Azure-AsyncOperation", out var azureAsyncOperationLocations)
                                                     ? azureAsyncOperationLocations
                                                     : response.Headers.GetValues("Location");
-                                return await GetAsyncStatus<Task<ClientResult>>(locations.FirstOrDefault(),
+                                return await GetAsyncStatus<object>(locations.FirstOrDefault(),
                                                                  Convert.ToInt32(response.Headers.GetValues("Retry-After").FirstOrDefault())).ConfigureAwait(false);
 
                             default:
@@ -942,7 +942,7 @@ namespace IxviLor.Arm.Client
                                                     : response.Headers.GetValues("Location");
                                 // Polling uses the bearer Token current at the first status
                                 // request.
-                                return await GetAsyncStatus<Task<ClientResult>>(locations.FirstOrDefault(),
+                                return await GetAsyncStatus<object>(locations.FirstOrDefault(),
                                                                  Convert.ToInt32(response.Headers.GetValues("Retry-After").FirstOrDefault())).ConfigureAwait(false);
 
                             default:
@@ -1042,7 +1042,7 @@ namespace IxviLor.Arm.Client
                                 var locations = response.Headers.TryGetValues("Azure-AsyncOperation", out var azureAsyncOperationLocations)
                                                     ? azureAsyncOperationLocations
                                                     : response.Headers.GetValues("Location");
-                                return await GetAsyncStatus<Task<ClientResult>>(locations.FirstOrDefault(),
+                                return await GetAsyncStatus<object>(locations.FirstOrDefault(),
                                                                  Convert.ToInt32(response.Headers.GetValues("Retry-After").FirstOrDefault())).ConfigureAwait(false);
 
                             case System.Net.HttpStatusCode.NoContent:
@@ -1208,7 +1208,7 @@ namespace IxviLor.Arm.Client
                                                         : response.Headers.GetValues("Location");
                                     // Polling ends only when the status URL reports a final state
                                     // or an unexpected HTTP status.
-                                    return await GetAsyncStatus<Task<ClientResult>>(locations.FirstOrDefault(),
+                                    return await GetAsyncStatus<object>(locations.FirstOrDefault(),
                                                                      Convert.ToInt32(response.Headers.GetValues("Retry-After").FirstOrDefault()),
                                                                      authorizationHeader)
                                                .ConfigureAwait(false);
