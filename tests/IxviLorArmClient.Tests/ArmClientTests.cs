@@ -81,5 +81,36 @@ namespace IxviLor.Arm.Client.Tests
                 Assert.Equal("Could not list the resource groups of the subscription sub-1. No access.", result.Error);
             }
         }
+
+        [Fact]
+        public async Task AcceptedDeletionPollsItsStatusUntilSucceeded()
+        {
+            var probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            var apiBase = $"http://127.0.0.1:{((IPEndPoint)probe.LocalEndpoint).Port}/";
+            probe.Stop();
+            using (var listener = new HttpListener())
+            {
+                listener.Prefixes.Add(apiBase);
+                listener.Start();
+                var client = (ArmClient)typeof(ArmClient).GetConstructor(BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { typeof(Uri) }, null)
+                                                        .Invoke(new object[] { new Uri(apiBase) });
+                typeof(ArmClient).GetProperty("Subscription").SetValue(client, new Subscription { SubscriptionId = "sub-1" });
+
+                var pending = client.DeleteSqlServer("rg1", "sql1");
+                var context = await listener.GetContextAsync();
+                context.Response.StatusCode = 202;
+                context.Response.AddHeader("Azure-AsyncOperation", apiBase + "operations/op1");
+                context.Response.AddHeader("Retry-After", "0");
+                context.Response.Close();
+                context = await listener.GetContextAsync();
+                var body = Encoding.UTF8.GetBytes("{\"id\":\"/subscriptions/sub-1/operations/op1\",\"name\":\"op1\",\"status\":\"Succeeded\"}");
+                context.Response.OutputStream.Write(body, 0, body.Length);
+                context.Response.Close();
+                var result = await pending;
+
+                Assert.True(result.Success, result.Error);
+            }
+        }
     }
 }
