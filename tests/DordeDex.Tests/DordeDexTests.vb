@@ -24,6 +24,9 @@ Public Class DordeDexTests
         Assert.Equal(3D, dr("qty"))
         ' Only MapOnly passes over a key that names no column.
         Assert.Throws(Of ArgumentException)(Sub() MI_IAPI.MapDataRow(dt.NewRow(), Record("extra", "x"), map, MapFormat.ColName, False))
+        ' An update may send a read-only column back unchanged, also when it holds no value.
+        Dim ro As New Dictionary(Of String, TableColDef) From {{"Id", New TableColDef("code", False, 0, True)}}
+        MI_IAPI.MapDataRow(dt.NewRow(), Record("Id", Nothing), ro, MapFormat.MapOnly, True)
     End Sub
 
 End Class
