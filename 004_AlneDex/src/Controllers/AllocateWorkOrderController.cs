@@ -51,6 +51,10 @@ namespace AlneDex.Controllers
                 decimal allocateQty = data.Quantity;
                 if (data.Usage == StartStockUsage.ReserveToWIP)
                 {
+                    if (moQuanities == null)
+                    {
+                        return Response(HttpStatusCode.BadRequest, "Work order line not found");
+                    }
                     // With ReserveToWIP, reserved stock is drawn first, so only the shortfall is
                     // checked as regular usage: 10 requested with 4 reserved checks 6.
                     allocateQty = allocateQty - moQuanities.ReservedQuantity;
@@ -104,6 +108,10 @@ namespace AlneDex.Controllers
             if (api != null)
             {
                 CompleteWorkOrderController.MOQuanities moQuanities = CompleteWorkOrderController.GetWOQuantites(data.WoID?.ToUpper(), data.WoLine, api);
+                if (moQuanities == null)
+                {
+                    return Response(HttpStatusCode.BadRequest, "Work order line not found", returnBinSLT);
+                }
 
                 // The reserved part is the smaller of reserved and requested: 10 requested with 4
                 // reserved gives 4, and 3 requested with 5 reserved gives 3.
