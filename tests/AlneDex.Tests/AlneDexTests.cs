@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Dynamic;
+using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Http;
@@ -10,6 +11,8 @@ using System.Runtime.Serialization;
 using System.Text;
 using System.Threading;
 using System.Threading.Tasks;
+using System.Xml.Serialization;
+using AlneDex.Models;
 using DordeDex;
 using IxviLor.Globals;
 using Microsoft.Owin.Hosting;
@@ -57,6 +60,17 @@ namespace AlneDex.Tests
         {
             var response = client.GetAsync(url + "api/Print/ListPrinters").Result;
             Assert.Equal(HttpStatusCode.Unauthorized, response.StatusCode);
+            // A batch created without an ID asks for a key first, still without a session.
+            response = client.PutAsync(url + "api/PI/", new StringContent("{\"Record\":{}}", Encoding.UTF8, "application/json")).Result;
+            Assert.Equal(HttpStatusCode.Unauthorized, response.StatusCode);
+            Assert.Equal("User is not authorized", (string)JObject.Parse(response.Content.ReadAsStringAsync().Result)["Message"]);
+        }
+
+        [Fact]
+        public void AnStaActionThatFailsIsNotAnsweredAsSuccess()
+        {
+            var request = new HttpRequestMessage(new HttpMethod("PATCH"), url + "process/MIXMOPC") { Content = new StringContent("{\"Operation\":0,\"ProcessRecord\":{\"mohId\":\"MO1\"}}", Encoding.UTF8, "application/json") };
+            Assert.Equal(HttpStatusCode.InternalServerError, client.SendAsync(request).Result.StatusCode);
         }
     }
 
@@ -151,6 +165,23 @@ namespace AlneDex.Tests
             Assert.Same(a1, a2);
             Assert.NotSame(a1, b);
             Assert.Equal(ApartmentState.STA, b.GetApartmentState());
+        }
+
+        [Fact]
+        public void AConnectorResponseReadsBackThroughItsXml()
+        {
+            dynamic first = new SerializableExpandoObject();
+            first.TransactionLogRange = new SerializableExpandoObject();
+            first.TransactionLogRange.Start = 7;
+            first.UserId = null;
+            var xml = new XmlSerializer(typeof(MMResponse));
+            var text = new StringWriter();
+            xml.Serialize(text, new MMResponse(HttpStatusCode.OK, "Done", new List<SerializableExpandoObject> { first, new SerializableExpandoObject() }));
+            var read = (MMResponse)xml.Deserialize(new StringReader(text.ToString()));
+            Assert.Equal(2, read.Data.Count);
+            Assert.Null(read.Data[0]["UserId"]);
+            Assert.Equal(7, ((IDictionary<string, object>)read.Data[0]["TransactionLogRange"])["Start"]);
+            xml.Serialize(new StringWriter(), read);
         }
 
         [Fact]
