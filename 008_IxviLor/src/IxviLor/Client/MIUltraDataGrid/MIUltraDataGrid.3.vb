@@ -111,9 +111,11 @@ Partial Public Class MIUltraDataGrid
                             Dim index As Integer = DisplayLayout.Bands(0).Columns(ctl.ColumnName).Header.VisiblePosition
                             Dim unBoundColKey As String = ctl.ColumnName & ISODateUnboundPostfix
 
-                            calcDates.Add(unBoundColKey)
                             If Not DisplayLayout.Bands(0).Columns.Exists(unBoundColKey) Then
+                                calcDates.Add(unBoundColKey)
                                 col = DisplayLayout.Bands(0).Columns.Insert(DisplayLayout.Bands(0).Columns(ctl.ColumnName).Index, unBoundColKey)
+                            Else
+                                col = DisplayLayout.Bands(0).Columns(unBoundColKey)
                             End If
 
                             uCol.Hidden = True
@@ -394,7 +396,7 @@ Partial Public Class MIUltraDataGrid
 
         If ro And (Not allowUpdate) Then
             uGridCell.Activation = Activation.NoEdit
-            uGridCell.TabStop = DefaultableBoolean.Default
+            uGridCell.TabStop = DefaultableBoolean.False
         End If
 
         ' Values are edited as Double; the editor is kept in addedComponents so it stays
