@@ -2579,7 +2579,7 @@ Public Class MIEditControl
                     Dim keyList() As String = MITblDefManager.GetTableFKList(mControlInfo.TableName).Split(";"c)
                     Dim tblKey As String
                     For Each tblKey In keyList
-                        If tblKey.Contains("@" & mControlInfoFinder.FinderDataTable) Then
+                        If tblKey.EndsWith("@" & mControlInfoFinder.FinderDataTable, StringComparison.Ordinal) Then
                             Dim FKFields() As String = tblKey.Split("@"c)(0).Split(",")
                             If Array.IndexOf(FKFields, mControlInfo.FieldName) >= 0 Then
                                 ' Key values follow the foreign key's field order: this control's
