@@ -366,4 +366,32 @@ Public Class ControlsTests
         End Using
     End Sub
 
+    ''' <summary>Node texts are the names themselves (the product's node captions are not shipped).</summary>
+    Private Class NodeNames
+        Inherits Resources.ResourceManager
+        Public Overrides Function GetString(name As String) As String
+            Return name.Substring("PTreeNode.".Length)
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub PermissionsTreeShowsTheRightsOfTheRowItSwitchesTo()
+        Dim users As New DataTable
+        users.Columns.Add("permissions", GetType(Byte()))
+        ' Bit 1 (Setup Modify) forces bit 2 (Setup View), which the rules then grey.
+        Dim granted(32) As Byte
+        granted(0) = 2
+        users.Rows.Add(granted)
+        users.Rows.Add(New Byte(32) {})
+        Using f As New Form, tree As New IxviLor.Client.MIPermissionsTree.MIPermissionsTree
+            f.Controls.Add(tree)
+            f.Show()
+            tree.BuildTree(New NodeNames, Nothing, users.DefaultView(0))
+            Dim view As TreeNode = tree.Nodes("Setup").Nodes("View")
+            Assert.True(view.Checked)
+            tree.UpdateTree(users.DefaultView(1))
+            Assert.False(view.Checked)
+        End Using
+    End Sub
+
 End Class
