@@ -195,6 +195,12 @@ Public Class ControlsTests
         def.Rows.Add("extra", "numeric", "18", "4", "H", "Extra", "1")
         def.Rows.Add("shipDate", "char", "8", "0", "D", "Ship Date", "1")
         def.ExtendedProperties("DESCRIPTION") = "Items"
+        ' An order's cost in functional currency and, marked "X", in the source currency.
+        Dim order As DataTable = def.Clone()
+        order.TableName = "MIORDR"
+        defs.Tables.Add(order)
+        order.Rows.Add("cost", "numeric", "18", "4", "", "Cost", "1")
+        order.Rows.Add("srcCost", "numeric", "18", "4", "X", "Source Cost", "1")
         Dim file As String = IO.Path.GetTempFileName()
         defs.WriteXml(file, XmlWriteMode.WriteSchema)
         MITblDefManager.LoadFromXML(file)
@@ -391,6 +397,30 @@ Public Class ControlsTests
             Assert.True(view.Checked)
             tree.UpdateTree(users.DefaultView(1))
             Assert.False(view.Checked)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PivotGridShowsFunctionalAmountsAsStoredAndConvertsSourceAmounts()
+        MISession.setCurrentSession(New MISession("ACME", "USER1", "pw", "ENG", "MILANG", New Boolean(127) {}, "", Nothing))
+        LoadItemDefs()
+        Dim ds As New DataSet
+        Dim t As DataTable = ds.Tables.Add("MIORDR")
+        t.Columns.Add("cost", GetType(Decimal))
+        t.Columns.Add("srcCost", GetType(Decimal))
+        t.Rows.Add(100D, 80D)
+        Dim amount As Func(Of String, DataGridCtl) = Function(c) New DataGridCtl("MIORDR", c, "$2", False, Nothing, Nothing, Nothing, Nothing, Nothing, "")
+        Using closer As System.Windows.Forms.Timer = BoxCloser(), f As New Form, grid As New IxviLor.Client.MIPivotDataGrid.MIPivotDataGrid
+            f.Controls.Add(grid)
+            grid.SetContext(SourceOf(ds, "MIORDR"), "MIORDR", New String(,) {{"cost", "srcCost"}}, {amount("cost"), amount("srcCost")})
+            grid.ShowGrid()
+            ' The functional view at a rate of 1.25: the functional cost shows as stored, the source cost 80 as 100.
+            grid.ResetCurrencyStyleToFunctional(1.25)
+            Assert.Equal({100D, 100D}, {CDec(grid.Rows(0).Cells("cost").Value), CDec(grid.Rows(0).Cells("srcCost").Value)})
+            ' A source amount not yet entered stays empty.
+            t.Rows(0)("srcCost") = DBNull.Value
+            grid.UpdateGrid()
+            Assert.Equal(DBNull.Value, grid.Rows(0).Cells("srcCost").Value)
         End Using
     End Sub
 
