@@ -9,8 +9,9 @@ Imports IxviLor.Globals
 Namespace IxviLor.Server
 Partial Public Class MISrcDbManager
 
-    ' Another version of CheckForceExpireResult, with reversed values: MISrcDbManager.8.vb holds
-    ' the one its CheckForceExpire returns and RenewLicenses reads, so this one stays out of the build.
+    ' Another version of CheckForceExpireResult, with reversed values:
+    ' MISrcDbManager.AlertsRatesAndLicenses.vb holds the one its CheckForceExpire returns and
+    ' RenewLicenses reads, so this one stays out of the build.
 #If False Then
     ''' <summary>
     ''' Private, so only this class uses it; with no values given, expired is 0, aboutToExpire 1 and
