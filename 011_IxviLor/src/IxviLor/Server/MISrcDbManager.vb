@@ -110,11 +110,11 @@ Partial Public Class MISrcDbManager
             ' Verify if src admin permissions are MISBMM64
             If pwd Is Nothing Then
                 Select Case opType
-                    Case MIAdminAction.AdminBackupDB, MIAdminAction.AdminGetBackups, 15, 16, 21,
-                         24, 25, MIAdminAction.AdminEmptyCompany,
-                         27, 28, 29
+                    Case MIAdminAction.AdminBackupDB, MIAdminAction.AdminGetBackups, MIAdminAction.AdminSetNewExpDates, MIAdminAction.AdminUpdateCompanyInfo, MIAdminAction.AdminGetSysInfo,
+                         MIAdminAction.AdminGetIxviLorAlerts, MIAdminAction.AdminGetFedCurrencyRates, MIAdminAction.AdminEmptyCompany,
+                         MIAdminAction.AdminPushAlertServiceStatus, MIAdminAction.AdminGetSHAZAMLicenses, MIAdminAction.AdminUpdateSHAZAMLicense
                     ' do nothing
-                    Case 31, MIAdminAction.DBExists
+                    Case MIAdminAction.AzureGetBackups, MIAdminAction.DBExists
                     ' do nothing
                     Case MIAdminAction.GetRestoreStatus
                     Case Else
@@ -204,7 +204,7 @@ Partial Public Class MISrcDbManager
             Case MIAdminAction.AdminSetLicenses
                 Return SetLicenses(param)
 
-            Case 12 ' MIAdminAction.AdminRawReadTable
+            Case MIAdminAction.AdminRawReadTable
                 Return RawReadTable(param)
 
             Case MIAdminAction.AdminUpdateUserLicenses
