@@ -473,7 +473,7 @@ Public Class AutoImplicit
             Dim arr() As String
             ' ImplicitForHeader has a key for every table in RetColInfo. The array is Nothing when
             ' the table has no foreign keys, which leaves ListBox2 empty.
-            arr = CType(CType(ImplicitForHeader.Item(exTable), Object), String())
+            arr = CType(ImplicitForHeader.Item(exTable), String())
 
             If arr IsNot Nothing Then
 
