@@ -622,7 +622,7 @@ Public Class AutoCompose
 
 #Region "btnOK_Click"
 
-    '4666 moved code to MIDic
+    'moved code to MIDic
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         ' The late-read option is copied from chkLate. This handler runs before the dialog closes
         ' with DialogResult OK.

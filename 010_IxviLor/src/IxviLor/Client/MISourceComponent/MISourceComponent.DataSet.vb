@@ -136,7 +136,7 @@ Partial Public Class MISourceComponent
     ''' rebuilds OrderKeyCol while applying each listed table's chosen sort to the view settings.
     ''' </summary>
     Public Sub ResetManager()
-        ' Bug 1255 - clear the manager's data source before recreating it
+        ' clear the manager's data source before recreating it
         Dim SettingsObj As SettingsClass = Nothing
         Dim i As Integer, tablename As String
         Manager = Nothing
