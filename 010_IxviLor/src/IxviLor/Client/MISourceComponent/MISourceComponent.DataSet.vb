@@ -343,7 +343,7 @@ Partial Public Class MISourceComponent
                 tmpDS = aSource.SrcRead(initializing)
             End If
 
-            ' bug 389-there is no data to create the dataset, give a message
+            ' there is no data to create the dataset, give a message
             If tmpDS Is Nothing Then
                 ' When nothing is returned, the old m_DS, Manager and ErrorTable all stay as they
                 ' were.
