@@ -709,7 +709,7 @@ Public Class AutoCompose
         ' into Nothing.
         If Me.lbxSelect.SelectedItem IsNot Nothing Then
             Dim CText As String = Me.lbxSelect.SelectedItem.ToString
-            Dim AST As String = CStr(Me.txtFilter.Text)
+            Dim AST As String = Me.txtFilter.Text
             Me.FilterTableCollection.Remove(CText)
             Me.FilterTableCollection.Add(AST, CText)
         Else

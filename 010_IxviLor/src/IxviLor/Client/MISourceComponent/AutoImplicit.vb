@@ -620,7 +620,7 @@ Public Class AutoImplicit
 
             ' Relies on SelectImp holding strCurTable and strCurImpTable, which is the case when
             ' ListBox3 was just filled from them.
-            CType(SelectImp(CStr(strCurTable)), Hashtable).item(strCurImpTable).remove(fromlistbox1) 'remove the implicit tabele data in CC for avoiding of double data in tmp file
+            CType(SelectImp(strCurTable), Hashtable).item(strCurImpTable).remove(fromlistbox1) 'remove the implicit tabele data in CC for avoiding of double data in tmp file
 
         End If
 
@@ -657,7 +657,7 @@ Public Class AutoImplicit
 
             End If
 
-            CType(SelectExpImp(CStr(strCurExpTable)), Hashtable).item(strCurExpImpTable).remove(fromlistbox1) 'remove the implicit tabele data in CC for avoiding of double data in tmp file
+            CType(SelectExpImp(strCurExpTable), Hashtable).item(strCurExpImpTable).remove(fromlistbox1) 'remove the implicit tabele data in CC for avoiding of double data in tmp file
         End If
     End Sub
 
@@ -682,11 +682,11 @@ Public Class AutoImplicit
                 ListBox3.Items.Add(fromlistbox1) 'If the key tabel is the same as the tabel in the opened tree, to put the returned value in listbox3
             End If
 
-            ShowImp(CStr(strCurTable)).Item(arr(0)).remove(fromlistbox3)
+            ShowImp(strCurTable).Item(arr(0)).remove(fromlistbox3)
 
             ' Assumes SelectImp still has the lookup key, which holds for entries that came from
             ' the table definitions.
-            CType(SelectImp(CStr(strCurTable)), Hashtable).item(arr(0)).add(fromlistbox3, fromlistbox1)
+            CType(SelectImp(strCurTable), Hashtable).item(arr(0)).add(fromlistbox3, fromlistbox1)
 
 
         End If
@@ -713,9 +713,9 @@ Public Class AutoImplicit
                 ListBox7.Items.Add(fromlistbox1) 'If the key tabel is the same as the tabel in the opened tree, to put the returned value in listbox7
             End If
 
-            ShowExpImp(CStr(strCurExpTable)).Item(arr(0)).remove(fromlistbox3)
+            ShowExpImp(strCurExpTable).Item(arr(0)).remove(fromlistbox3)
 
-            CType(SelectExpImp(CStr(strCurExpTable)), Hashtable).item(arr(0)).add(fromlistbox3, fromlistbox1)
+            CType(SelectExpImp(strCurExpTable), Hashtable).item(arr(0)).add(fromlistbox3, fromlistbox1)
 
         End If
     End Sub
