@@ -43,7 +43,7 @@ Public Class MISqlParameter
             .Value = Me.Value
         }
 
-        '2. Set SqlDbType ASAP, in case we need to do TableValue parameter shenanigans below (issue #2406).
+        '2. Set SqlDbType ASAP, in case we need to do TableValue parameter shenanigans below.
         If Me.ParameterTypeName IsNot Nothing Then
             ' Setting SqlDbType after Value overrides the type inferred from Value, and it must
             ' happen before the Structured check below.
