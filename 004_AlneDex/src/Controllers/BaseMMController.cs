@@ -446,7 +446,7 @@ namespace AlneDex.Controllers {
                     foreach (var c in ((string) resultSetDef.CustomColumns).Split(',')) {
                         var ind = ((IDictionary<string, Object>) resultSetDef)[c] as string;
                         if (ind == null) { continue; }
-                        ((IDictionary<string, Object>) data1).Add(c, r[ind]);
+                        data1.Add(c, r[ind]);
                     }
                 }
 

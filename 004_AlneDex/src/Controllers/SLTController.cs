@@ -375,7 +375,7 @@ namespace AlneDex.Controllers
             {
                 case PagingType.First:
                     // The list is copied, and at most pageSize items are kept from the front.
-                    return res.Cast<object>().Take(pageSize).Cast<ExpandoObject>().ToList();
+                    return res.Take(pageSize).ToList();
 
                 case PagingType.Last:
                     // Keeps the last pageSize items. If the list is shorter, for example 3 items
@@ -385,7 +385,7 @@ namespace AlneDex.Controllers
                     {
                         s1 = 0;
                     }
-                    return res.Cast<object>().Skip(s1).Cast<ExpandoObject>().ToList();
+                    return res.Skip(s1).ToList();
 
                 case PagingType.Next:
                     // LotId (or ParentLotID for parent rows) is read by name. A null key sorts
@@ -403,11 +403,11 @@ namespace AlneDex.Controllers
                     {
                         s = 0;
                     }
-                    var d = i.Skip(s).Cast<ExpandoObject>().ToList();
+                    var d = i.Skip(s).ToList();
                     return d;
                 default:
                     // Any other paging type is treated as First.
-                    return res.Cast<object>().Take(pageSize).Cast<ExpandoObject>().ToList();
+                    return res.Take(pageSize).ToList();
             }
         }
 
