@@ -403,8 +403,7 @@ namespace AlneDex.Controllers
                     {
                         s = 0;
                     }
-                    var d = i.Skip(s).ToList();
-                    return d;
+                    return i.Skip(s).ToList();
                 default:
                     // Any other paging type is treated as First.
                     return res.Take(pageSize).ToList();
