@@ -279,7 +279,7 @@ Partial Public Class MIQuery
                 Case "CurrentUser"
                     If calculateImmediate Then
                         Dim session As MISession = MISession.getCurrentSession()
-                        Return Field(c.fieldValue) & " " & op & " " & Quote(If(session Is Nothing, If(_userId, ""), CStr(session.sUserId)))
+                        Return Field(c.fieldValue) & " " & op & " " & Quote(If(session Is Nothing, If(_userId, ""), session.sUserId))
                     End If
                     Return Field(c.fieldValue) & " " & op & " " & CurrentUserPlaceHolder
                 Case "ReportParam"
