@@ -110,25 +110,25 @@ Partial Public Class MIQuery
             {"DefaultAlert2", {"Items To Reorder", "MIILOC", "locId", "qStk", "<=", "Field", "ordLvl"}},
             {"DefaultAlert3", {"Late Manufacturing Orders", "MIMOH", "locId", "endDt", "<", "RelativeDate", "0"}},
             {"DefaultAlert4", {"Open Purchase Orders", "MIPOH", "suplId", "closeDt", "IS NULL", "Value", ""}}}
-        Dim a As String() = Nothing
-        If alertId Is Nothing OrElse Not alerts.TryGetValue(alertId, a) Then Return Nothing
+        Dim alert As String() = Nothing
+        If alertId Is Nothing OrElse Not alerts.TryGetValue(alertId, alert) Then Return Nothing
         Dim doc As New XmlDocument()
         Dim root As XmlElement = doc.CreateElement(alertId)
         doc.AppendChild(root)
-        root.AppendChild(doc.CreateElement("displayName")).InnerText = a(0)
+        root.AppendChild(doc.CreateElement("displayName")).InnerText = alert(0)
         If includeChart Then
             Dim chart As XmlNode = root.AppendChild(doc.CreateElement("chart"))
             chart.AppendChild(doc.CreateElement("type")).InnerText = "doughnut"
-            chart.AppendChild(doc.CreateElement("groupBy")).InnerText = a(2)
+            chart.AppendChild(doc.CreateElement("groupBy")).InnerText = alert(2)
         End If
         Dim query As XmlNode = root.AppendChild(doc.CreateElement("exportedQuery"))
         query.AppendChild(doc.CreateElement("SBMversion")).InnerText = "6.4"
-        query.AppendChild(doc.CreateElement("tableName")).InnerText = a(1)
-        Dim part As New FilterCriteria With {.fieldName = a(3), .fieldValue = a(3), .opText = a(4), .opValue = a(4), .opCompareType = a(5)}
-        Select Case a(5)
-            Case "Field" : part.fieldName2 = a(6) : part.fieldValue2 = a(6) : part.fieldType = "Numeric"
-            Case "RelativeDate" : part.testValue = a(6) : part.dateSpanValue = "Days" : part.fieldType = "Date"
-            Case Else : part.testText = a(6) : part.fieldType = "String"
+        query.AppendChild(doc.CreateElement("tableName")).InnerText = alert(1)
+        Dim part As New FilterCriteria With {.fieldName = alert(3), .fieldValue = alert(3), .opText = alert(4), .opValue = alert(4), .opCompareType = alert(5)}
+        Select Case alert(5)
+            Case "Field" : part.fieldName2 = alert(6) : part.fieldValue2 = alert(6) : part.fieldType = "Numeric"
+            Case "RelativeDate" : part.testValue = alert(6) : part.dateSpanValue = "Days" : part.fieldType = "Date"
+            Case Else : part.testText = alert(6) : part.fieldType = "String"
         End Select
         part.ToXml(doc, CType(query.AppendChild(doc.CreateElement("filterParts")), XmlElement))
         Return doc.OuterXml
