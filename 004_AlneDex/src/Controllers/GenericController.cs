@@ -112,7 +112,7 @@ namespace AlneDex.Controllers
                 switch (def.TableName)
                 {
                     case "MIXMOPC":
-                        if (code == 17)
+                        if (code == (int)gMIXMOPCTypes.TRANSFER_TO_SALES)
                         {
                             return MOSalesTransfer(rec, data.SerialLotList, def.Mapping, mapType);
                         }                            
@@ -167,7 +167,7 @@ namespace AlneDex.Controllers
             int code = int.Parse(ProcessRecord[type].ToString());
             // Accepted combinations are MIXMOPC with type 17, or MIXWOPC with mode 1 and type 13;
             // any other table, type or mode adds the same message.
-            if (!(def.TableName == "MIXMOPC" && code == 17))
+            if (!(def.TableName == "MIXMOPC" && code == (int)gMIXMOPCTypes.TRANSFER_TO_SALES))
             {
                 if (!(def.TableName == "MIXWOPC" && mode == 1 && code == 13))
                 {
