@@ -85,9 +85,9 @@ namespace AlneDex.Controllers
             {
                 APISession.APIResult result;
 
-                // DispenseType.Job maps to usage value 1 and any other type maps to 0. The
+                // DispenseType.Job maps to usage Reserve and any other type maps to Stock. The
                 // transaction date, comment and serial/lot list are passed through unchanged.
-                result = session.DispenseItem(data.ItemID?.ToUpper(), data.Quantity, data.TransactionDate, data.LocationID?.ToUpper(), (MI_IAPI.DispenseFromUsage)(data.DispenseType == DispenseType.Job ? 1 : 0), data.Reverse, data.Comment, data.ABuild, data.JobID?.ToUpper(), data.BinNo?.ToUpper(), data.SerialLotList);
+                result = session.DispenseItem(data.ItemID?.ToUpper(), data.Quantity, data.TransactionDate, data.LocationID?.ToUpper(), data.DispenseType == DispenseType.Job ? MI_IAPI.DispenseFromUsage.Reserve : MI_IAPI.DispenseFromUsage.Stock, data.Reverse, data.Comment, data.ABuild, data.JobID?.ToUpper(), data.BinNo?.ToUpper(), data.SerialLotList);
                 if (result == APISession.APIResult.ProcessingError)
                 {
                     // Lets give them any message first
