@@ -14,8 +14,8 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Class ContextManager
 #Region " Declarations "
-    '5/4/2007 - TFS 32511 - temporary string collection to hold various "global" values while SBM is up and running; NOT preserved between sessions.
-    'MISS-745: Changed to thread specific
+    '5/4/2007 - temporary string collection to hold various "global" values while SBM is up and running; NOT preserved between sessions.
+    'Changed to thread specific
     <ThreadStatic()> Public Shared DesktopContext As ContextManager
 
     <ThreadStatic()> Private Shared _managedForms As Collections.ArrayList

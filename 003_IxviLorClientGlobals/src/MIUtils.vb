@@ -1698,7 +1698,6 @@ Public Class MIUtils
 
             Case "MIPOH"
                 ' with the introduction of supplier table changes, Changing the jobId of for MIPOH from pohId to name
-                ' According to discussion in MES-90
                 Return New String() {"pohId", "name", "poStatus", "ordDt", "suplId", "poUser"}
 
             Case "MIPOD"
@@ -2168,7 +2167,6 @@ Public Class MIUtils
                     MyMailMessage.From = New MailAddress(If(String.IsNullOrWhiteSpace(sSmtpFrom), mailFrom, sSmtpFrom))
 
                     ' Provide reply-to email if different from default from email
-                    ' [MM-6561]
                     If (Not (mailFrom = sSmtpFrom)) Then
                         MyMailMessage.ReplyToList.Add(mailFrom)
                     End If
@@ -2409,7 +2407,7 @@ Public Class MIUtils
             ' in this case, will execute only once i.e. when a site is first time upgraded. 
             ' So, it will automatically convert legacy encrypted tokens to aes encrypted token.
             ' Tokens itself may get refreshed often as expiration
-            ' time seems to be too short. [MM-6356] [MM-6227]
+            ' time seems to be too short.
             qboToken = EncryptDataAES(tokenText, qboSecurityKey)
             MIConfigManager.SetOptionXml(qboTokenName, qboToken)
         End If
