@@ -10,8 +10,8 @@ Public Class GetItemList
 	Private Shared _objectName = "icitem"
 
 	Public Sub New()
-		' 2147483647 equals GetList.EVERYTHING, so GetList leaves out maxitems and no cap is sent.
-		MyBase.New(_objectName, 2147483647, _fields)
+		' With EVERYTHING, GetList leaves out maxitems and no cap is sent.
+		MyBase.New(_objectName, EVERYTHING, _fields)
 	End Sub
 
 	Public Sub New(howMany As Integer)
@@ -27,7 +27,7 @@ Public Class GetItemList
 	''' element.
 	''' </summary>
 	Public Sub New(ParamArray fields As String())
-		MyBase.New(_objectName, 2147483647, fields)
+		MyBase.New(_objectName, EVERYTHING, fields)
 	End Sub
 
 	Public Sub New(howMany As Integer, ParamArray fields As String())

@@ -8,7 +8,7 @@ Public Class GetProjectList
 	Private Shared _objectName = "project"
 
 	Public Sub New()
-		MyBase.New(_objectName, 2147483647, _fields)
+		MyBase.New(_objectName, EVERYTHING, _fields)
 	End Sub
 
 	Public Sub New(howMany As Integer)

@@ -8,9 +8,9 @@ Public Class GetVendorList
     Private Shared objectName = "vendor"
 
     Public Sub New()
-        ' With an empty field array and 2147483647 (GetList.EVERYTHING), both maxitems and fields
+        ' With an empty field array and EVERYTHING, both maxitems and fields
         ' are left out. The result is a bare get_list for vendor.
-        MyBase.New(objectName, 2147483647, {})
+        MyBase.New(objectName, EVERYTHING, {})
     End Sub
 
     Public Sub New(howMany As Integer)
@@ -25,7 +25,7 @@ Public Class GetVendorList
     ''' Each name given becomes one field element, in the order passed.
     ''' </summary>
     Public Sub New(ParamArray fields() As String)
-        MyBase.New(objectName, 2147483647, fields)
+        MyBase.New(objectName, EVERYTHING, fields)
     End Sub
 
     Public Sub New(howMany As Integer, ParamArray fields() As String)
