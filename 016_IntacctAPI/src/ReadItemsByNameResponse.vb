@@ -59,9 +59,9 @@ Public Class ReadItemsByNameResponse
 					Where(Function(sce) CDate(sce.Elements("EFFECTIVE_START_DATE").Value) <= Date.Now).
 					OrderByDescending(Function(sce) CDate(sce.Elements("EFFECTIVE_START_DATE").Value)).Select(Function(sce) sce.Elements("STANDARD_COST").Value).FirstOrDefault()
 
-				' -1 marks that no effective cost entry was found; it is used only when the
+				' NO_EFFECTIVE_COST (-1) marks that no effective cost entry was found; it is used only when the
 				' warehouse row has no STANDARD_COST text of its own.
-				Dim defaultCost As Decimal = If(latestCost Is Nothing, -1, Decimal.Parse(latestCost, Globalization.CultureInfo.InvariantCulture))
+				Dim defaultCost As Decimal = If(latestCost Is Nothing, Item.Location.NO_EFFECTIVE_COST, Decimal.Parse(latestCost, Globalization.CultureInfo.InvariantCulture))
 				' Each empty numeric field becomes 0, while non-empty text goes through
 				' Decimal.Parse and throws if it is not a number.
 				itemWarehouseInfo.Add(New Item.Location() With {
