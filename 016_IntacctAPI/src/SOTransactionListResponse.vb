@@ -22,7 +22,7 @@ Public Class SOTransactionListResponse
 		' iInt is shared by every date part, but each TryParse writes it just before its value is
 		' read, so each part gets its own result.
 		Dim iInt As Integer
-		Dim dInt As Decimal
+		Dim dDec As Decimal
 		' Dates are assembled from separate year, month and day children. Each part that fails to
 		' parse falls back on its own: to Date.MinValue's part for Created (1), or to
 		' Date.MaxValue's part for Due (9999, 12, 31). For example, a datedue with month 6 and day
@@ -52,7 +52,7 @@ Public Class SOTransactionListResponse
 										   .ID = i.Elements("itemid").Value,
 										   .Description = i.Elements("itemdesc").Value,
 										   .Location = i.Elements("warehouseid").Value,
-										   .Quantity = If(Decimal.TryParse(i.Elements("quantity").Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, dInt), Decimal.Parse(i.Elements("quantity").Value, Globalization.CultureInfo.InvariantCulture), Decimal.Zero),
+										   .Quantity = If(Decimal.TryParse(i.Elements("quantity").Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, dDec), Decimal.Parse(i.Elements("quantity").Value, Globalization.CultureInfo.InvariantCulture), Decimal.Zero),
 										   .Unit = i.Elements("unit").Value,
 										   .Line = i.Elements("line_no").Value
 									}).ToList
