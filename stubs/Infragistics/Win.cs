@@ -442,8 +442,7 @@ namespace Infragistics.Win
             if (string.IsNullOrEmpty(providerMask) || IsNumeric(mask)) return null;
             try
             {
-                var provider = new System.ComponentModel.MaskedTextProvider(providerMask, System.Globalization.CultureInfo.CurrentCulture, true, promptChar == '\0' ? '_' : promptChar, '\0', false);
-                return provider;
+                return new System.ComponentModel.MaskedTextProvider(providerMask, System.Globalization.CultureInfo.CurrentCulture, true, promptChar == '\0' ? '_' : promptChar, '\0', false);
             }
             catch (ArgumentException) { return null; }
         }
