@@ -460,7 +460,7 @@ Public Class MIConfigManager
     End Sub
 
     Public Shared Function GetUserEmail() As String
-        Return CStr(GetUserConfigSetting("userEmail"))
+        Return GetUserConfigSetting("userEmail")
     End Function
 
     Public Shared Sub SetUserEmail(ByVal emailAddress As String)
@@ -473,7 +473,7 @@ Public Class MIConfigManager
     ''' </summary>
     Public Shared Function GetOverridePOEmailAddress() As Boolean
         Dim override As String
-        override = CStr(GetUserConfigSetting("overridePOEmailAddress"))
+        override = GetUserConfigSetting("overridePOEmailAddress")
         Return Convert.ToBoolean(override)
     End Function
 
