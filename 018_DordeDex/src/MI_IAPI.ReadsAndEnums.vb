@@ -67,7 +67,7 @@ Partial Public Class MI_IAPI
         ' 004's spellings (request models and the MO shop-operation controllers)
         AUTOBUILD_ADAPTIVE = AsSet
         None = Never
-        Off = Never ' MI_IAPI.6 (receipt on a purchase order without the override permission)
+        Off = Never ' MI_IAPI.PhysicalInventoryAndOrders (work order transfer to sales without the override permission)
     End Enum
 
     Public Enum CompleteStockUsage As Integer
