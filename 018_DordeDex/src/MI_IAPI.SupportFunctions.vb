@@ -200,7 +200,7 @@ Partial Public Class MI_IAPI
             myStructure.ExplicitList.Add(myName)
             srcPIB.ListCollection.Add(myStructure)
 
-            ' TFS 15859: Only one item is shown in the Zone
+            ' Only one item is shown in the Zone
             myStructure = New MyStructureClass
             myStructure.TableName = "MISLNH"
             myStructure.IsReadOnly = True
@@ -264,7 +264,6 @@ Partial Public Class MI_IAPI
         ' This fills in empty bin slots so we can do programmatically
         ' saving of a serial lot/bin collection.
 
-        ' TFS 11713:
         '       Problem: Only showing the first item Bin.
         '       Solution: We need to add the ItemID into the table to make sure we add just one item record
         '                 to the Bin table.
@@ -411,11 +410,11 @@ Partial Public Class MI_IAPI
         ' Brackets are stripped so definition and format lookups use the bare column name.
         Dim shortColname As String = col.ColumnName.Replace("[", "").Replace("]", "")
 
-        ' TFS 10301 - we need to convert the String date field to a DateTime value.
+        ' we need to convert the String date field to a DateTime value.
         Dim finalDate As DateTime = DateTime.MinValue
 
         If TypeOf val Is Boolean Then
-            ' TFS 12602 - showing boolean field as Yes or No value.
+            ' showing boolean field as Yes or No value.
             Dim defaultLabels As Generic.Dictionary(Of Boolean, String) = New Generic.Dictionary(Of Boolean, String) From
             {
                 {True, "Yes"},
