@@ -173,7 +173,7 @@ Partial Public Class MI_IAPI
                     Result = TransactionResult.HasErrors
                 Else
                     Const mixwoid As String = "MIXWOPC"
-                    Dim row As DataRow = .DS.Tables(mixwoid).Rows(0) 'QMIE-149
+                    Dim row As DataRow = .DS.Tables(mixwoid).Rows(0)
                     ' A positive firstEntryOverride replaces the entry number that processing
                     ' produced, while lastEntry is always taken from the row. For example, an
                     ' override of 500 logs a range starting at 500; an override of 0 keeps
@@ -548,7 +548,6 @@ Partial Public Class MI_IAPI
                 If CheckForErrors() Then
                     Result = TransactionResult.HasErrors
                 Else
-                    'QMIE-149
                     Const mixmopc As String = "MIXMOPC"
                     Dim row As DataRow = .DS.Tables(mixmopc).Rows(0)
                     ' Entry numbers are logged before CheckTransactionResults runs, so they are
