@@ -538,7 +538,7 @@ Partial Public Class MI_IAPI
         ' The caller's autobuild choice is kept only when the user holds the override
         ' permission; otherwise it becomes Off. This happens before the Try block, so it
         ' applies to every later step.
-        autobuildOverride = CType(If(MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransAutoBuild, False), autobuildOverride, Autobuild.Off), Autobuild)
+        autobuildOverride = If(MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransAutoBuild, False), autobuildOverride, Autobuild.Off)
         Dim src As MISourceComponent = Nothing
         Dim table As String = "MIXWOPC"
 

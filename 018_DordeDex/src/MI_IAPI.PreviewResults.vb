@@ -245,7 +245,7 @@ Partial Public Class MI_IAPI
                     End If
                     ' The parent quantity is always the absolute value, so a header qty of -5
                     ' gives 5.
-                    lItemInfo.quantity = ConvertToDecimal(Math.Abs(ConvertToDecimal(dRow.Item("qty"))))
+                    lItemInfo.quantity = Math.Abs(ConvertToDecimal(dRow.Item("qty")))
                     lItemInfo.isParentItem = True
                     lItemInfo.location = GetFormattedStringFromFieldMask("MIDLOC", "locId", dRow.Item("locId"), True)
                     iItem = srcItemInfo.DS.Tables("MIITEM").Rows.Find(dRow.Item("itemId"))
