@@ -281,12 +281,10 @@ Partial Public Class MI_IAPI
         Dim colDefCollection As IxviLor.Client.MIUltraDataGrid.UnboundColumn() = standardTableDefs.GetTableGridUnboundColumns(tableName)
         If colDefCollection Is Nothing Then Return Nothing
 
-        Dim returnVal As IxviLor.Client.MIUltraDataGrid.UnboundColumn = (From colDef As IxviLor.Client.MIUltraDataGrid.UnboundColumn
-                                                                       In colDefCollection
-                                                                       Where colDef.columnName = colName
-                                                                      ).FirstOrDefault()
-
-        Return returnVal
+        Return (From colDef As IxviLor.Client.MIUltraDataGrid.UnboundColumn
+                In colDefCollection
+                Where colDef.columnName = colName
+            ).FirstOrDefault()
 
     End Function
 
