@@ -52,8 +52,8 @@ Partial Public Class MI_IAPI
             SavedLoggedOnStatus = True
         End If
         ' Without the autobuild override permission, the caller's choice is replaced by gAutoBuild
-        ' value 1. With the permission, the argument passes through unchanged.
-        autobuildOverride = IIf(MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransAutoBuild, False), autobuildOverride, CType(1, gAutoBuild))
+        ' NEVER. With the permission, the argument passes through unchanged.
+        autobuildOverride = IIf(MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransAutoBuild, False), autobuildOverride, gAutoBuild.NEVER)
         ' Applies the mohId field mask so the id matches the stored formatting. The sales order
         ' step later compares this formatted value with the loaded MIMOH row.
         moId = GetFormattedStringFromFieldMask("MIXMOPC", "mohId", moId, False)

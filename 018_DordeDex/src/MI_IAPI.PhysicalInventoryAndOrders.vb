@@ -574,7 +574,7 @@ Partial Public Class MI_IAPI
 
             ' Fill in the data table
             row.Item("type") = gTransTypes.gTransTypeXWO
-            row.Item("mode") = 1
+            row.Item("mode") = gMIXMOPCMode.WO_PROCESS
             ' The row gets the work order id, date, direction and autobuild value. It is then
             ' flushed keyed on wohId before the detail line is looked up.
             row.Item("wohId") = WorkOrderId

@@ -13,14 +13,14 @@ Partial Public Class MI_IAPI
 
     ''' <summary>
     ''' Checks moving a stock item to sales through the shared direct-transaction check, with no BOM
-    ''' revision. Here the auto-build default is 0, not the kiAutoBuildAlways used by the assembly
+    ''' revision. Here the auto-build default is AS_SET, not the ALWAYS used by the assembly
     ''' checks below. This is the only wrapper that forwards a sales item.
     ''' </summary>
     Public Function CheckTransferItemToSalesRequirements(itemNo As String, _
        qty As Decimal, sbmLocation As String, _
        Optional binNo As String = Nothing, Optional reverse As Boolean = False, Optional salesItem As String = Nothing, _
        Optional ByVal jobId As String = Nothing, _
-       Optional autoBuildOverride As gAutoBuild = 0) As List(Of ItemInfo)
+       Optional autoBuildOverride As gAutoBuild = gAutoBuild.AS_SET) As List(Of ItemInfo)
         ' Every direct-transaction wrapper in this file passes Nothing for the two arguments that
         ' follow the auto-build value.
         Return CheckDirectTransactionRequirements(gTransTypes.SALES_ITEM, itemNo, Nothing, qty, sbmLocation, binNo, reverse, autoBuildOverride, Nothing, Nothing, salesItem, jobId)

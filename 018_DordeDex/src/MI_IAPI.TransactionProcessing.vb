@@ -18,7 +18,7 @@ Partial Public Class MI_IAPI
   Private Function DoDirectItemTransfer(ByVal itemNo As String, ByVal bomRev As String, ByVal qty As Decimal, ByVal location As String, _
                                         ByVal transDate As Date, ByVal type As gTransTypes, Optional ByVal toLocation As String = Nothing, _
                                         Optional ByVal reverse As Boolean = False, Optional ByVal comment As String = Nothing, _
-                                        Optional ByVal autobuildOverride As gAutoBuild = 0, Optional ByVal jobNo As String = Nothing, _
+                                        Optional ByVal autobuildOverride As gAutoBuild = gAutoBuild.AS_SET, Optional ByVal jobNo As String = Nothing, _
                                         Optional ByVal binNo As String = Nothing, Optional ByVal slInfoList As List(Of SLTInfo) = Nothing, _
                                         Optional ByVal toBinNo As String = Nothing) As TransactionResult
     ' Cleared first so messages from an earlier call cannot make the CheckForErrors tests below
@@ -36,10 +36,10 @@ Partial Public Class MI_IAPI
       bLoggedOn = True
     End If
 
-    ' A user without the direct-transfer permission always gets an override of 1, whatever the
+    ' A user without the direct-transfer permission always gets an override of NEVER, whatever the
     ' caller passed.
     If Not MIPermissions.CheckPermission(IxviLor.Globals.gPermissions.StockTransDirect) Then
-      autobuildOverride = 1
+      autobuildOverride = gAutoBuild.NEVER
     End If
 
     ' Keys are run through the MIXCHK field masks so they match the stored format. Optional keys
@@ -418,7 +418,7 @@ Partial Public Class MI_IAPI
 
         .Item("date") = MIGlobalUtils.ConvertToISODateString(Date.Today)
         .Item("ovride") = autobuildOverride
-        .Item("mode") = 1
+        .Item("mode") = gMIXMOPCMode.WO_PROCESS
         .Item("dbMode") = gMIXCHKDBMode.preview
         .Item("inverseDir") = reverse
         .Item("qty") = qty

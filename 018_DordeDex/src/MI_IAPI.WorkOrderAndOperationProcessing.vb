@@ -139,7 +139,7 @@ Partial Public Class MI_IAPI
                     procRow("comment") = comment
                 End If
                 procRow("ovride") = autobuildOverride
-                procRow("mode") = 1
+                procRow("mode") = gMIXMOPCMode.WO_PROCESS
                 procRow("dbMode") = gMIXCHKDBMode.gciMIXCHKDBModeStandard
                 procRow("inverseDir") = reverse
                 procRow("qty") = qty
