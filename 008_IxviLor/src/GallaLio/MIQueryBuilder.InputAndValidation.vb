@@ -10,7 +10,7 @@ Partial Public Class MIQueryBuilder
     ''' ValidateQuery reads neighbouring criteria from this list while it indexes the engine's list,
     ''' so the two are expected to hold the same items in the same order.
     ''' </summary>
-#If False Then ' Other version: .2's criteriaList property (kept in step with queryEngine) is the one built.
+#If False Then ' Other version: MIQueryBuilder.Setup.vb's criteriaList property (kept in step with queryEngine) is the one built.
     Private WithEvents criteriaList As ArrayList
 #End If
 

@@ -46,7 +46,7 @@ Partial Public Class MIQueryBuilder
     '  Relationships, for example.
     Private myTableFinderFields As System.Array
 
-    Public Event FinderClick As FinderClickEventHandler ' .5's String version, which btnFinder_Click raises
+    Public Event FinderClick As FinderClickEventHandler ' MIQueryBuilder.XmlAndExtraFields.vb's String version, which btnFinder_Click raises
 
     'used when the query result is not visible - caption is translated name of query
     Private tableDisplayNames As New Hashtable

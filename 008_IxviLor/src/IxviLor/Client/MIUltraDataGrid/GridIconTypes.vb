@@ -1,16 +1,16 @@
 Namespace IxviLor.Client.MIUltraDataGrid
 ''' <summary>
 ''' The button icon of a finder or drill-down column (DataGridCtl.DrillDownIcon and
-''' UnboundColumn.DrillDownIcon). MIUltraDataGrid.4 opens a multi-line text editor for icon 1
+''' UnboundColumn.DrillDownIcon). MIUltraDataGrid.SortAndCellButtons opens a multi-line text editor for icon 1
 ''' (edit) and a file picker for icon 4 on custom-field columns; the other numbers only pick the
-''' picture in MIUltraDataGrid.3.
+''' picture in MIUltraDataGrid.ColumnStyles.
 ''' </summary>
 Public Enum DrillDownIconType
     drillDown = 0
     edit = 1
     search = 2
     colCalc = 3
-    datetimePicker = 5 ' MIUltraDataGrid.3: shows the edit picture
+    datetimePicker = 5 ' MIUltraDataGrid.ColumnStyles: shows the edit picture
 End Enum
 
 ''' <summary>
