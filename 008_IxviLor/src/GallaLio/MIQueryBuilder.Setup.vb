@@ -275,7 +275,7 @@ Partial Public Class MIQueryBuilder
                     Dim displayName As String = FieldDisplayName(dCol)
                     cmbFieldName.Items.Add(dCol.ColumnName, displayName)
 
-                    ' TK# 2686 - The lists of available fields shouldn't be changed - just disabled if already selected.
+                    ' The lists of available fields shouldn't be changed - just disabled if already selected.
                     _originalFieldsList.Add(dCol.ColumnName, displayName)
 
                     If defaultFlag And setDefault Then
@@ -299,7 +299,7 @@ Partial Public Class MIQueryBuilder
 
                         ' Add a copy of the field names we actually added to the dropdown so logic can be performed later
                         ' on which fields need to be re-added, once any were fields were selected for comparison.
-                        ' TK# 2686 - The lists of available fields shouldn't be changed - just disabled if already selected.
+                        ' The lists of available fields shouldn't be changed - just disabled if already selected.
                         _originalFieldsList.Add(col.Key, displayName)
 
                         If defaultFlag And setDefault Then
@@ -319,7 +319,7 @@ Partial Public Class MIQueryBuilder
 
                         ' Add a copy of the field names we actually added to the dropdown so logic can be performed later
                         ' on which fields need to be re-added, once any were fields were selected for comparison.
-                        ' TK# 2686 - The lists of available fields shouldn't be changed - just disabled if already selected.
+                        ' The lists of available fields shouldn't be changed - just disabled if already selected.
                         _originalFieldsList.Add(col.MappingName, displayName)
 
                         If defaultFlag And setDefault Then
@@ -342,7 +342,7 @@ Partial Public Class MIQueryBuilder
                     Dim displayName As String = FieldDisplayName(dCol)
                     cmbFieldName.Items.Add(dCol.ColumnName, displayName)
 
-                    ' TK# 2686 - The lists of available fields shouldn't be changed - just disabled if already selected.
+                    ' The lists of available fields shouldn't be changed - just disabled if already selected.
                     _originalFieldsList.Add(dCol.ColumnName, displayName)
 
                     If defaultFlag And setDefault Then

@@ -547,7 +547,7 @@ Partial Public Class MIQueryBuilder
         'update the MathCriteria object corresponding to this row when value changes
         Dim combo As UltraComboEditor = CType(sender, UltraComboEditor)
         Dim cell = tlpExtraComparisonFieldsLeftSide.GetPositionFromControl(combo)
-        _extraMathCriteria(cell.Row).FieldText = combo.Text 'Return only text of the field. Ticket 23539
+        _extraMathCriteria(cell.Row).FieldText = combo.Text 'Return only text of the field.
         _extraMathCriteria(cell.Row).FieldValue = combo.Value?.ToString
     End Sub
 

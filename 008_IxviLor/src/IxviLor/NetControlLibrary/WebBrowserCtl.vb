@@ -25,7 +25,7 @@ Public Class WebBrowserCtl
             IC_URL = "default_infocenter.htm"
         End If
 
-        '//MIS-24368 move 11000 key creation from browser into IXVILOR.exe
+        '//move 11000 key creation from browser into IXVILOR.exe
         'first time they use infocenter, supress WebBrowser's JS errors
         If IC_URL <> "default_infocenter.htm" Then
             If Not WebBrowserEmulator.IsBrowserEmulationSet() Then
@@ -37,7 +37,7 @@ Public Class WebBrowserCtl
             End If
         End If
 
-        '//MIS-21941 - GeckoFX browser works only on .NET Framework 4.6.2 or above
+        '//GeckoFX browser works only on .NET Framework 4.6.2 or above
         '//If machine's framework is less than 4.6.2, use the existing controls for displaying the data 
         '//If machine's framework is 4.6.2 or above, use the GeckoFX controls i.e the new UI controls for displaying the data
         Dim netFrameWorkVersion As Version = MIUtils.GetNETFrameworkVersion()

@@ -168,7 +168,7 @@ Public Class MIItemValGrid
     ''' the size of the delta; without Shift the base class handles it normally.
     ''' </summary>
     Protected Overrides Sub OnMouseWheel(ByVal e As System.Windows.Forms.MouseEventArgs)
-        ' SQL 7547 - If the mouse wheel event takes place while the shift key is
+        ' If the mouse wheel event takes place while the shift key is
         ' being held down, then scroll left/right instead of up/down
         If (System.Windows.Forms.Control.ModifierKeys And System.Windows.Forms.Keys.Shift) <> 0 Then
             ' A negative delta, from turning the wheel toward the user, moves right; a zero or

@@ -370,7 +370,7 @@ Partial Public Class MIUltraDataGrid
     ''' </summary>
     Public Function GetColControlForCol(tableName As String, columnname As String) As DataGridCtl
         Dim addedUnboundTableColumns = table_col.ToList()
-        'per customer issue 11934, also add the unbound column to a copy list
+        'also add the unbound column to a copy list
         AddUnboundTableColumns(tableName, addedUnboundTableColumns)
 
         For Each colC In addedUnboundTableColumns

@@ -237,7 +237,7 @@ Partial Public Class MIUltraDataGrid
     End Sub
 
     Private Sub MIUltraDataGrid_BeforeColumnChooserDisplayed(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.BeforeColumnChooserDisplayedEventArgs) Handles Me.BeforeColumnChooserDisplayed
-        ' bug 7661. remove sensitive fields from the picklist by setting ExcludeFromColumnChooser to True
+        ' remove sensitive fields from the picklist by setting ExcludeFromColumnChooser to True
         RemoveRestrictedFieldsFromChooser()
 
         e.Dialog.ColumnChooserControl.Style = Infragistics.Win.UltraWinGrid.ColumnChooserStyle.AllColumnsWithCheckBoxes

@@ -34,7 +34,6 @@ Namespace IxviLor.Client.MIUltraDataGrid
             ExcludeColFromChooser("xvarPORev")
             ExcludeColFromChooser("bOptimistic")
             ExcludeColFromChooser("segId")
-            'MICaseID 19471
             'exclude PO fields from chooser if the module is not licensed; otherwise the fields will be left in the chooser
             If Not IxviLor.ClientGlobals.MIPermissions.CheckLicense(MIPermissions.SOModule, False, Nothing) Then
                 ' Everything in this block is skipped when CheckLicense returns True for the
@@ -212,7 +211,6 @@ Namespace IxviLor.Client.MIUltraDataGrid
                     ExcludeColFromChooser("qtyAssigned")
                     ExcludeColFromChooser("xvarICId")
 
-                    'MICaseId 18370
                     If MIPermissions.CheckEnabledOption(MIPermissions.SINGLE_JOB_TRACK_CONTROL) IsNot Nothing Then
                         ' Runs only when CheckEnabledOption returns a non-Nothing value for
                         ' SINGLE_JOB_TRACK_CONTROL, so with that option off the job columns stay
@@ -233,7 +231,6 @@ Namespace IxviLor.Client.MIUltraDataGrid
                             ExcludeColFromChooser("overRide")
                     End Select
                 Case MIDBTables.tMIMOH
-                    'MICaseID 19257
                     ExcludeColFromChooser("ordDate")
                     ' These date columns, plus buildSales, oeOrdNo and opCnt, are always hidden
                     ' for tMIMOH. oeOrdNo_unbound depends on _canReadSalesOrders below.
@@ -245,14 +242,12 @@ Namespace IxviLor.Client.MIUltraDataGrid
                     ExcludeColFromChooser("buildSales")
                     ExcludeColFromChooser("oeOrdNo")
                     ExcludeColFromChooser("opCnt")
-                    'MICaseID 20506
                     If Not _canReadSalesOrders Then ExcludeColFromChooser("oeOrdNo_unbound")
 
 
                 ' tMIMOWR hides only pohRev. The same name is also passed for tMIMORD, tMIPOH and
                 ' tMISHOPD.
                 Case MIDBTables.tMIMOWR
-                    'MICaseID 17131
                     ExcludeColFromChooser("pohRev")
                 ' tMIMORD hides startISODt along with pohRev.
                 Case MIDBTables.tMIMORD
@@ -260,7 +255,6 @@ Namespace IxviLor.Client.MIUltraDataGrid
                     ExcludeColFromChooser("pohRev")
                 ' tMINBTH hides baseDate and startDate. tMINBTD hides tranDate.
                 Case MIDBTables.tMINBTH
-                    'MICaseID 20759
                     ExcludeColFromChooser("baseDate")
                     ExcludeColFromChooser("startDate")
                 Case MIDBTables.tMINBTD
@@ -288,7 +282,6 @@ Namespace IxviLor.Client.MIUltraDataGrid
                     ExcludeColFromChooser("uniqItemLoc")
 
 
-                    'MICAseID 19203
                     ExcludeColFromChooser("mooISODate")
                     ' minWooDate is the one name in this case that tMINEEDD does not also list.
                     ExcludeColFromChooser("pooISODate")
@@ -325,14 +318,12 @@ Namespace IxviLor.Client.MIUltraDataGrid
                 ' direct parent's type, then a switch on the top-level form's name.
                 Case MIDBTables.tMIPOD
 
-                    'MICaseID 19903
                     'exclude ordered field from chooser unless grid is in the Dashboard
                     ExcludeColFromChooser("initDueDate")
                     ' These due and receipt dates are excluded for every host.
                     ExcludeColFromChooser("realDueDate")
                     ExcludeColFromChooser("promisedDate")
                     ExcludeColFromChooser("lastRecvDate")
-                    'MICaseID 19507
                     ExcludeColFromChooser("cInvoiced")
                     ' invoiced is passed here for every host and again under MIPOClose and
                     ' MIPOMain below.
@@ -356,7 +347,6 @@ Namespace IxviLor.Client.MIUltraDataGrid
                         Case "MIPOReceive"
                             ExcludeColFromChooser("jobId")
                             ExcludeColFromChooser("locId")
-                            'MICaseID 20629
                             ExcludeColFromChooser("qInvoiced")
                         ' qInvoiced is excluded for MIPOReceive, MIPOClose, MIExpedite and
                         ' MIPOMain, but not for MIPOInvoice, so only the invoicing form keeps it
@@ -365,18 +355,14 @@ Namespace IxviLor.Client.MIUltraDataGrid
                             ExcludeColFromChooser("adCost")
                             ExcludeColFromChooser("closeAddCostSrc")
                             ExcludeColFromChooser("invoiced")
-                            'MICaseID 20629
                             ExcludeColFromChooser("qInvoiced")
                         ' MIExpedite adds only qInvoiced.
                         Case "MIExpedite"
-                            'MICaseID 20629
                             ExcludeColFromChooser("qInvoiced")
                         ' MIPOInvoice hides the three invoicing source columns instead of
                         ' qInvoiced.
                         Case "MIPOInvoice"
-                            'MICaseID 19108
                             ExcludeColFromChooser("invoicedPOUnits")
-                            'MICaseID 19209
                             ExcludeColFromChooser("amtToInvoiceSrc")
                             ExcludeColFromChooser("taxAmtToInvoiceSrc")
                         ' MIPOMain hides dStatus, unitWgt, adCost and invoiced, plus qInvoiced.
@@ -385,7 +371,6 @@ Namespace IxviLor.Client.MIUltraDataGrid
                             ExcludeColFromChooser("unitWgt")
                             ExcludeColFromChooser("adCost")
                             ExcludeColFromChooser("invoiced")
-                            'MICaseID 20629
                             ExcludeColFromChooser("qInvoiced")
 
                     End Select
@@ -406,7 +391,6 @@ Namespace IxviLor.Client.MIUltraDataGrid
                     ExcludeColFromChooser("rateOp")
                     ExcludeColFromChooser("spread")
                     ExcludeColFromChooser("tType")
-                    'MICaseID 18661
                     ExcludeColFromChooser("ordDate")
                     ' prntDate, expDate and rateDate sit alongside ordDate and closeDate in this
                     ' date group.
@@ -450,7 +434,6 @@ Namespace IxviLor.Client.MIUltraDataGrid
                 ' tMISHOPD hides pohRev, rdLineNbr and tranDate.
                 Case MIDBTables.tMISHOPD
                     ExcludeColFromChooser("pohRev")
-                    'Applied CaseID 20125
                     ExcludeColFromChooser("rdLineNbr")
                     ExcludeColFromChooser("tranDate")
                 ' tMISHOPDP hides its two ISO date-time columns.
@@ -577,7 +560,7 @@ Namespace IxviLor.Client.MIUltraDataGrid
                     ExcludeColFromChooser("oeOrdNo")
                     ' Unconditional here, so the sales-order permission has no effect on this
                     ' table.
-                    ExcludeColFromChooser("oeOrdNo_unbound") 'MICaseID 20506
+                    ExcludeColFromChooser("oeOrdNo_unbound")
                     ExcludeColFromChooser("autoQty")
                     ' The sales field joined from tMIITEM through partId.
                     ExcludeColFromChooser("partId@" & MIDBTables.tMIITEM & ">sales")
