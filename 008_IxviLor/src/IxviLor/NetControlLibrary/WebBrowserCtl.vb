@@ -41,12 +41,12 @@ Public Class WebBrowserCtl
         '//If machine's framework is less than 4.6.2, use the existing controls for displaying the data 
         '//If machine's framework is 4.6.2 or above, use the GeckoFX controls i.e the new UI controls for displaying the data
         Dim netFrameWorkVersion As Version = MIUtils.GetNETFrameworkVersion()
-        Dim foo As Boolean = LicenseManager.UsageMode = LicenseUsageMode.Designtime
+        Dim isDesignTime As Boolean = LicenseManager.UsageMode = LicenseUsageMode.Designtime
         If (netFrameWorkVersion >= New Version("4.6.2")) Then
             _usingNewUIControls = True
         End If
 
-        If Not foo Then
+        If Not isDesignTime Then
 
             If MISession.getCurrentSession().serverURL <> "[LOCAL]" Then
                 _isInMultiUserMode = True
