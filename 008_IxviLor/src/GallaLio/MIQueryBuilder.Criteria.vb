@@ -334,7 +334,7 @@ Partial Public Class MIQueryBuilder
         insertString = insertString.PadLeft(beginningSpaces + 1)
         ' The closing bracket is inserted before the opening one, so lastIndex + 1 still points
         ' just past the range.
-        If lastIndex = CType(criteriaItems.Items.Count - 1, Integer) Then
+        If lastIndex = criteriaItems.Items.Count - 1 Then
             criteriaItems.Items.Add(insertString)
             insertCriteria = New MIQuery.FilterCriteria()
             insertCriteria.displayCriteria = insertString

@@ -475,7 +475,7 @@ Public Class MIEditControl
                     Case ControlType.TextBox
                         If mValueData.ToString = Value.ToString Then Exit Property
 
-                        Dim tValue As String = CStr(Value.ToString.TrimEnd(CChar(" ")))
+                        Dim tValue As String = Value.ToString.TrimEnd(CChar(" "))
                         RaiseEvent FormatBoundValue(Me, tValue)
                         txtBox.Text = tValue
                         ' Unlike the masked case, the cache keeps the string form of the value.
@@ -1039,7 +1039,7 @@ Public Class MIEditControl
         ' Image 0 is the default finder icon; SetFinderIcon can switch to another index.
         Me.MIFind.Image = Me.ImageList1.Images(0)
         Me.MIFind.Anchor = System.Windows.Forms.AnchorStyles.Right
-        Me.MIFind.Location = New System.Drawing.Point(CType(22, Integer), 0)
+        Me.MIFind.Location = New System.Drawing.Point(22, 0)
         Me.MIFind.Name = "MIFind"
         Me.MIFind.Size = New System.Drawing.Size(20, 20)
         Me.MIFind.TabIndex = 2
@@ -1267,7 +1267,7 @@ Public Class MIEditControl
         ' Here the editor is not narrowed for the finder: the finder goes two pixels right of the
         ' editor and the control grows by MIFind.Width.
         If ControlInfo.ShowFinder And Not ControlReadOnly Then
-            MIFind.Location = New System.Drawing.Point(CType(cLableWidth + 2, Integer), 0)
+            MIFind.Location = New System.Drawing.Point(cLableWidth + 2, 0)
             Me.Controls.Add(Me.MIFind)
             cLableWidth = cLableWidth + MIFind.Width
         End If
@@ -1320,7 +1320,7 @@ Public Class MIEditControl
         Me.Controls.Add(Me.cBox)
         'Conditions are based on control info now, not MSKFindBO.
         If ControlInfo.ShowFinder And Not ControlReadOnly Then
-            MIFind.Location = New System.Drawing.Point(CType(cLableWidth + 2, Integer), 0)
+            MIFind.Location = New System.Drawing.Point(cLableWidth + 2, 0)
             Me.Controls.Add(Me.MIFind)
             cLableWidth = cLableWidth + MIFind.Width
         End If
@@ -2057,7 +2057,7 @@ Public Class MIEditControl
                         End If
                     Else
                         'Text Presents Values
-                        cBox.Value = CStr(mValueData.ToString)
+                        cBox.Value = mValueData.ToString
                         lbBox.Text = cBox.Text
                     End If
                     AllowUpdate = True

@@ -29,7 +29,7 @@ Public Class MIPermissionsTree
     ''' gives modules boldFont, and AddSubNodes gives rights normFont.
     ''' </summary>
     Private normFont As New Font(Me.Font, Me.Font.Style)
-    Private boldFont As New Font(Me.Font, CType(Me.Font.Style Or FontStyle.Bold, FontStyle))
+    Private boldFont As New Font(Me.Font, Me.Font.Style Or FontStyle.Bold)
 
     ''' <summary>
     ''' These constants serve two purposes in the table: they are image indices for module rows, and
@@ -353,7 +353,7 @@ Public Class MIPermissionsTree
         ms = ix
         For i = ms To menu.Length - 1
             c = CType(menu(i), MenuTreeCtl)
-            sname = c.sParent.Split(CType("\"c, Char))
+            sname = c.sParent.Split("\"c)
             SParent = ""
             For j = 0 To sname.Length - 1
                 If j > 0 Then SParent &= "\"

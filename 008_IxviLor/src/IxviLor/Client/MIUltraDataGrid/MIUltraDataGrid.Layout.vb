@@ -419,7 +419,7 @@ Namespace IxviLor.Client.MIUltraDataGrid
                     ' The instance is held as Object, so HideNoAccessColumns on it is resolved by
                     ' late binding at run time and receives this grid.
                     Dim obj As Object = Activator.CreateInstance(assy.GetType("GallaLio.MIFormUtils"), param)
-                    obj.HideNoAccessColumns(CType(Me, MIUltraDataGrid))
+                    obj.HideNoAccessColumns(Me)
                 End If
 
 
