@@ -9,8 +9,8 @@ Public Class ProcessState
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Holds a displayType value as a raw integer; Load and StatusInfoChanged switch on 0 to 3
-    ''' directly.
+    ''' Holds a displayType value as a raw integer; Load and StatusInfoChanged compare it with the
+    ''' displayType members.
     ''' </summary>
     Private Controltype As Integer
     Private bShowCancel As Boolean
@@ -73,7 +73,7 @@ Public Class ProcessState
         ' Any value other than 0 to 3 leaves the designer layout, with both bars and the label
         ' visible.
         Select Case Controltype
-            Case 0
+            Case displayType.progressBarOnly
                 'Progress bar and cancel button
                 MarqueeBar.Enabled = False
                 MarqueeBar.Visible = False
@@ -81,7 +81,7 @@ Public Class ProcessState
                 txtInfo.Visible = False
                 pbPercents.Enabled = True
                 pbPercents.Visible = True
-            Case 1
+            Case displayType.textBoxOnly
                 'Textbox Status with cancel button
                 MarqueeBar.Enabled = False
                 MarqueeBar.Visible = False
@@ -89,7 +89,7 @@ Public Class ProcessState
                 pbPercents.Visible = False
                 txtInfo.Enabled = True
                 txtInfo.Visible = True
-            Case 2
+            Case displayType.progressBarAndText
                 'Status textbox, progress bar and cancel button
                 MarqueeBar.Enabled = False
                 MarqueeBar.Visible = False
@@ -97,7 +97,7 @@ Public Class ProcessState
                 pbPercents.Visible = True
                 txtInfo.Enabled = True
                 txtInfo.Visible = True
-            Case 3
+            Case displayType.marqueeAndText
                 'Marquee bar
                 pbPercents.Enabled = False
                 pbPercents.Visible = False
@@ -129,9 +129,9 @@ Public Class ProcessState
         End If
 
         Select Case Controltype
-            Case 0
+            Case displayType.progressBarOnly
                 If _processCheck.StatusPercent >= 0 Then pbPercents.Value = _processCheck.StatusPercent
-            Case 2
+            Case displayType.progressBarAndText
                 ' A negative StatusPercent means the process is pulsing, so the percent bar is
                 ' swapped for the marquee; the ElseIf shows the percent bar again whenever it is
                 ' hidden and the first test fails.

@@ -166,7 +166,7 @@ Public Class GridListToolbar
         associatedGrid.ContextMenu = New Infragistics.Win.IGControls.IGContextMenu
         ' The cast is needed because the grid's ContextMenu property is typed as the base menu
         ' class, which has no Style property.
-        CType(associatedGrid.ContextMenu, Infragistics.Win.IGControls.IGContextMenu).Style = CType(0, Infragistics.Win.IGControls.MenuStyle)
+        CType(associatedGrid.ContextMenu, Infragistics.Win.IGControls.IGContextMenu).Style = Infragistics.Win.IGControls.MenuStyle.Default
 
         ' find all the visible buttons
         If navigateButtons = False Then

@@ -1358,10 +1358,10 @@ Public Class MIEditControl
         End If
         ' Example: a field of scale 2 with precision -1 turns into mPrecision = 2 and sPrecision =
         ' "2"; later calls then take the plain branch.
-        If mPrecision = -1 Then
+        If mPrecision = EnPre.none Then
             mPrecision = mScale
             sPrecision = mPrecision.ToString
-        ElseIf (mPrecision >= 7 And mPrecision <= 9) Then
+        ElseIf (mPrecision >= EnPre.qDec And mPrecision <= EnPre.tDec) Then
             'i.e., symbolic Precision value passed instead of an integer
             Dim drMC As DataRow = MIConfigManager.Options
             If drMC Is Nothing Then
@@ -1369,10 +1369,10 @@ Public Class MIEditControl
                 Exit Sub
             End If
             Select Case mPrecision
-                Case 7
+                Case EnPre.qDec
                     mPrecision = CInt(drMC("qdec"))
                     sPrecision = "qdec"
-                Case 8
+                Case EnPre.mDec
                     mPrecision = CInt(drMC("mdec"))
                     sPrecision = "mdec"
                     ' The currency symbol and the ShowMoneyFields permission come from the current
@@ -1381,7 +1381,7 @@ Public Class MIEditControl
                         mSymbol = MISession.getCurrentSession.homeCurrencySymbol
                         showMoneyFields = CType(MISession.getCurrentSession, IxviLor.Globals.MISession).PermList(IxviLor.Globals.gPermissions.ShowCosts)
                     End If
-                Case 9
+                Case EnPre.tDec
                     mPrecision = CInt(drMC("tdec"))
                     sPrecision = "tdec"
                     If MISession.getCurrentSession IsNot Nothing Then

@@ -138,13 +138,13 @@ Public Class MIPivotDataGrid
     End Sub
 
     Protected Overloads Overrides Function ProcessKeyPreview(ByRef m As System.Windows.Forms.Message) As Boolean
-        ' Only the key-code bits of WParam are tested. Keys.Right and the numeric range return
+        ' Only the key-code bits of WParam are tested. Keys.End to Keys.Left and Keys.Right return
         ' False, so they are left for the grid's own key handling (see OnKeyDown); all other keys
         ' go through the base preview.
         Select Case CType(m.WParam.ToInt32() And Keys.KeyCode, Keys)
-            Case 9
+            Case Keys.Tab
                 ProcessKeyPreview = MyBase.ProcessKeyPreview(m)
-            Case 35 To 37, Keys.Right
+            Case Keys.End To Keys.Left, Keys.Right
                 ProcessKeyPreview = False   ' don't handle these keys
             Case Else
                 ProcessKeyPreview = MyBase.ProcessKeyPreview(m)

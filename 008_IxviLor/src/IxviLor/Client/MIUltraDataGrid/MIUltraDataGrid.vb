@@ -204,7 +204,7 @@ Partial Public Class MIUltraDataGrid
         Dim result As Boolean
         ' The virtual key code is in the low 16 bits of WParam, and the mask removes the rest. For
         ' example, a WParam of 9 gives Keys.Tab.
-        Dim keyCode As Keys = CType(m.WParam.ToInt32() And 65535, Keys)
+        Dim keyCode As Keys = CType(m.WParam.ToInt32() And Keys.KeyCode, Keys)
         ' Both branches pass the message to the base class in the same way, so the result is the
         ' base class's answer for every key.
         If keyCode = Keys.Tab Then
