@@ -261,7 +261,7 @@ Partial Public Class MIQueryBuilder
         Dim ret As String
 
         Dim delim As Integer = field.IndexOf("@")
-        Dim stuff As String = Nothing
+        Dim reverseKey As String = Nothing
         Dim rt As String = Nothing
         Dim fieldNames As String = Nothing
         ' Without '@' the field belongs to the main table, so the main table's description is used
@@ -271,14 +271,14 @@ Partial Public Class MIQueryBuilder
         Else
             Dim pieces() As String
             pieces = field.Split(">")
-            stuff = pieces(0)
+            reverseKey = pieces(0)
             Dim pieces2() As String
             pieces2 = pieces(0).Split("@")
             rt = pieces2(1)             ' The reverse related tablename
             fieldNames = pieces2(0)     ' The list of keys of the main table for the related query.
             ' The whole text before '>' is the cache key, so the same reverse table reached
             ' through different keys gets separate descriptions.
-            tableName = stuff
+            tableName = reverseKey
         End If
         ' Get the related table descriptions and the key fields if this is a reverse related table
         ' description ( eg. "Orders for Order Ship To", "Shipping Address for Ship To." ) etc.
@@ -288,7 +288,7 @@ Partial Public Class MIQueryBuilder
             desc = CStr(tableDisplayNames(tableName))
         Else
             ' reverse relationship
-            If Not stuff Is Nothing Then
+            If Not reverseKey Is Nothing Then
                 ' build the key fields of the main table for the relationship in question
                 Dim fieldNameList As String() = fieldNames.Split(",")
                 For Each fld As String In fieldNameList

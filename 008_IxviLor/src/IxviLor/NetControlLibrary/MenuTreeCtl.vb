@@ -176,18 +176,18 @@ Public Class MenuTreeCtl
 
 		Dim sTxt As String
 		Dim nodx As System.Windows.Forms.TreeNode
-		Dim junk As MenuTreeCtl
+		Dim entry As MenuTreeCtl
 		Dim ixFrom As Integer = ix
 
 		For ix = ixFrom To (menu.Length - 1)
-			junk = CType(menu(ix), MenuTreeCtl)
+			entry = CType(menu(ix), MenuTreeCtl)
 
-			If Not (junk.hidden) Then
+			If Not (entry.hidden) Then
 				Dim sPart As String = ""
 				' Each segment becomes the text of the first entry with that sFunction. Example:
 				' "Inv\Bins" with texts "Stock" and "Bin Setup" gives "Stock\Bin Setup"; an
 				' unmatched segment adds only its separator.
-				Dim arr As String() = junk.sParent.Split("\")
+				Dim arr As String() = entry.sParent.Split("\")
 				Dim i2 As Integer
 
 				For i2 = 0 To (arr.Length - 1)
@@ -203,15 +203,15 @@ Public Class MenuTreeCtl
 				Next
 
 				If sPart = pnodx.FullPath Then
-					sTxt = rm.GetString("MenuDef." & junk.sFunction)
+					sTxt = rm.GetString("MenuDef." & entry.sFunction)
 
 					With pnodx
-						.Nodes.Add(New System.Windows.Forms.TreeNode(sTxt, junk.iNormalImg, junk.iSelectImg))
-						If Not NodeEnabled(junk) Then
+						.Nodes.Add(New System.Windows.Forms.TreeNode(sTxt, entry.iNormalImg, entry.iSelectImg))
+						If Not NodeEnabled(entry) Then
 							.LastNode.ForeColor = System.Drawing.Color.LightGray
 						End If
-						.LastNode.Tag = junk.sTag
-						.LastNode.Name = junk.sFunction
+						.LastNode.Tag = entry.sTag
+						.LastNode.Name = entry.sFunction
 						nodx = .LastNode
 					End With
 				Else
