@@ -21,9 +21,9 @@ Public Enum IxviLor_ERROR_ENUMS
 End Enum
 
 Public Enum gErrNumbers
-    ePx = gErrLevels.gWarning ' 006 MISPTInterface.16: a serial item mapped to an untracked one; the transfer goes on
+    ePx = gErrLevels.gWarning ' 006 MISPTInterface.AddSalesOrderAndChecks: a serial item mapped to an untracked one; the transfer goes on
 End Enum
 
 Public Enum MsgType
-    Instruc = gErrLevels.gInformational ' 006 MISAEInterface.7: the AP batch number, an instruction row
+    Instruc = gErrLevels.gInformational ' 006 MISAEInterface.APInvoicesAndItems: the AP batch number, an instruction row
 End Enum

@@ -1,5 +1,5 @@
 ' The Accpac item reference helpers the connector calls: a sales item is kept as
-' "unformatted|formatted" (ITEMNO and FMTITEMNO), as MISAEInterface.13 reads it.
+' "unformatted|formatted" (ITEMNO and FMTITEMNO), as MISAEInterface.SalesOrderDisplayAndStock reads it.
 Partial Public Class MISAEInterface
     Inherits MIAccountingInterface
 

@@ -280,7 +280,7 @@ Public Enum gTransTypes
     inMatReq = RESERVE_ITEM
     inIssueMat = DISPENSE_STK
     inWOReceipt = BUILD_STK
-    ' No counterpart; callers: 006 MISAEInterface.3 (GL source codes) and MISPTInterface.2/.3.
+    ' No counterpart; callers: 006 MISAEInterface.SourceCodeAndVendors (GL source codes) and MISPTInterface.LedgerEntries/.NetSDKLedgerEntries.
     inCashSpent = 33
     inCustomerCredit = 34
     PaymentApplied = 35

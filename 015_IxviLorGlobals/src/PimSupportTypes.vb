@@ -140,7 +140,7 @@ Public Enum gGLAcctTypes
     gInventory = InventoryAsset
     gcInventory = InventoryAsset
     ' No counterpart; values by meaning. Callers: 006 MIQBInterface, MIQBOInterface, MISBAInterface,
-    ' MISAEInterface.2, MISPTInterface.16, LorsaNix.4/.6/.12, MIIntacctInterface.
+    ' MISAEInterface.CompaniesAndAccounts, MISPTInterface.AddSalesOrderAndChecks, LorsaNix.4/.6/.12, MIIntacctInterface.
     NOT_SET = -1
     NoType = NOT_SET
     None = NOT_SET
