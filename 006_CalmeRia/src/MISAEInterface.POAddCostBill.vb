@@ -93,7 +93,7 @@ Partial Public Class MISAEInterface
                     mAPIBH.Fields.FieldByName("PROCESSCMD").SetValue(4, True)
                     mAPIBH.Process()
 
-                    'MI-9755 Handle case when vendor number has changed
+                    'Handle case when vendor number has changed
                     mAPIBH.Fields.FieldByName("IDVEND").SetValue(vendorNum, True)
                     ' billRefId is known to be non-empty here because of the check at the top.
                     mAPIBH.Fields.FieldByName("IDINVC").SetValue(billRefId, True)
@@ -116,9 +116,9 @@ Partial Public Class MISAEInterface
                     ' Currency, rate type and tax group come from the vendor record read above,
                     ' not from the purchase order; the tax group is compared with the PO's group
                     ' below.
-                    mAPIBH.Fields.FieldByName("CODECURN").SetValue(mAPVEN.Fields.FieldByName("CURNCODE").Value, True)   'MI-7861
-                    mAPIBH.Fields.FieldByName("RATETYPE").SetValue(mAPVEN.Fields.FieldByName("RATETYPE").Value, True)   'MI-7861
-                    mAPIBH.Fields.FieldByName("CODETAXGRP").SetValue(mAPVEN.Fields.FieldByName("CODETAXGRP").Value, True) 'MI-7719
+                    mAPIBH.Fields.FieldByName("CODECURN").SetValue(mAPVEN.Fields.FieldByName("CURNCODE").Value, True)
+                    mAPIBH.Fields.FieldByName("RATETYPE").SetValue(mAPVEN.Fields.FieldByName("RATETYPE").Value, True)
+                    mAPIBH.Fields.FieldByName("CODETAXGRP").SetValue(mAPVEN.Fields.FieldByName("CODETAXGRP").Value, True)
                     mAPIBH.Fields.FieldByName("DATEDUE").SetValue(dueDate, True)
                     mAPIBH.Fields.FieldByName("SWCALCTX").SetValue(0, True)
 
@@ -156,7 +156,6 @@ Partial Public Class MISAEInterface
                             End With
                             sc.ListCollection.Add(listDef)
                             sc.CreateDataSet(False, False)
-                            'MI-880
                             If sc.DS.Tables.Contains("MIPOCV") AndAlso sc.DS.Tables("MIPOCV").Rows.Count > 0 Then
                                 drMIPOCV = sc.DS.Tables("MIPOCV").Rows(0)
                             End If
@@ -223,7 +222,7 @@ Partial Public Class MISAEInterface
                                             txBase *= Math.Abs(srcAmount) / decTotalTax
                                             txAmt *= Math.Abs(srcAmount) / decTotalTax
                                         End If
-                                        'MI-8292: if the tax info is available get it and set it on the AP invoice
+                                        'if the tax info is available get it and set it on the AP invoice
                                         'skip the header taxes when the tax exempt for the SAE class mapped from the MIS's taxClass is ON
                                         If Me.ReadAccpacTXCLASS(CStr(tax), txClassMIS, CInt(drMIPOCV("classAxis"))) Then
                                             ' The header lookup and the detail lookup both load
@@ -232,7 +231,7 @@ Partial Public Class MISAEInterface
                                             ' unset.
                                             bTxH = mTXCLASS.Fields.FieldByName("EXEMPT").Value()
                                         End If
-                                        'MI-8292: if the tax info is available get it and set it on the AP invoice
+                                        'if the tax info is available get it and set it on the AP invoice
                                         'skip the detail taxes when the tax exempt for the tax class in SAE is ON
                                         If Me.ReadAccpacTXCLASS(CStr(tax), txClass, CInt(pocRow("classAxis"))) Then
                                             bTxD = mTXCLASS.Fields.FieldByName("EXEMPT").Value()
@@ -294,7 +293,7 @@ Partial Public Class MISAEInterface
 
                     ' Automatic posting runs only when the SAEPostAPInvoice option is "1" and
                     ' CheckAPForceListing returns False; otherwise the batch stays unposted.
-                    If MIConfigManager.GetOptionXML("SAEPostAPInvoice") = "1" AndAlso Not CheckAPForceListing() Then 'MI-13335
+                    If MIConfigManager.GetOptionXML("SAEPostAPInvoice") = "1" AndAlso Not CheckAPForceListing() Then
                         ' The batch record is read and its status set to 7 and saved before the
                         ' posting process runs.
                         mAPIBC.Read(False) 'try to lock the batch for posting

@@ -100,13 +100,13 @@ Partial Public Class MISAEInterface
                      Exit Function
                   End If
 
-                  '#14017 need to use decimal places on currency for rounding!
+                  'need to use decimal places on currency for rounding!
                   Dim cost1 As Decimal = Math.Round(cost / quantity, blockCurrency.Decimals)
 
                   'about to create a receiving document
                   mICREED.RecordGenerate(False)
 
-                  '19894 change the processcmd to 1, not 3.
+                  'change the processcmd to 1, not 3.
                   mICREED.Fields.FieldByName("PROCESSCMD").SetValue(1, False)
 
                   ' Generate the ItemNo and Location in ICREED
@@ -123,13 +123,12 @@ Partial Public Class MISAEInterface
                   ' 100.00, so unit times quantity can differ from the extended cost by the
                   ' rounding.
                   mICREED.Fields.FieldByName("UNITCOST").SetValue(cost1, False)                 ' Unit cost, computed above
-                  '#14017 need to use decimal places on currency for rounding!
+                  'need to use decimal places on currency for rounding!
                   cost = Math.Round(cost, blockCurrency.Decimals)
                   ' The extended cost is rounded separately, using Decimal's default
                   ' round-half-to-even: 12.345 with 2 decimals becomes 12.34.
                   mICREED.Fields.FieldByName("RECPCOST").SetValue(cost, False)                  ' Extended cost
 
-                  '14863
                   If reverse Then
                      ' Distingwish voided
                      mICREED.Fields.FieldByName("RETURNQTY").SetValue(quantity, False)
@@ -191,7 +190,7 @@ Partial Public Class MISAEInterface
                                  ' The serial quantity is rounded to a whole number, so 2.5
                                  ' becomes Floor(3.0), which is 3, and 2.4 becomes 2. The recQty
                                  ' value itself is left untouched.
-                                 Dim rcvQty As Long = Math.Floor(drSL("recQty") + 0.5)      '#14847 re-use drSL("recQty") for available qty, never change drSL("recQty") afterward
+                                 Dim rcvQty As Long = Math.Floor(drSL("recQty") + 0.5)      're-use drSL("recQty") for available qty, never change drSL("recQty") afterward
                                  If reverse Then
                                     ' A reversal marks the serial as moved and puts the count in
                                     ' QTYMOVED instead of QTY.

@@ -69,7 +69,7 @@ Partial Public Class MISAEInterface
             OpenView(mICLOC, "IC0370", True)
             mICLOC.Init()
             'Find requested location
-            '10/31/07  HP01022720  Add Inactive condition
+            '10/31/07  Add Inactive condition
             mICLOC.Browse(String.Format("INACTIVE = 0 AND LOCATION = ""{0}""", salesLocRef), True)
             ' Only the first matching record is read.
             If CBool(mICLOC.Fetch(False)) Then
@@ -147,7 +147,7 @@ Partial Public Class MISAEInterface
     ''' assembly.
     ''' </summary>
     Private Sub SetAccpacAssemblies()
-        Dim rk As RegistryKey, fullpath As String, mipath As String     '10/31/07  HP01022720
+        Dim rk As RegistryKey, fullpath As String, mipath As String     '10/31/07
         ' Fallback directory, used when the registry key or its ServerHostPath value is absent.
         sAccpacPath = "C:\Program Files\Common Files\Sage\Sage Accpac\"
         rk = Registry.LocalMachine
@@ -162,7 +162,7 @@ Partial Public Class MISAEInterface
             End If
             rk.Close()
         End If
-        sAccpacPath += "ACCPAC.Advantage.dll"    '10/31/07  HP01022720
+        sAccpacPath += "ACCPAC.Advantage.dll"    '10/31/07
         ' Missing DLL raises the localized not-installed message before LoadFrom is tried.
         If Not System.IO.File.Exists(sAccpacPath) Then _
             Throw New Exception(rmLocal.GetString("SAENotInstalled"))
@@ -298,7 +298,7 @@ Partial Public Class MISAEInterface
     ''' exception's own message is used only when no session error was written.
     ''' </summary>
     Friend Sub ReportSAEError(ByRef e As Exception)
-        '9/23/07  HP00013732 Display multiple Accpac errors when there are more than 10 errors
+        '9/23/07  Display multiple Accpac errors when there are more than 10 errors
         '   in the accpacSession errors collection
         '-----------------------------------------------------------------------
         Dim errFound As Integer

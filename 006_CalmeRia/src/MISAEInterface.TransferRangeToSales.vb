@@ -68,10 +68,9 @@ Partial Public Class MISAEInterface
             OpenView(mICACCT, "IC0100")
 
             If msAccpacICVersion.Trim.Length = 0 Then
-                msAccpacICVersion = GetApplicationVersion("IC") 'MB-3743
+                msAccpacICVersion = GetApplicationVersion("IC")
             End If
 
-            'MB-3743
             Dim clist As Array
             ' This is a string comparison, not a numeric one: "61A" >= "56A" is true and "55A" is
             ' false. Only the newer layout gets the longer list, with two extra empty slots.
@@ -103,17 +102,17 @@ Partial Public Class MISAEInterface
             ' one separator character; "ABC|USERID:joe" gives ri=4, sRefid "USERID:joe" and
             ' originator "ABC". When the marker starts at position 0, the fixed originator is
             ' used.
-            Dim ri As Integer = refId.IndexOf("USERID:") 'MB-2457
+            Dim ri As Integer = refId.IndexOf("USERID:")
             Dim sRefid As String = refId.Substring(ri)
 
             Dim originator As String
-            If ri > 0 Then ' MB-6337: Save original userid for commit date
+            If ri > 0 Then ' Save original userid for commit date
                 originator = refId.Substring(0, ri - 1)
             Else
                 originator = "SBMTRANSFER"
             End If
 
-            ' Issue 31220 - option to transfer from inventory from Sales Master
+            ' option to transfer from inventory from Sales Master
             If reverse = False AndAlso MIConfigManager.GetOptionXML("SAESalesTransfer") = "1" Then
 
                 ' create receipt
@@ -134,7 +133,7 @@ Partial Public Class MISAEInterface
                             Dim pct As Double = (row0 / procTable.Rows.Count) * 100
                             status.UpdateStatus(status0, pct)
 
-                            ' Check sales cost code 5805 MB-2573
+                            ' Check sales cost code 5805
                             If reverse = False AndAlso row("cost") < 0D Then
                                 ' This path runs only when not reversing, so negative cost is
                                 ' always rejected here. The rejection does not set the error flag,
@@ -191,7 +190,7 @@ Partial Public Class MISAEInterface
                             Dim pct As Double = (row0 / procTable.Rows.Count) * 100
                             status.UpdateStatus(status0, pct)
 
-                            ' Check sales cost code 5805 MB-2573
+                            ' Check sales cost code 5805
                             If reverse = False AndAlso row("cost") < 0D Then
                                 status0 = MIUtils.MessageReplace(rmLocal, "saeNegativeItemCost", itemId)
                                 InsertErrRow(errTable, 0, "", status0, 0)

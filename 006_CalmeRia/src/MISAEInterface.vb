@@ -461,12 +461,10 @@ Partial Public Class MISAEInterface
             ' We're logged in....
             loggedIn = True
 
-            'BEGIN SMBUG-4147
             'Destination software setting type "multiple accounts"
             ' => Going abreast and pulling data into SBM even if wrongly configured
             '    as "single account book".
             SynchData()
-            'END SMBUG-4147
 
             'Perform the inconsistent multicurrency and home currency checks
             If MIConfigManager.Options("multiCurSw") <> UsingMulticurrency() Then

@@ -203,7 +203,7 @@ Public Class MISAEProcessSalesOrders
                     If DetailView.Fields.FieldByName("EXPDATE").Value IsNot Nothing AndAlso Not IsDBNull(DetailView.Fields.FieldByName("EXPDATE").Value) Then
                         DT.Item("Date") = DetailView.Fields.FieldByName("EXPDATE").Value
                     End If
-                    ' MI-9316 - Tweaking logic below to control lookup behavior appropriately
+                    ' Tweaking logic below to control lookup behavior appropriately
                     '
                     If soRowPending Then
                         ' Both result tables stay loaded for the rest of this order's lines, which
@@ -270,16 +270,13 @@ Public Class MISAEProcessSalesOrders
                         Next
                     End If
                     '
-                    ' END MI-9316 changes
 
-                    ' PQ9-11725 
                     If Not chkExcludeProcessed.Checked OrElse (Not woAdded AndAlso Not moAdded) Then
 
                         ' ordsNotProcessed holds unformatted item ids whose mapping already failed
                         ' in this run. Each bad mapping is therefore reported once, not once per
                         ' order line.
                         If Not woAdded AndAlso Not moAdded AndAlso Not ordsNotProcessed.Contains(DetailView.Fields.FieldByName("UNFMTITEM").Value) Then
-                            ' MI-1571
                             ' See if it is actually an unformatted item
                             ohStr = "sales = '" + SanitizeFilter(DetailView.Fields.FieldByName("UNFMTITEM").Value) + "|" + SanitizeFilter(Item) + "' OR sales = '" + SanitizeFilter(DetailView.Fields.FieldByName("UNFMTITEM").Value) + "'"
                             '

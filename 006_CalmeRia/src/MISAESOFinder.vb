@@ -228,7 +228,7 @@ Public Class MISAESOFinder
             Dim MaxReturned As Integer = MAX_RETURNED
 
             ' Construct the filter for header
-            ' CRE#154: We want to be able to link COs as well as SOs.
+            ' We want to be able to link COs as well as SOs.
             Dim filterString As String = "ONHOLD = 0 AND COMPLETE < 3 AND " & _
                                         "(TYPE != 3"  ' No returns
 

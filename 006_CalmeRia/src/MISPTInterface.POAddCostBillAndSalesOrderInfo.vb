@@ -193,7 +193,7 @@ Partial Public Class MISPTInterface
                 writer.WriteString(vendorName)
                 writer.WriteEndElement()
 
-                writer.WriteElementString("Invoice_Number", Truncate(billRefId, 20))     ' SPT-40
+                writer.WriteElementString("Invoice_Number", Truncate(billRefId, 20))
 
                 'Date ELEMENT
                 writer.WriteStartElement("Date")
@@ -424,7 +424,6 @@ Partial Public Class MISPTInterface
         ' Clear out all the old request files in the temp directory if there are any
         ClearRequests()
 
-        ' Story 40657
         Dim connectedHere = False
 
         ' If the logon check fails, nothing is read and soTable is left as it was passed in.
