@@ -192,7 +192,7 @@ Partial Public Class MISPTInterface
             For Each rw As DataRow In procTable.Rows
                 totalWotAmount = totalWotAmount + rw("amount")
             Next
-            Dim percentage As Double = Convert.ToDouble(taxAmount) / CDbl(totalWotAmount)
+            Dim percentage As Double = Convert.ToDouble(taxAmount) / totalWotAmount
             For Each rw As DataRow In procTable.Rows
                 rw("taxAmount") = rw("amount") * percentage
             Next

@@ -250,7 +250,7 @@ Partial Public Class MISPTInterface
 		For Each row As DataRow In uniqTbl.Rows
 			' Progress is computed before the counter is incremented. With four jobs the form
 			' shows 0, 25, 50 and 75 percent.
-			progressValue = CType(fieldValue / uniqTbl.Rows.Count * 100, Double)
+			progressValue = fieldValue / uniqTbl.Rows.Count * 100
 			fieldValue = fieldValue + 1
 			frm.UpdateStatus(PROGRESSMESSAGE, CType(progressValue, Integer))
 			' Rows with a null or empty jobId need no class and are skipped.
