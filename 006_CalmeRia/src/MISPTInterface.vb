@@ -257,8 +257,6 @@ Partial Public Class MISPTInterface
 
     Private Function GetSptInstallPath(ByVal CurrentVer As String) As String
 
-        Dim InstPath As String
-
         ' Ensures the default product prefixes and versions, newest version first, are in settings
         ' before they are read, so the search below always has a list to walk.
         UpdatePTConfigInfo("SPTAppNameString", "PTXA, PTMK, PTX, PPAA, PPAM, PPAC, PPA, PPAD, PCW, PAW, PFA, PPAN")
@@ -306,8 +304,7 @@ Partial Public Class MISPTInterface
 
         End Try
 
-        InstPath = InstallPath.ToString()
-        Return InstPath
+        Return InstallPath.ToString()
     End Function
 
     ''' <summary>
