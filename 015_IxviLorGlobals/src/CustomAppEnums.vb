@@ -226,7 +226,7 @@ Public Enum gSLTransTypes
     ItemFromSales = 40
     MoveFromLoc = 41
     RecoverWip = 42
-    invAdjust = PIWriteOffStk ' 006 MIQBOInterface.4 (quantities taken off stock)
+    invAdjust = PIWriteOffStk ' 006 MIQBOInterface.RangeTransfer (quantities taken off stock)
     gsItemLineRet = ReturnItem ' 006 MIQBInterface.9 (item lines returned from sales)
     ' Serial/lot history types 018 MI_IAPI.11 reads from MISLTH, by meaning (new and removed pair +32 apart).
     kTktNewProduced = Assemble

@@ -69,10 +69,10 @@ Public Enum ICTransactionType
     <Toolkit.stringvalue("undefined")> UNDEFINED
     <Toolkit.stringvalue("IxviLor Inventory Transfer In")> IXVILOR_INV_TRANSFER_IN
     <Toolkit.stringvalue("IxviLor Inventory Transfer Out")> IXVILOR_INV_TRANSFER_OUT
-    ' Names 006 uses (MIIntacctInterface.7, MIIntacctInterface1): stock into sales is a transfer in.
+    ' Names 006 uses (MIIntacctInterface.RangeTransfer, MIIntacctInterface.SalesOrdersAndItemTransfer): stock into sales is a transfer in.
     <Toolkit.StringValue("IxviLor Inventory Transfer In")> Debit = IXVILOR_INV_TRANSFER_IN
     <Toolkit.StringValue("IxviLor Inventory Transfer Out")> Credit = IXVILOR_INV_TRANSFER_OUT
-    ' No counterpart: the kit build and unbuild documents 006 MIIntacctInterface1 posts.
+    ' No counterpart: the kit build and unbuild documents 006 MIIntacctInterface.SalesOrdersAndItemTransfer posts.
     <Toolkit.StringValue("Build Kits")> Assembly = 3
     <Toolkit.StringValue("Disassemble Kits")> Disassembly = 4
 End Enum

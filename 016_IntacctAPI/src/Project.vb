@@ -23,6 +23,6 @@ Public Class Project
         <StringValue("Capitalized")> Capitalized
         <StringValue("Internal Non-billable")> Internal_Non_Billable
         <StringValue("Internal Billable")> Internal_Billable
-        <StringValue("Contract")> Job = Contract ' 006 MIIntacctInterface.4 (a project made from a job)
+        <StringValue("Contract")> Job = Contract ' 006 MIIntacctInterface.ChecksAndPOBill (a project made from a job)
     End Enum
 End Class

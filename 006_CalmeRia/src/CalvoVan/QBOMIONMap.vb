@@ -3,7 +3,7 @@ Namespace CalvoVan
     Partial Public Class Enums
         ''' <summary>
         ''' The QuickBooks Online record types a sales order is linked to, numbered as the
-        ''' SalesTransactionTypeEnum member of the same name (MIQBOInterface.4 reads Estimate).
+        ''' SalesTransactionTypeEnum member of the same name (MIQBOInterface.RangeTransfer reads Estimate).
         ''' </summary>
         Public Enum RecTypeEnum
             Estimate = 14

@@ -1,7 +1,7 @@
 ' The service side of the CalvoVan reference: the duplex contract IService, its client
 ' ServiceClient and the two data contracts the callback receives (BatchItemExecutionResult,
 ' ExceptionDetails), written as a service reference generates them. Every operation is one-way;
-' the service answers through IServiceCallback (Reference.6.vb). The endpoint comes from the
+' the service answers through IServiceCallback (Reference.Callback.vb). The endpoint comes from the
 ' client configuration (system.serviceModel/client, contract CalvoVan.IService).
 Option Strict On
 Option Explicit On
