@@ -196,7 +196,7 @@ Partial Public Class MIIntacctInterface
                             ' check, and the loop stops.
                             If qToXfr < 0 Then
                                 row("qty") = qToXfr 'since sum(quantity) is negative here there is no need to test it for being >qStk.
-                                'Intacct Defect 3270 only handle one sales item at a time for now.
+                                'Only handle one sales item at a time for now.
                                 'So once we set the sales order to the qty Transferred we need to set qToXfr to 0
                                 qToXfr = 0
                                 Exit For
@@ -207,7 +207,7 @@ Partial Public Class MIIntacctInterface
                                 ' over.
                                 If row("qStk") >= qToXfr Then
                                     row("qty") = qToXfr
-                                    'Intacct Defect 3270 only handle one sales item at a time for now.
+                                    'Only handle one sales item at a time for now.
                                     'So once we set the sales order to the qty Transferred we need to set qToXfr to 0
                                     qToXfr = 0
                                     Exit For
@@ -222,7 +222,7 @@ Partial Public Class MIIntacctInterface
                     ' quantity was used up. For example, qStk of 4 and 3 against 10 leaves 3, so
                     ' the last row ends at 6, above its stock.
                     If row IsNot Nothing Then
-                        'Intacct Defect 3270 only handle one sales item at a time for now.
+                        'Only handle one sales item at a time for now.
                         'The last row updated gets the full amount
                         row("qty") += qToXfr
                     End If
@@ -505,7 +505,7 @@ Partial Public Class MIIntacctInterface
 
                             Dim detSt = ""
 
-                            'To resolve defect 3133 we need to package the DESC with additional inforrmation from the tbRow
+                            'We need to package the DESC with additional inforrmation from the tbRow
                             Select Case consolidation
                                 Case 0 'No Consolidation
                                     ' The memo takes its entry number from the text before the

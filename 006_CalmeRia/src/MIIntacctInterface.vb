@@ -151,7 +151,6 @@ Partial Public Class MIIntacctInterface
 #End Region
 
 
-    'MI 8513
     Public Overrides Function GetSalesItemMask() As String
         Dim SalesItemMask = ""
         Dim dataRow = IxviLor.TblDefManager.MITblDefManager.GetFieldDef("MIITEM", "sales", True)
@@ -326,7 +325,6 @@ Partial Public Class MIIntacctInterface
         Return missingObjs
     End Function
 
-    'MI-5643
     Public Property CloseToAccountNumber() As String
         Get
             Return Me._closeToAccountNumber
@@ -363,14 +361,14 @@ Partial Public Class MIIntacctInterface
 
 #Region "Intacct Methods"
 
-    'SBIC-187 :: Re-establish Intacct connection if timed out
+    'Re-establish Intacct connection if timed out
     Private Function GetIntacctResponse(Of T As {IntacctAPI.IntacctResponseBase, New})(ByVal apiFunc As IntacctAPI.IntacctFunctionBase, Optional ByVal retries As Integer = 0) As T
         ' Starts as an empty response. If a failure is logged and not retried, this empty instance
         ' reaches the HasError check below.
         Dim response As New T
         Dim maxRetries As Integer = 5
 
-        'SBIC-187 :: Give Intacct API element some breathing room, then retry by logging back in
+        'Give Intacct API element some breathing room, then retry by logging back in
         If retries > 0 And retries < maxRetries Then
             RaiseEvent ConnectionClosed()
             RaiseEvent ConnectionStatusChange("Could not connect to Intacct. Re-establishing connection...", 0)
@@ -421,7 +419,7 @@ Partial Public Class MIIntacctInterface
         End Try
 
         If response.HasError Then
-            '' this is a workaround because the message coming back from intacct is not localized. If permission: MI-5973
+            '' this is a workaround because the message coming back from intacct is not localized.
             For Each errorInfo In response.Errors
                 ' These two error numbers get a localized permission message built with the
                 ' failing operation's name. All other errors keep the service's text.
@@ -437,14 +435,14 @@ Partial Public Class MIIntacctInterface
         End If
     End Function
 
-    'SBIC-187 :: Re-establish Intacct connection if timed out
+    'Re-establish Intacct connection if timed out
     Private Function TryServiceCommit(Optional ByVal retries As Integer = 0) As IntacctAPI.APITransactionResponse
         ' Mirrors GetIntacctResponse for committing queued work, with the same six-call limit but
         ' a one-second pause and no status window.
         Dim response As New IntacctAPI.APITransactionResponse
         Dim maxRetries As Integer = 5
 
-        'SBIC-187 :: Give Intacct API element some breathing room, then retry by logging back in
+        'Give Intacct API element some breathing room, then retry by logging back in
         If retries > 0 And retries < maxRetries Then
             Threading.Thread.Sleep(1000)
         End If

@@ -94,7 +94,7 @@ Partial Public Class MIQBOInterface
             Dim myRefType As New QBOReferenceType With {.name = myVendor.DisplayName, .Value = myVendor.Id}
 
 
-            'MIM-1058: Automatically create Vendors from Suppliers present in Purchase Orders...
+            'Automatically create Vendors from Suppliers present in Purchase Orders...
             Dim PurchaseOrders = subledgerDS.Tables("ProcTbl0").Select("type IN (11, 12, 20)")
             ' Supplier rows are matched on types 11, 12 and 20. Every supplier must exist as a
             ' vendor before any entry is built.
@@ -118,7 +118,6 @@ Partial Public Class MIQBOInterface
                 End If
 
             Next
-            'END MIM-1058
 
             If consolidation = 0 Then
 
@@ -247,7 +246,7 @@ Partial Public Class MIQBOInterface
                                                                                                       PostingTypeEnum.Debit)}
 
                         'Move the record here and outside the IF block (it should always be added to the current Journal Entry)
-                        'MIM-2955 - Included if-statement below to allow saving in case where no class ref exists, and to avoid runtime error
+                        'Included if-statement below to allow saving in case where no class ref exists, and to avoid runtime error
                         'On Variant Or Null string.
 
                         If classRef IsNot Nothing Then
@@ -348,7 +347,6 @@ Partial Public Class MIQBOInterface
             End If
 
             getLocations()
-            'MIM-3117
             If MIShowErrors.CheckForErrors(errTable, "", True, False, "") Then
                 Return Nothing
             End If

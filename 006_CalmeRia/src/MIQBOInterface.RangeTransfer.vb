@@ -328,7 +328,7 @@ Partial Public Class MIQBOInterface
             Return updateSOSLTresult.notEnabled
         End If
 
-        '6.4 198636 Add [area] Lot/Serial Tracking Info for Sales Orders
+        'Add [area] Lot/Serial Tracking Info for Sales Orders
         '           Retrieve the SLT info to be added to the SO/SR
         Dim sltList As New Dictionary(Of String, sltHistInfo)(System.StringComparer.CurrentCultureIgnoreCase)
 
@@ -444,7 +444,7 @@ Partial Public Class MIQBOInterface
         Dim estId As String = soIdVals(0)
         Dim estNo As String = soIdVals(0) ' Initialize to est id. Will be swapped for est no
 
-        ' Collect the transaction type. Starting with PR-1818, multiple transaction types
+        ' Collect the transaction type. Multiple transaction types
         ' from the same QBO record type can be linked, so we need to know exactly which
         ' sales transaction type this was linked to.
         Dim transactionType As Enums.SalesTransactionTypeEnum = QBOMIONMap.getDefaultTransTypeFromQBORecType(Enums.RecTypeEnum.Estimate)
@@ -560,7 +560,7 @@ Partial Public Class MIQBOInterface
             MIShowErrors.CheckForErrors(errTable)
         End Try
 
-        '198636 Add [end] Lot/Serial Tracking Info for Sales Orders
+        'Add [end] Lot/Serial Tracking Info for Sales Orders
 
         Return updateSOSLTresult.completed
 
