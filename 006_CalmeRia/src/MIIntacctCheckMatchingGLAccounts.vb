@@ -126,7 +126,7 @@ Public Class MIIntacctCheckMatchingGLAccounts
         ' them and returns without adding anything to missingDT.
         If Not MIShowErrors.CheckForErrors(acctXfc.errTable, "Error matching accounts.", True) Then
             For Each Key As String In acctsToCheck.Keys
-                acctName = CStr(Key)
+                acctName = Key
                 ' A value of "4000|2" gives id "4000" and type 2. A value of "4000" alone has no
                 ' type part, so its type is looked up further down.
                 Dim splitString = CStr(acctsToCheck.Item(acctName)).split("|")

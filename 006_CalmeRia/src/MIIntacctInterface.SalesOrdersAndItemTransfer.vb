@@ -104,7 +104,7 @@ Partial Public Class MIIntacctInterface
 								' lines.
 								locsRow = (From r As DataRow In locsRows Where Not IsDBNull(r("icLoc")) AndAlso r("icLoc").ToString = lineItem.Location).FirstOrDefault
 							Else
-								locsRow = CType(sc.DS.Tables("MIDLOC").Select("icLoc = '" & (lineItem.Location & "").Replace("'", "''") & "'").FirstOrDefault, DataRow)
+								locsRow = sc.DS.Tables("MIDLOC").Select("icLoc = '" & (lineItem.Location & "").Replace("'", "''") & "'").FirstOrDefault
 							End If
 							If locsRow Is Nothing Then
 								Continue For
@@ -240,7 +240,7 @@ Partial Public Class MIIntacctInterface
 				If dtslprc IsNot Nothing Then
 					'lot/serial tracking: loop over the detail rows
 					Dim rows() As DataRow
-					rows = CType(dtslprc.Select("recQty > 0.0", "seqNo ASC"), DataRow())
+					rows = dtslprc.Select("recQty > 0.0", "seqNo ASC")
 
 					For Each r As DataRow In rows
 						' ReadExtendedItemInfo runs once per detail row for the same item. If the

@@ -435,7 +435,7 @@ Public Class MIIntacctItemFinder
                     'check if this assembly is inactive and take note of it
                     If restrictInactiveItemsOnBOMs AndAlso
                             row.Cells("AsAssembly").Value = True AndAlso
-                            DirectCast(source.DS.Tables("MIITEM").Rows(0), DataRow)("status") = gMIITEMStatus.itemStatusInactive Then
+                            source.DS.Tables("MIITEM").Rows(0)("status") = gMIITEMStatus.itemStatusInactive Then
                         ' Listing an existing inactive assembly here keeps it out of asmRows, so
                         ' no BOM is attempted for it.
                         inactiveAsmParts.Add(CStr(row.Cells("Fullname").Value))

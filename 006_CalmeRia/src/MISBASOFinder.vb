@@ -76,7 +76,7 @@ Public Class MISBASOFinder
             ' Each row the date filter leaves is turned back into a full ISalesOrder through
             ' GetByDataRow.
             For i As Integer = 0 To sodv.Count - 1
-                Dim row As DataRowView = CType(sodv.Item(i), System.Data.DataRowView)
+                Dim row As DataRowView = sodv.Item(i)
 
                 Dim so As ISalesOrder = CType(CType(acctXfc, MISBAInterface).SbaInstance. _
                                               SalesOrders.GetByDataRow(row.Row), ISalesOrder)

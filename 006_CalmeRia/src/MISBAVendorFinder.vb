@@ -50,14 +50,14 @@ Public Class MISBAVendorFinder
                                     VendorAccounts.DataView
         accounts.RowFilter = vendorFilter
         For idx As Integer = 0 To accounts.Count - 1
-            Dim row As DataRowView = CType(accounts.Item(idx), DataRowView)
+            Dim row As DataRowView = accounts.Item(idx)
             Dim account As IBaseEntity = CType(acctXfc, MISBAInterface).SbaInstance. _
                             VendorAccounts.GetByDataRow(row.Row)
             ' Only entries that are vendor accounts produce a row.
             If (TypeOf account Is IVendorAccount) Then
                 vr = CType(account, IVendorAccount)
 
-                Dim r As DataRow = CType(myTable.NewRow, DataRow)
+                Dim r As DataRow = myTable.NewRow
                 r("Name") = CStr(vr.Name)
 
                 Dim addr As ICustomerVendorAddress = CType(vr.CustomerVendorAddresses.GetByType(CustomerVendorAddressType.Address), ICustomerVendorAddress)
@@ -93,7 +93,7 @@ Public Class MISBAVendorFinder
                 Dim dv As DataView = vr.Contacts.DataView
                 For i As Integer = 0 To (dv.Count - 1)
 
-                    Dim drv As DataRowView = CType(dv.Item(i), DataRowView)
+                    Dim drv As DataRowView = dv.Item(i)
                     Dim contact As Microsoft.BusinessSolutions.SmallBusinessAccounting.IContact = vr.Contacts.GetContact(CInt(drv.Item("ContactID")))
                     If (contact IsNot Nothing) AndAlso (contact.IsPrimary) Then
                         r("Contact") = contact.Name
@@ -114,11 +114,11 @@ Public Class MISBAVendorFinder
 
         Select Case findType.Value
             Case "StartsWith"
-                vendorFilter = "Name Like '" & CStr(IxviLor.SharedGlobals.MIEncoding.DataSetFilterEncode(Trim(Me.findText.Text))) & "%'"
+                vendorFilter = "Name Like '" & IxviLor.SharedGlobals.MIEncoding.DataSetFilterEncode(Trim(Me.findText.Text)) & "%'"
             Case "Contains"
-                vendorFilter = "Name Like '%" & CStr(IxviLor.SharedGlobals.MIEncoding.DataSetFilterEncode(Trim(Me.findText.Text))) & "%'"
+                vendorFilter = "Name Like '%" & IxviLor.SharedGlobals.MIEncoding.DataSetFilterEncode(Trim(Me.findText.Text)) & "%'"
             Case "EndsWith"
-                vendorFilter = "Name Like '%" & CStr(IxviLor.SharedGlobals.MIEncoding.DataSetFilterEncode(Trim(Me.findText.Text))) & "'"
+                vendorFilter = "Name Like '%" & IxviLor.SharedGlobals.MIEncoding.DataSetFilterEncode(Trim(Me.findText.Text)) & "'"
             ' Any other find type clears the filter so all vendors are listed again.
             Case Else
                 vendorFilter = ""
