@@ -116,7 +116,7 @@ Public Class MIIntacctItemFinder
         _isTemplate = isTemplate
         ' The Import Range button is hidden in both branches. findType_ValueChanged shows it
         ' later, and only in mode 1 while Range is selected.
-        If mode = 1 Then
+        If mode = ItemFinderMode.Import Then
             btnSelect.Hide()
             btnImportRange.Hide()
         Else
@@ -295,7 +295,7 @@ Public Class MIIntacctItemFinder
             ToLabel.Show()
             findTo.Show()
             ' Range import is offered only in mode 1, the import mode set up by the constructor.
-            If fmode = 1 Then
+            If fmode = ItemFinderMode.Import Then
                 btnImportRange.Show()
             End If
         Else

@@ -29,7 +29,7 @@ Partial Public Class MISBAItemFinder
         If Not dialogTitle Is Nothing Then
             Me.Text = dialogTitle
         End If
-        If mode = 1 Then
+        If mode = ItemFinderMode.Import Then
             btnSelect.Hide()
         Else
             btnImport.Hide()
@@ -80,7 +80,7 @@ Partial Public Class MISBAItemFinder
             ' The row filter lets only inventory items through, so every row gets the first type
             ' name.
             dr("Type") = AccountingItemTypeNames(0)
-            If fmode = 1 Then
+            If fmode = ItemFinderMode.Import Then
                 dr("AsAssembly") = False    'MI doesn't support inventory assemblies.
             End If
             dr("Active") = rv("Active")

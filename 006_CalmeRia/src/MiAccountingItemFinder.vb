@@ -134,7 +134,7 @@ Public Class MIAccountingItemFinder
         salesItemTable.Columns.Add("StockUOfM", GetType(String))
         salesItemTable.Columns("StockUOfM").DefaultValue = ""
         salesItemTable.Columns.Add("Type", GetType(String))
-        If Me.fmode = 1 Then
+        If Me.fmode = ItemFinderMode.Import Then
             ' Only mode 1 gets this column. It is also the one grid column that Load leaves
             ' editable.
             salesItemTable.Columns.Add("AsAssembly", GetType(Boolean)).DefaultValue = False
@@ -253,7 +253,7 @@ Public Class MIAccountingItemFinder
             inventoryGrid.DisplayLayout.Bands(0).Columns("OnHand").Header.Caption = rmCommon.GetString("colCaption.onHand")
             inventoryGrid.DisplayLayout.Bands(0).Columns("ReorderPoint").Hidden = True
             inventoryGrid.DisplayLayout.Bands(0).Columns("track").Header.Caption = rmCommon.GetString("colCaption.track")
-            If fmode = 1 Then
+            If fmode = ItemFinderMode.Import Then
                 inventoryGrid.DisplayLayout.Bands(0).Columns("AsAssembly").Header.Caption = rmCommon.GetString("colCaption.asAssembly")
                 ' Mode 1 allows multi-row selection up to the configured page size.
                 inventoryGrid.DisplayLayout.Bands(0).Override.SelectTypeRow = SelectType.Extended
@@ -370,7 +370,7 @@ Public Class MIAccountingItemFinder
     ''' instead.
     ''' </summary>
     Private Sub inventoryGrid_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles inventoryGrid.DoubleClick
-        If Me.fmode = 1 Then
+        If Me.fmode = ItemFinderMode.Import Then
             ' Do nothing
         Else
             ' for inventory item or work order, check for mouse click.
