@@ -393,8 +393,7 @@ Partial Public Class MIQBOInterface
     Private Function getQBOSalesItem(itemName As String, Optional includeQtyOnSalesEstimate As Boolean = False, Optional useCache As Boolean = True) As QBOItem
         Dim itmList = getAllItemRecords({itemName}.ToList, includeQtyOnSalesEstimate, useCache)
         If itmList IsNot Nothing Then
-            Dim retVal As QBOItem = itmList.SingleOrDefault(Function(c) c.Name = itemName)
-            Return retVal
+            Return itmList.SingleOrDefault(Function(c) c.Name = itemName)
         Else
             Return Nothing
         End If

@@ -1807,8 +1807,7 @@ Public MustInherit Class MIAccountingInterface
         End If
 
         If Not salesLocs Is Nothing Then
-            Dim exists As Boolean = salesLocs.OfType(Of Infragistics.Win.ValueListItem).Any(Function(listItem) listItem.DataValue = salesLocID)
-            Return exists
+            Return salesLocs.OfType(Of Infragistics.Win.ValueListItem).Any(Function(listItem) listItem.DataValue = salesLocID)
         End If
         Return False
     End Function
