@@ -60,7 +60,7 @@ Public Module MIStringUtilities
         Dim mask As String = IxviLor.TblDefManager.MITblDefManager.GetFieldMask(tableName, fieldName, True)
         If String.IsNullOrEmpty(mask) OrElse value Is Nothing Then Return value
         Dim result As New System.Text.StringBuilder
-        Dim next_ As Integer = 0
+        Dim valueIndex As Integer = 0
         Dim index As Integer = 0
         Do While index < mask.Length
             Dim c As Char = mask(index)
@@ -69,9 +69,9 @@ Public Module MIStringUtilities
                     index += 1
                     If index < mask.Length Then result.Append(mask(index))
                 Case "C"c, "A"c, "a"c, "?"c, "#"c, "9"c
-                    If next_ < value.Length Then
-                        result.Append(value(next_))
-                        next_ += 1
+                    If valueIndex < value.Length Then
+                        result.Append(value(valueIndex))
+                        valueIndex += 1
                     ElseIf trimResult Then
                         Exit Do
                     Else
