@@ -112,13 +112,13 @@ Partial Public Class LorsaNix
 
 		CreateDataTable("tAccount")
 
-		If wSDBOpenTable(iDBLink, "tAccount", 1, hTable) = 0 Then
+		If wSDBOpenTable(iDBLink, "tAccount", 1, hTable) = DBS_SUCCESS Then
 			' get account
 			acctId = GetSSAAccountId(acctId)
 			' The key is the padded id written as four bytes at the start of the buffer, read on
 			' index 0. For example, account "1200" is looked up as 12000000.
 			SimplyData.Item.SetBytes(pRecord, BitConverter.GetBytes(acctId), 0, 4)
-			If wSDBGetRecord(iDBLink, hTable, 0, pRecord) = 0 Then
+			If wSDBGetRecord(iDBLink, hTable, 0, pRecord) = DBS_SUCCESS Then
 				cTemp = True
 			End If
 		End If
@@ -174,10 +174,10 @@ Partial Public Class LorsaNix
 
 		CreateDataTable("tVendor")
 
-		If wSDBOpenTable(iDBLink, "tVendor", 1, hTable) = 0 Then
+		If wSDBOpenTable(iDBLink, "tVendor", 1, hTable) = DBS_SUCCESS Then
 
 			SimplyData.Item.String2Byte(recBuf, vendorName, 4, 52)
-			If wSDBGetRecord(iDBLink, hTable, 1, recBuf) = 0 Then
+			If wSDBGetRecord(iDBLink, hTable, 1, recBuf) = DBS_SUCCESS Then
 				cTemp = True
 			End If
 

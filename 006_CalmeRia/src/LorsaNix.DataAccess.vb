@@ -182,7 +182,7 @@ Partial Public Class LorsaNix
         ' Opening the table yields wTableType, the handle every later call in this method
         ' uses. The table is always closed on that handle once the loop ends.
         wRet = wSDBOpenTable(iDBLink, tableName, 1, wTableType)
-        If wRet = 0 Then        'OK open table
+        If wRet = DBS_SUCCESS Then        'OK open table
             For i As Integer = 0 To iNumRecs - 1
                 'clear record
                 Array.Clear(pRecord, 0, bufferSize)
@@ -218,7 +218,7 @@ Partial Public Class LorsaNix
                 End If
 
                 'process record
-                If wRet = 0 Then
+                If wRet = DBS_SUCCESS Then
                     ' AddRecordToDS parses the buffer into a new row of the named DataTable.
                     AddRecordToDS(tableName, pRecord, 0)
                 Else
@@ -262,7 +262,7 @@ Partial Public Class LorsaNix
 
         Dim wTableType As Short
         wRet = wSDBOpenTable(iDBLink, tableName, 1, wTableType)
-        If wRet = 0 Then        'OK open table
+        If wRet = DBS_SUCCESS Then        'OK open table
             ' The Do loop runs until a read returns nonzero. The end of the child group shows
             ' up as a not-found status, not as a count.
             Do
@@ -295,7 +295,7 @@ Partial Public Class LorsaNix
                 End If
 
                 'process record
-                If wRet = 0 Then
+                If wRet = DBS_SUCCESS Then
                     ' Each child found becomes a row. A nonzero status ends the loop through
                     ' the Until test.
                     AddRecordToDS(tableName, pRecord, 0)
@@ -306,7 +306,7 @@ Partial Public Class LorsaNix
                     ' code. Rows read before the failure stay in the DataTable.
                     Exit Do
                 End If
-            Loop Until wRet <> 0
+            Loop Until wRet <> DBS_SUCCESS
 
             'close DB (but maybe not DBLink)
             wSDBCloseTable(iDBLink, wTableType)
@@ -336,7 +336,7 @@ Partial Public Class LorsaNix
         ' The DataTable is not cleared here, so each fetched row is appended to whatever that
         ' table already holds.
         wRet = wSDBOpenTable(iDBLink, tableName, 1, wTableType)
-        If wRet = 0 Then        'OK open table
+        If wRet = DBS_SUCCESS Then        'OK open table
             'clear record
             Array.Clear(pRecord, 0, bufferSize)
 
@@ -348,7 +348,7 @@ Partial Public Class LorsaNix
             If wRet = 119 Then            'GETNOREC
                 wSDBCloseTable(iDBLink, wTableType)
                 Return Nothing
-            ElseIf wRet <> 0 Then
+            ElseIf wRet <> DBS_SUCCESS Then
                 InsertErrRow(errTable, 0, "", "Error " & wRet.ToString & " setting filter for " & tableName & " in Simply!", 0, "", "", False)
                 wSDBCloseTable(iDBLink, wTableType)
                 ' Exit Function returns the Nothing set at the start, after the table has been
@@ -363,7 +363,7 @@ Partial Public Class LorsaNix
             If wRet = 119 Then            'GETNOREC
                 wSDBCloseTable(iDBLink, wTableType)
                 Return Nothing
-            ElseIf wRet <> 0 Then
+            ElseIf wRet <> DBS_SUCCESS Then
                 InsertErrRow(errTable, 0, "", "Error " & wRet.ToString & " setting filter for " & tableName & " in Simply!", 0, "", "", False)
                 wSDBCloseTable(iDBLink, wTableType)
                 Return Nothing
@@ -371,7 +371,7 @@ Partial Public Class LorsaNix
 
             ' pRecordDt stays Nothing unless a record was both fetched and parsed.
             Dim pRecordDt As DataRow = Nothing
-            If wRet = 0 AndAlso wFetchCount > 0 Then
+            If wRet = DBS_SUCCESS AndAlso wFetchCount > 0 Then
                 'process record
                 pRecordDt = AddRecordToDS(tableName, pRecord, 0)
             ElseIf wRet <> 119 Then
@@ -408,7 +408,7 @@ Partial Public Class LorsaNix
         ' The table is opened first to obtain wTableType, which the SQL select and the fetch
         ' below both use.
         wRet = wSDBOpenTable(iDBLink, tableName, 1, wTableType)
-        If wRet = 0 Then        'OK open table
+        If wRet = DBS_SUCCESS Then        'OK open table
             'clear record
             Array.Clear(pRecord, 0, bufferSize)
 
@@ -419,7 +419,7 @@ Partial Public Class LorsaNix
             If wRet = 119 Then            'GETNOREC
                 wSDBCloseTable(iDBLink, wTableType)
                 Return Nothing
-            ElseIf wRet <> 0 Then
+            ElseIf wRet <> DBS_SUCCESS Then
                 InsertErrRow(errTable, 0, "", "Error " & wRet.ToString & " setting filter for " & tableName & " in Simply!", 0, "", "", False)
                 wSDBCloseTable(iDBLink, wTableType)
                 ' Errors from the SQL step are logged with the same "setting filter" wording
@@ -434,14 +434,14 @@ Partial Public Class LorsaNix
             If wRet = 119 Then            'GETNOREC
                 wSDBCloseTable(iDBLink, wTableType)
                 Return Nothing
-            ElseIf wRet <> 0 Then
+            ElseIf wRet <> DBS_SUCCESS Then
                 InsertErrRow(errTable, 0, "", "Error " & wRet.ToString & " setting filter for " & tableName & " in Simply!", 0, "", "", False)
                 wSDBCloseTable(iDBLink, wTableType)
                 Return Nothing
             End If
 
             Dim pRecordDt As DataRow = Nothing
-            If wRet = 0 AndAlso wFetchCount > 0 Then
+            If wRet = DBS_SUCCESS AndAlso wFetchCount > 0 Then
                 'process record
                 pRecordDt = AddRecordToDS(tableName, pRecord, 0)
             ElseIf wRet <> 119 Then
@@ -476,7 +476,7 @@ Partial Public Class LorsaNix
 
         Dim wTableType As Short
         wRet = wSDBOpenTable(iDBLink, tableName, 1, wTableType)
-        If wRet = 0 Then        'OK open table
+        If wRet = DBS_SUCCESS Then        'OK open table
             'clear record
             Array.Clear(pRecord, 0, pRecord.Length)
 
@@ -486,7 +486,7 @@ Partial Public Class LorsaNix
                 wSDBCloseTable(iDBLink, wTableType)
                 ' No match leaves the DataTable untouched and logs nothing.
                 Exit Sub
-            ElseIf wRet <> 0 Then
+            ElseIf wRet <> DBS_SUCCESS Then
                 InsertErrRow(errTable, 0, "", "Error " & wRet.ToString & " setting filter for " & tableName & " in Simply!", 0, "", "", False)
                 wSDBCloseTable(iDBLink, wTableType)
                 Exit Sub
@@ -494,7 +494,7 @@ Partial Public Class LorsaNix
 
             'get first record and set key for GetSetFWD
             wRet = wSDBFetchRecord(iDBLink, wTableType, pRecord, numToFetch, numFetched)
-            If wRet = 0 AndAlso numFetched > 0 Then
+            If wRet = DBS_SUCCESS AndAlso numFetched > 0 Then
                 For i As Integer = 0 To numFetched - 1
                     ' Passing index i makes AddRecordToDS parse the i-th record in the buffer,
                     ' so each fetched record becomes its own row.
@@ -533,7 +533,7 @@ Partial Public Class LorsaNix
 
         'open table
         wRet = wSDBOpenTable(iDBLink, tableName, 1, wTableType)
-        If wRet = 0 Then
+        If wRet = DBS_SUCCESS Then
             'initialize keys
             Array.Clear(pRecord, 0, bufferSize)
             ' The first key goes into bytes 0-3 in the machine's byte order through
@@ -553,7 +553,7 @@ Partial Public Class LorsaNix
             ' GetRecord with key index 0 fills the buffer with the whole record whose key
             ' bytes match.
             wRet = wSDBGetRecord(iDBLink, wTableType, 0, pRecord)
-            If wRet = 0 Then
+            If wRet = DBS_SUCCESS Then
                 ReadRecord = AddRecordToDS(tableName, pRecord, 0)
             ElseIf wRet <> 119 Then
                 InsertErrRow(errTable, 0, "", "Error " & wRet.ToString & " reading " & tableName & " in Simply!", 0, "", "", False)
@@ -586,7 +586,7 @@ Partial Public Class LorsaNix
 
         'open table
         wRet = wSDBOpenTable(iDBLink, tableName, 1, wTableType)
-        If wRet = 0 Then
+        If wRet = DBS_SUCCESS Then
             'initialize keys
             Array.Clear(pRecord, 0, 4000)
             For Each key As String In fieldValues.Keys
@@ -598,7 +598,7 @@ Partial Public Class LorsaNix
             ReadRecord = Nothing
             ' wKey picks which of the table's keys the filled fields are matched against.
             wRet = wSDBGetRecord(iDBLink, wTableType, wKey, pRecord)
-            If wRet = 0 Then
+            If wRet = DBS_SUCCESS Then
                 ReadRecord = AddRecordToDS(tableName, pRecord, 0)
             ElseIf wRet <> 119 Then
                 ' Not-found (119) returns Nothing quietly. Other statuses are logged and also
@@ -631,7 +631,7 @@ Partial Public Class LorsaNix
 
         'open table
         wRet = wSDBOpenTable(iDBLink, tableName, 1, wTableType)
-        If wRet = 0 Then
+        If wRet = DBS_SUCCESS Then
             'initialize keys
             Array.Clear(pRecord, 0, 4000)
             Dim myByte() As Byte
@@ -650,7 +650,7 @@ Partial Public Class LorsaNix
             wRet = wSDBGetLock(iDBLink, wTableType, 0, pRecord, False)
             ' GetLock reads the record into the buffer and locks it. Only after it succeeds
             ' are fields changed, so fields not named in fieldVals keep their stored values.
-            If wRet = 0 Then
+            If wRet = DBS_SUCCESS Then
                 'pRecord contains the fields we want to change
                 For Each key As String In fieldVals.Keys
                     ' Each new value overwrites its named field in the buffer read under the
@@ -662,7 +662,7 @@ Partial Public Class LorsaNix
                 wRet = wSDBUpdateRecord(iDBLink, wTableType, pRecord)
                 ' A failed write is logged with the status code and makes the method return
                 ' False.
-                If wRet <> 0 Then
+                If wRet <> DBS_SUCCESS Then
                     InsertErrRow(errTable, 0, "", "Error " & wRet.ToString & " updating " & tableName & " in Simply!", 0, "", "", False)
                     retVal = False
                 End If
@@ -955,7 +955,7 @@ Partial Public Class LorsaNix
 
         iNumRecords = 0
         wRet = wSDBOpenTable(iDBLink, szTableName, 1, wTableType)
-        If (wRet = 0) Then
+        If (wRet = DBS_SUCCESS) Then
             ' The count is written into iNumRecords by reference, which stays 0 unless this
             ' call sets it.
             wSDBGetNumRecs(iDBLink, wTableType, iNumRecords)
@@ -1015,12 +1015,12 @@ Partial Public Class LorsaNix
         Array.Clear(pRecord, 0, pRecord.Length)
 
         'OK that is the correct base group part of the next record buffer
-        If wSDBOpenTable(iDBLink, "tNxtPIds", 0, wTableType) = 0 Then
+        If wSDBOpenTable(iDBLink, "tNxtPIds", 0, wTableType) = DBS_SUCCESS Then
             'set record key on NextRecID data to get correct record
             SimplyData.Item.SetBytes(pRecord, BitConverter.GetBytes(wNextIDGroup), 0, 4)
 
             'get current NextRecID data for our table
-            If wSDBGetLock(iDBLink, wTableType, 0, pRecord, False) = 0 Then
+            If wSDBGetLock(iDBLink, wTableType, 0, pRecord, False) = DBS_SUCCESS Then
                 'Numbers required here at absolute at dataType ending position in record
                 wCurrentId = BitConverter.ToInt32(pRecord, 34)
 
@@ -1047,11 +1047,11 @@ Partial Public Class LorsaNix
         Dim wRed As Boolean = False
 
         ' The table is opened with mode 0 here, while the read methods pass 1.
-        If wSDBOpenTable(iDBLink, tablename, 0, wTableType) = 0 Then
+        If wSDBOpenTable(iDBLink, tablename, 0, wTableType) = DBS_SUCCESS Then
             ' The status is kept in the class-level iRet field, so it stays visible after the
             ' call.
             iRet = wSDBInsertRecord(iDBLink, wTableType, buffer)
-            If iRet <> 0 Then
+            If iRet <> DBS_SUCCESS Then
                 Dim str(1) As String
                 str(0) = iRet.ToString
                 str(1) = tablename

@@ -608,7 +608,7 @@ NextItem:
 
         ' A table that cannot be opened returns False without adding to errTable. Every later exit
         ' closes tblref.
-        If wSDBOpenTable(iDBLink, tableName, 0, tblref) <> 0 Then
+        If wSDBOpenTable(iDBLink, tableName, 0, tblref) <> DBS_SUCCESS Then
             Return False
         End If
 
@@ -623,7 +623,7 @@ NextItem:
 
         ' Lock it
         iRet = wSDBGetLock(iDBLink, tblref, 0, rec, False)
-        If iRet <> 0 Then
+        If iRet <> DBS_SUCCESS Then
             InsertErrRow(errTable, 0, "", MessageReplace(rmLocal, "ssaLockRecordError", New String() {iRet.ToString, tableName}), 0, "", "", False)
             wSDBCloseTable(iDBLink, tblref)
             Return False
@@ -661,7 +661,7 @@ NextItem:
         iRet = wSDBUpdateRecord(iDBLink, tblref, rec)
         ' The return value reflects only this write status, so errors recorded for single fields
         ' can still come with True.
-        If iRet = 0 Then
+        If iRet = DBS_SUCCESS Then
             ' success
             UpdateRecord = True
         Else

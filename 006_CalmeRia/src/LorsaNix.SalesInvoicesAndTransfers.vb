@@ -82,7 +82,7 @@ Partial Public Class LorsaNix
                     ' prefix is set by the open call and must be passed to every fetch and to
                     ' the close.
                     r = wSDBOpenTable(iDBLink, tableName, 1, prefix)
-                    If r = 0 Then
+                    If r = DBS_SUCCESS Then
                         For i = 0 To totCw - 1
                             ' The buffer is cleared on each pass so bytes from a longer
                             ' previous record cannot leak into the fields of the next one.
@@ -106,7 +106,7 @@ Partial Public Class LorsaNix
                                 r = wSDBGetNextRecord(iDBLink, prefix, tempBuf, False)
                             End If
 
-                            If r = 0 Then
+                            If r = DBS_SUCCESS Then
                                 Dim parms(0) As String
                                 parms(0) = GetBufValue(tableName, "sSource1", tempBuf)
                                 Dim status As String = MessageReplace(rmLocal, "readingSalesInvoice", parms)
@@ -262,7 +262,7 @@ Partial Public Class LorsaNix
                         CreateDataTable(tableName)
                     End If
                     r = wSDBOpenTable(iDBLink, tableName, 1, prefix)
-                    If r = 0 Then
+                    If r = DBS_SUCCESS Then
                         For i = 0 To totCw - 1
                             Array.Clear(tempBuf, 0, 4000)
                             If bFromFirstRec Then
@@ -281,7 +281,7 @@ Partial Public Class LorsaNix
                                 r = wSDBGetNextRecord(iDBLink, prefix, tempBuf, False)
                             End If
 
-                            If r = 0 Then
+                            If r = DBS_SUCCESS Then
                                 Dim parms(0) As String
                                 parms(0) = GetBufValue(tableName, "sSONum", tempBuf)
                                 Dim status As String = MessageReplace(rmLocal, "readingSalesOrder", parms)

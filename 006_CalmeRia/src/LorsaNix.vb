@@ -426,7 +426,7 @@ Partial Public Class LorsaNix
                     ' return the database stays open and the login goes on.
                     Dim filever, ctycode, dbcode As Int16
                     Dim acctcopy As Boolean
-                    If wSDBGetDBVerOld(CType(iDBLink, UInt16), filever, ctycode, dbcode, acctcopy) = 0 Then
+                    If wSDBGetDBVerOld(CType(iDBLink, UInt16), filever, ctycode, dbcode, acctcopy) = DBS_SUCCESS Then
                         ' Accepts only a file version of at least 13001, a database code of at
                         ' least 4, and a file that is not an accountant's copy; e.g. version
                         ' 12000 or an accountant's copy closes the database and fails.
@@ -454,7 +454,7 @@ Partial Public Class LorsaNix
 
                     Dim filever, ctycode, dbcode As Int16
                     Dim acctcopy As Boolean
-                    If wSDBGetDBVerNew(CType(iDBLink, UInt16), filever, ctycode, dbcode, acctcopy) = 0 Then
+                    If wSDBGetDBVerNew(CType(iDBLink, UInt16), filever, ctycode, dbcode, acctcopy) = DBS_SUCCESS Then
                         ' Same test as the old branch but with a minimum file version of
                         ' 20001, so a file accepted by the old check can be refused here.
                         If (filever >= 20001 AndAlso dbcode >= 4 AndAlso Not acctcopy) = False Then
