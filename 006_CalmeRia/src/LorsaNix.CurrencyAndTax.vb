@@ -699,7 +699,7 @@ Partial Public Class LorsaNix
 
         ' The first lookup matches the configured name and also requires the accounts payable
         ' account type.
-        drAP = ReadRecord("tAccount", ht, CShort(eAcctTypes.actTypeAccountsPayable))
+        drAP = ReadRecord("tAccount", ht, eAcctTypes.actTypeAccountsPayable)
 
         If Not drAP Is Nothing Then
             Return drAP

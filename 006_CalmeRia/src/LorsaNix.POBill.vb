@@ -753,7 +753,7 @@ Partial Public Class LorsaNix
                     ' which divides home amounts by the rate.
                     SetBufValue("tITLULi", "dAmtInclTx", buf, drPoLines("srcAmount"))
                     SetBufValue("tITLULi", "lTaxCode", buf, CInt(aRec("lTaxCode")))
-                    SetBufValue("tITLULi", "lTaxRev", buf, CInt(iLastTaxCodeRev))
+                    SetBufValue("tITLULi", "lTaxRev", buf, iLastTaxCodeRev)
                     SetBufValue("tITLULi", "dTaxAmt", buf, drPoLines("srcTaxAmount"))
 
                     If Not InsertRecord("tITLULi", buf) Then

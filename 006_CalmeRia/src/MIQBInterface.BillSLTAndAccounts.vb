@@ -443,13 +443,13 @@ Partial Class MIQBInterface
                         subtokens(i) = tokens(i)
                     Next
                     acctInfo = String.Join(":", subtokens)
-                    acctId = CType(tokens(tokens.Length - 1), String)
+                    acctId = tokens(tokens.Length - 1)
                 End If
                 ' The 31-character limit applies to the leaf only. Over-long names are reported in
                 ' a warning box and skipped without adding a request.
                 If acctId.Length > 31 Then
                     Dim lineData(0) As String
-                    lineData(0) = CType(acctId, String)
+                    lineData(0) = acctId
                     MessageBox.Show(ClientGlobals.MIUtils.MessageReplace(cops.rmLocal, "sbmAccountNameTooLong", lineData), "", _
                                     MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Continue For
@@ -504,11 +504,11 @@ Partial Class MIQBInterface
                 subtokens(i) = tokens(i)
             Next
             acctInfo = String.Join(":", subtokens)
-            acctName = CType(tokens(tokens.Length - 1), String)
+            acctName = tokens(tokens.Length - 1)
         End If
         If acctName.Length > 31 Then
             Dim lineData(0) As String
-            lineData(0) = CType(acctName, String)
+            lineData(0) = acctName
             Dim msg As String = ClientGlobals.MIUtils.MessageReplace(rmLocal, "sbmAccountNameTooLong", lineData)
             ' Here an over-long leaf name is recorded in errTable instead of being shown in a box,
             ' and no AccountAdd is appended.
