@@ -289,13 +289,9 @@ Partial Public Class LorsaNix
                     ' id.
                     ReDim myArr(0)
 
-                    Try
-                        ' If AcctId does not parse or the mapping throws, the exception is
-                        ' passed on and the whole batch is rolled back.
-                        myArr(0) = GetSSAAccountId(Integer.Parse(actRow.Item("AcctId")))
-                    Catch ex As Exception
-                        Throw
-                    End Try
+                    ' If AcctId does not parse or the mapping throws, the exception is
+                    ' passed on and the whole batch is rolled back.
+                    myArr(0) = GetSSAAccountId(Integer.Parse(actRow.Item("AcctId")))
                     ' The amount before sign correction is kept for the project allocation, whose
                     ' sign depends only on iFileVer.
                     Dim originalAmount As Decimal = amnt
