@@ -121,7 +121,7 @@ Partial Public Class MIQBInterface
                             incomeAcct = itemNonInvRet.ORSalesPurchase.SalesAndPurchase.IncomeAccountRef.FullName.GetValue
 
                             expenseAcct = itemNonInvRet.ORSalesPurchase.SalesAndPurchase.ExpenseAccountRef.FullName.GetValue
-                        ElseIf orType = 0 Then
+                        ElseIf orType = ENORSalesPurchase.orspSalesOrPurchase Then
                             ' The single account of that shape is kept in expenseAcct and later
                             ' written back as the new item's only account.
                             expenseAcct = itemNonInvRet.ORSalesPurchase.SalesOrPurchase.AccountRef.FullName.GetValue()
@@ -215,7 +215,7 @@ Partial Public Class MIQBInterface
                         nonInvAdd.ORSalesPurchase.SalesAndPurchase.IncomeAccountRef.FullName.SetValue(incomeAcct)
                         nonInvAdd.ORSalesPurchase.SalesAndPurchase.ExpenseAccountRef.FullName.SetValue(expenseAcct)
                         nonInvAdd.ORSalesPurchase.SalesAndPurchase.PurchaseCost.SetValue(Convert.ToDouble(Math.Abs(System.Math.Round(cost, 5))))
-                    ElseIf orType = 0 Then
+                    ElseIf orType = ENORSalesPurchase.orspSalesOrPurchase Then
                         nonInvAdd.ORSalesPurchase.SalesOrPurchase.Desc.SetValue(descr)
                         nonInvAdd.ORSalesPurchase.SalesOrPurchase.AccountRef.FullName.SetValue(expenseAcct)
                         nonInvAdd.ORSalesPurchase.SalesOrPurchase.ORPrice.Price.SetValue(Convert.ToDouble(Math.Abs(System.Math.Round(cost, 5))))
