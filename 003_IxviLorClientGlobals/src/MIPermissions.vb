@@ -43,9 +43,9 @@ Public Class MIPermissions
         AccessCosts = IxviLor.Globals.gPermissions.ShowCosts
     End Enum
 
-    ''' <summary>The licence 008's MIUltraDataGrid.9 checks before showing purchase-order fields.</summary>
+    ''' <summary>The licence 008's MIUltraDataGrid.RestrictedFields checks before showing purchase-order fields.</summary>
     Public Const SOModule As Integer = gLicenseTypes.PurchaseOrders
-    ''' <summary>The option (for CheckEnabledOption) that switches job tracking on; 008's MIUltraDataGrid.9 reads it.</summary>
+    ''' <summary>The option (for CheckEnabledOption) that switches job tracking on; 008's MIUltraDataGrid.RestrictedFields reads it.</summary>
     Public Const SINGLE_JOB_TRACK_CONTROL As String = "jobTrackSw"
 
     ''' <summary>CheckLicense for a licence named by gLicenseKeys (008's WebBrowserCtl).</summary>

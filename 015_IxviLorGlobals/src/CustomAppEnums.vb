@@ -154,8 +154,8 @@ End Enum
 Public Enum gMIXMOPCMode
     PROCESS = 0
     WO_PROCESS = 1
-    gciMIXMOPCDefault = PROCESS ' 018 MI_IAPI.9 (shop operations)
-    Preview = 2 ' no counterpart; 018 MI_IAPI.4 and .7 (check and preview runs)
+    gciMIXMOPCDefault = PROCESS ' 018 MI_IAPI.WorkOrderAndOperationProcessing (shop operations)
+    Preview = 2 ' no counterpart; 018 MI_IAPI.RequirementChecks and .MOAndShopFloor (check and preview runs)
     kiSvcCheck = Preview
 End Enum
 ''' <summary>
@@ -187,8 +187,8 @@ Public Enum gMIXMOPCTypes
     DISPENSE_LABOR = 20
     MO_PURCHASE = 21
     OPERATION_BILL_OF_LADEN = 22
-    deliverToSalesOrder = TRANSFER_TO_SALES ' 018 MI_IAPI.8
-    ' No counterpart; callers: 018 MI_IAPI.8 (types that need the MO completion permission).
+    deliverToSalesOrder = TRANSFER_TO_SALES ' 018 MI_IAPI.TransactionProcessing
+    ' No counterpart; callers: 018 MI_IAPI.TransactionProcessing (types that need the MO completion permission).
     problemRejectMaterial = 23
     preProduceMaterialIssue = 24
     preProduceRejectMaterial = 25
@@ -227,8 +227,8 @@ Public Enum gSLTransTypes
     MoveFromLoc = 41
     RecoverWip = 42
     invAdjust = PIWriteOffStk ' 006 MIQBOInterface.RangeTransfer (quantities taken off stock)
-    gsItemLineRet = ReturnItem ' 006 MIQBInterface.9 (item lines returned from sales)
-    ' Serial/lot history types 018 MI_IAPI.11 reads from MISLTH, by meaning (new and removed pair +32 apart).
+    gsItemLineRet = ReturnItem ' 006 MIQBInterface.SLTInfo (item lines returned from sales)
+    ' Serial/lot history types 018 MI_IAPI.PreviewResults reads from MISLTH, by meaning (new and removed pair +32 apart).
     kTktNewProduced = Assemble
     kTktRmvProduced = Disassemble
     kRcptNewReceipt = ReceiveItem
@@ -242,7 +242,7 @@ Public Enum gSLTransTypes
     kRcptNewConsume = DispenseStk
     kTktNewConsume = DispenseWip
     kRcptExecuteTransfer = MoveToLoc
-    ' No counterpart; callers: 018 MI_IAPI.11 (issue and consume types left as they are, temporary transfers).
+    ' No counterpart; callers: 018 MI_IAPI.PreviewResults (issue and consume types left as they are, temporary transfers).
     kRcptExistConsume = 43
     kRcptNewIssue = 44
     kRcptExistIssue = 45
@@ -405,7 +405,7 @@ Public Enum gLicenseTypes
 End Enum
 
 ''' <summary>
-''' The licence each feature needs, as the gLicenseTypes it stands for (018 MI_IAPI.8).
+''' The licence each feature needs, as the gLicenseTypes it stands for (018 MI_IAPI.TransactionProcessing).
 ''' </summary>
 Public Enum gLicenseFeature
     SalesOrderEntry = gLicenseTypes.ManufacturingOrders

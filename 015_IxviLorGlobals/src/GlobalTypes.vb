@@ -175,7 +175,7 @@ Public Enum gPermissions
 
     CustomizeUI
     Write = MaintainOptions ' 006 MIQBOInterface (saving the options row)
-    performMOAndPTDirectTransfer = StockTransDirect ' 018 MI_IAPI.8 (direct transfers)
+    performMOAndPTDirectTransfer = StockTransDirect ' 018 MI_IAPI.TransactionProcessing (direct transfers)
 End Enum
 
 ''' <summary>

@@ -312,7 +312,7 @@ Public Enum gTransTypes
     gTransTypeXWO = SALES_KIT
     kiWOTransferToSales = gTransTypeXWO
     deliverToSalesOrder = gTransTypeXWO
-    ' No counterpart; callers: 018 MI_IAPI.11 (MILOGH header types) and MI_IAPI.8 (WO permission groups).
+    ' No counterpart; callers: 018 MI_IAPI.PreviewResults (MILOGH header types) and MI_IAPI.TransactionProcessing (WO permission groups).
     kDisassembled = 38
     kTransferConsume = 39
     item_Used_by_NS_WO = 40

@@ -104,7 +104,7 @@ Public Enum gMILOGDTypes
     INC_INV
     DEC_RES
     INC_RES
-    ' No counterpart; callers: 018 MI_IAPI.11 (detail kinds, each issue paired with its receipt) and ItemInfo.
+    ' No counterpart; callers: 018 MI_IAPI.PreviewResults (detail kinds, each issue paired with its receipt) and ItemInfo.
     kMILOGDType_ConsumeIssue = 15
     kMILOGDType_ConsumeReceipt = 16
     kMILOGDType_ReturnIssue = 17

@@ -42,7 +42,7 @@ Public Enum gCustomFieldTypes
     gUrl = 7
     gEmailAddress = 8
     gFileRef = 9
-    ' Other spellings: 008 MIUltraDataGrid.2 (TYPE_*) and MICustomFieldsPanel (the rest).
+    ' Other spellings: 008 MIUltraDataGrid.Context (TYPE_*) and MICustomFieldsPanel (the rest).
     TYPE_MEMO_UNLIMITED = gMultiLineText
     TYPE_JOBDOCS = gFileRef
     text = gText
@@ -55,8 +55,8 @@ Public Enum gCustomFieldTypes
     WebAddress = gUrl
     URI = gEmailAddress
     File = gFileRef
-    gCustFldNoteTypeFull = gMultiLineText ' 018 MI_IAPI.3 (custom field definitions)
-    ' No counterpart; callers: 018 MI_IAPI.3 (fields that keep only a default value).
+    gCustFldNoteTypeFull = gMultiLineText ' 018 MI_IAPI.DashboardAndCustomFields (custom field definitions)
+    ' No counterpart; callers: 018 MI_IAPI.DashboardAndCustomFields (fields that keep only a default value).
     gCustFldCodeType = 10
     gCustFldNoteTypeMini = 11
 End Enum

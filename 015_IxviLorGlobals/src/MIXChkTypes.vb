@@ -175,7 +175,7 @@ Public Enum gMIXCHKDBMode
     gMIXCHKDBModeCompleted = Commit
     AbortDatabaseTXN = Rollback
     gMIXCHKDBModeCancel = Rollback
-    CheckFields = 5 ' no counterpart: 018 MI_IAPI.12 (serial/lot runs that skip the item check)
+    CheckFields = 5 ' no counterpart: 018 MI_IAPI.SerialLotMappingAndPaging (serial/lot runs that skip the item check)
 End Enum
 ''' <summary>
 ''' specifiedQuantity is 0, the icTo levels take 1 to 6, and the sbmTo levels take 7 to 9. There

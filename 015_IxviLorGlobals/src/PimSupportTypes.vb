@@ -140,7 +140,7 @@ Public Enum gGLAcctTypes
     gInventory = InventoryAsset
     gcInventory = InventoryAsset
     ' No counterpart; values by meaning. Callers: 006 MIQBInterface, MIQBOInterface, MISBAInterface,
-    ' MISAEInterface.CompaniesAndAccounts, MISPTInterface.AddSalesOrderAndChecks, LorsaNix.4/.6/.12, MIIntacctInterface.
+    ' MISAEInterface.CompaniesAndAccounts, MISPTInterface.AddSalesOrderAndChecks, LorsaNix.AddLedgerEntriesFromDS/.ReadSalesOrders/.DataAccess, MIIntacctInterface.
     NOT_SET = -1
     NoType = NOT_SET
     None = NOT_SET
@@ -192,8 +192,8 @@ Public Enum gItemType
     itemTypeAssembly = FG_ITEM
     kIATypeAI = FG_ITEM
     Task = NOT_INVENTORIED
-    kItemTypeComponent = RSC_ITEM ' 018 MI_IAPI.11 (resources flagged bHuman)
-    kItemTypeWIP = FG_ITEM ' 018 MI_IAPI.11 (assemblies in WIP)
+    kItemTypeComponent = RSC_ITEM ' 018 MI_IAPI.PreviewResults (resources flagged bHuman)
+    kItemTypeWIP = FG_ITEM ' 018 MI_IAPI.PreviewResults (assemblies in WIP)
 End Enum
 Public Enum gItemTrack
     NONE = 0
@@ -210,7 +210,7 @@ Public Enum gItemTrack
     gItemTrack_Serial = SERIAL
     SERIAL_TFT_REQUIRED = SERIAL
     SERIAL_TFT_BLANK = SERIAL
-    tLoc = 3 ' no counterpart: 018 MI_IAPI.12 (MISLTH rows tracked by location)
+    tLoc = 3 ' no counterpart: 018 MI_IAPI.SerialLotMappingAndPaging (MISLTH rows tracked by location)
 End Enum
 Public Enum gItemStockStatus
     NOMINAL = 0
@@ -256,8 +256,8 @@ Public Enum gAutoBuild
     ALWAYS
     NOTAPPLICABLE = 10
     autoBuild = ALWAYS ' 006 MIProcessSalesOrders (sales transfer override)
-    BUILD_ASK = AS_SET ' 018 MI_IAPI.5 (bulk allocation)
-    BUILD_IF_STOCK = ZERO ' 018 MI_IAPI.5 (reserve and move)
+    BUILD_ASK = AS_SET ' 018 MI_IAPI.ItemTransactions (bulk allocation)
+    BUILD_IF_STOCK = ZERO ' 018 MI_IAPI.ItemTransactions (reserve and move)
 End Enum
 <DescriptionAttribute("ITEM COSTING METHOD ENUMERATION")> _
 Public Enum gCostMethod
@@ -350,7 +350,7 @@ Public Enum gMIPODStatus
     INACTIVE = 0
     OPEN = 1
     CLOSED = 2
-    ReceivedCosted = 3 ' 008 MIUltraDataGrid.5: a received line whose cost is entered
+    ReceivedCosted = 3 ' 008 MIUltraDataGrid.Initialize: a received line whose cost is entered
 End Enum
 ''' <summary>
 ''' Shares 0 to 5 with gMIMOHPrintStatus and adds the sending states 6 to 8, so values above 5
