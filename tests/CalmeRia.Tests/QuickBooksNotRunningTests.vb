@@ -6,7 +6,7 @@ Imports IxviLor.Globals
 Imports Xunit
 
 ''' <summary>The QuickBooks Desktop connector when QuickBooks is not running (its stand-in refuses every session).</summary>
-Public Class QBMendsTests
+Public Class QuickBooksNotRunningTests
 
     Private Shared Function Connector() As MIQBInterface
         Application.CurrentCulture = New CultureInfo("en-US")

@@ -4,7 +4,7 @@ Imports IxviLor.Globals
 Imports Xunit
 
 ''' <summary>Intacct's per-org settings and Simply's record encoding, which need no accounting system.</summary>
-Public Class IntacctMendsTests
+Public Class SettingsAndRecordEncodingTests
     Implements IDisposable
 
     Private ReadOnly _config As String = IO.Path.GetTempFileName()

@@ -1,7 +1,7 @@
 Imports Xunit
 
-''' <summary>Mends in 006's QuickBooks Online and Sage 50 (Simply) code that a run without either can show.</summary>
-Public Class QBOMiscMendsTests
+''' <summary>006's Simply (Sage 50) record fields, which a run without Simply can show.</summary>
+Public Class SimplyRecordTests
 
     <Fact>
     Public Sub SimplyRecordFieldKeepsADecimalWrittenToAnIntegerField()

@@ -5,7 +5,7 @@ Imports Xunit
 ''' <summary>
 ''' MIPO lists the detail MIPOD, and both name a lookup table, MIGONE, that has no definition.
 ''' </summary>
-Public Class SourceComponentMendsTests
+Public Class SourceComponentDefinitionsTests
     Implements IDisposable
 
     Private ReadOnly _tableDefs As String = Path.GetTempFileName()
