@@ -149,14 +149,14 @@ Public Class FilterExpression
     Public Function AddFilter(ByVal other As FilterExpression, Optional ByVal op As LogicalOperators = LogicalOperators.And) As FilterExpression
         Dim and_ As XElement = XElement.Parse($"<{op.GetStringValue()}></{op.GetStringValue()}>")
 
-        ' Takes the first and group in document order, else the first or group, else the first
-        ' node inside the root's first child; only one element is taken from each filter.
+        ' Takes the first and group in document order, else the first or group, else every
+        ' expression at the root.
         If Me.Xml.Descendants("and").ElementAtOrDefault(0) IsNot Nothing Then
             and_.Add(Me.Xml.Descendants("and").ElementAtOrDefault(0))
         Else
             and_.Add(If(Me.Xml.Descendants("or").ElementAtOrDefault(0) IsNot Nothing,
                         Me.Xml.Descendants("or").ElementAtOrDefault(0),
-                        CType(Me.Xml.FirstNode, XContainer).FirstNode))
+                        CObj(Me.Xml.Nodes())))
         End If
 
         If other.Xml.Descendants("and").ElementAtOrDefault(0) IsNot Nothing Then
@@ -164,7 +164,7 @@ Public Class FilterExpression
         Else
             and_.Add(If(other.Xml.Descendants("or").ElementAtOrDefault(0) IsNot Nothing,
                         other.Xml.Descendants("or").ElementAtOrDefault(0),
-                        CType(other.Xml.FirstNode, XContainer).FirstNode))
+                        CObj(other.Xml.Nodes())))
         End If
 
         ' The new root holds just the combined group, which replaces this filter's previous root
