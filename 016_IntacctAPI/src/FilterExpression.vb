@@ -149,21 +149,21 @@ Public Class FilterExpression
     Public Function AddFilter(ByVal other As FilterExpression, Optional ByVal op As LogicalOperators = LogicalOperators.And) As FilterExpression
         Dim and_ As XElement = XElement.Parse($"<{op.GetStringValue()}></{op.GetStringValue()}>")
 
-        ' Takes the first and group in document order, else the first or group, else every
-        ' expression at the root.
-        If Me.Xml.Descendants("and").ElementAtOrDefault(0) IsNot Nothing Then
-            and_.Add(Me.Xml.Descendants("and").ElementAtOrDefault(0))
+        ' Takes the and group at the root, else the or group at the root, else every expression
+        ' at the root.
+        If Me.Xml.Elements("and").ElementAtOrDefault(0) IsNot Nothing Then
+            and_.Add(Me.Xml.Elements("and").ElementAtOrDefault(0))
         Else
-            and_.Add(If(Me.Xml.Descendants("or").ElementAtOrDefault(0) IsNot Nothing,
-                        Me.Xml.Descendants("or").ElementAtOrDefault(0),
+            and_.Add(If(Me.Xml.Elements("or").ElementAtOrDefault(0) IsNot Nothing,
+                        Me.Xml.Elements("or").ElementAtOrDefault(0),
                         CObj(Me.Xml.Nodes())))
         End If
 
-        If other.Xml.Descendants("and").ElementAtOrDefault(0) IsNot Nothing Then
-            and_.Add(other.Xml.Descendants("and").ElementAtOrDefault(0))
+        If other.Xml.Elements("and").ElementAtOrDefault(0) IsNot Nothing Then
+            and_.Add(other.Xml.Elements("and").ElementAtOrDefault(0))
         Else
-            and_.Add(If(other.Xml.Descendants("or").ElementAtOrDefault(0) IsNot Nothing,
-                        other.Xml.Descendants("or").ElementAtOrDefault(0),
+            and_.Add(If(other.Xml.Elements("or").ElementAtOrDefault(0) IsNot Nothing,
+                        other.Xml.Elements("or").ElementAtOrDefault(0),
                         CObj(other.Xml.Nodes())))
         End If
 

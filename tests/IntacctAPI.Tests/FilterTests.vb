@@ -17,4 +17,16 @@ Public Class FilterTests
                      "<greaterthan><field>C</field><value>3</value></greaterthan><lessthan><field>D</field><value>4</value></lessthan></or></filter>",
                      filter.Xml.ToString(SaveOptions.DisableFormatting))
     End Sub
+
+    <Fact>
+    Public Sub AddFilterKeepsTheOuterGroupOfANestedFilter()
+        Dim filter = New FilterExpression().BeginLogical(FilterExpression.LogicalOperators.Or).BeginLogical(FilterExpression.LogicalOperators.And).
+            AddExpression("A", FilterExpression.ExpressionOperators.EQ, "1").AddExpression("B", FilterExpression.ExpressionOperators.EQ, "2").EndLogical().
+            AddExpression("C", FilterExpression.ExpressionOperators.EQ, "3").EndLogical()
+        filter.AddFilter(New FilterExpression().AddExpression("D", FilterExpression.ExpressionOperators.EQ, "4"))
+
+        Assert.Equal("<filter><and><or><and><equalto><field>A</field><value>1</value></equalto><equalto><field>B</field><value>2</value></equalto></and>" &
+                     "<equalto><field>C</field><value>3</value></equalto></or><equalto><field>D</field><value>4</value></equalto></and></filter>",
+                     filter.Xml.ToString(SaveOptions.DisableFormatting))
+    End Sub
 End Class
