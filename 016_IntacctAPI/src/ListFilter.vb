@@ -129,17 +129,16 @@ Public Class ListFilter
 
 	''' <summary>
 	''' Combines this filter with another under a new logical group using op. Each side contributes
-	''' its first logical element, which is its outermost group, or its first expression if it has
-	''' no group. A side with several ungrouped expressions contributes only the first. Reading
-	''' Me.Xml and other.Xml also validates both filters first.
+	''' its first logical element, which is its outermost group, or all its expressions if it has
+	''' no group. Reading Me.Xml and other.Xml also validates both filters first.
 	''' </summary>
 	Public Function AddFilter(ByVal other As ListFilter, Optional ByVal op As LogicalOperators = LogicalOperators.And) As ListFilter
 
 		Dim newFilter As XElement =
 			<filter>
 				<logical logical_operator=<%= op.GetStringValue() %>>
-					<%= If(Me.Xml.Descendants("logical").ElementAtOrDefault(0) IsNot Nothing, Me.Xml.Descendants("logical").ElementAtOrDefault(0), Me.Xml.Descendants("expression").ElementAtOrDefault(0)) %>
-					<%= If(other.Xml.Descendants("logical").ElementAtOrDefault(0) IsNot Nothing, other.Xml.Descendants("logical").ElementAtOrDefault(0), other.Xml.Descendants("expression").ElementAtOrDefault(0)) %>
+					<%= If(Me.Xml.Descendants("logical").ElementAtOrDefault(0) IsNot Nothing, Me.Xml.Descendants("logical").ElementAtOrDefault(0), Me.Xml.Elements("expression")) %>
+					<%= If(other.Xml.Descendants("logical").ElementAtOrDefault(0) IsNot Nothing, other.Xml.Descendants("logical").ElementAtOrDefault(0), other.Xml.Elements("expression")) %>
 				</logical>
 			</filter>
 

@@ -29,4 +29,12 @@ Public Class FilterTests
                      "<equalto><field>C</field><value>3</value></equalto></or><equalto><field>D</field><value>4</value></equalto></and></filter>",
                      filter.Xml.ToString(SaveOptions.DisableFormatting))
     End Sub
+
+    <Fact>
+    Public Sub ListAddFilterKeepsEveryExpressionOfBothFilters()
+        Dim filter = New ListFilter().AddExpression("billno", ListFilter.ExpressionOperators.EQ, "B1").AddExpression("vendorid", ListFilter.ExpressionOperators.EQ, "V1")
+        filter.AddFilter(New ListFilter().AddExpression("state", ListFilter.ExpressionOperators.NE, "Closed").AddExpression("total", ListFilter.ExpressionOperators.GT, "0"))
+
+        Assert.Equal({"billno", "vendorid", "state", "total"}, filter.Xml.<logical>.<expression>.<field>.Select(Function(f) f.Value))
+    End Sub
 End Class
