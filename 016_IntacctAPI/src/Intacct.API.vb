@@ -248,16 +248,17 @@ Public MustInherit Class IntacctResponseBase
 
     ''' <summary>
     ''' Value on an element sequence reads the first matching child; in VB a missing child gives
-    ''' Nothing, not the empty string these fields start with.
+    ''' Nothing, so a missing description, description2 or correction is kept as the empty string
+    ''' these fields start with.
     ''' </summary>
     Protected Overridable Function ParseError(ByVal controlID As String, ByVal errorNode As XElement) As ErrorInfo
         Dim result As New ErrorInfo
         result.ControlID = controlID
         result.Number = errorNode.Elements("errorno").Value
-        result.Description = errorNode.Elements("description").Value
-        result.DescriptionDetail = errorNode.Elements("description2").Value
+        result.Description = If(errorNode.Elements("description").Value, "")
+        result.DescriptionDetail = If(errorNode.Elements("description2").Value, "")
         result.Source = errorNode.Elements("source").Value
-        result.Correction = errorNode.Elements("correction").Value
+        result.Correction = If(errorNode.Elements("correction").Value, "")
         Return result
     End Function
 

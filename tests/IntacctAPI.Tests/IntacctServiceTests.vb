@@ -188,6 +188,24 @@ Public Class IntacctServiceTests
     End Sub
 
     <Fact>
+    Public Sub ErrorsLackingAPartAreStillRead()
+        Dim func As New CreateVendor(New Vendor With {.Id = "V1"})
+        Dim reply = GatewayReply(
+            <result><status>failure</status><controlid><%= func.GetControlID() %></controlid>
+                <errormessage><error><errorno>BL01</errorno><description>Bad field</description></error>
+                    <error><errorno>BL02</errorno><description2>Name is required</description2></error></errormessage>
+            </result>)
+        Assert.Equal("Bad field." & vbCrLf & "Name is required." & vbCrLf, CType(_service.GetResult(Of CreateObjectResponse)(reply, func), CreateObjectResponse).GetErrorString())
+
+        Dim expired = XDocument.Parse(
+            <response><control><status>success</status><controlid>ctl</controlid></control>
+                <operation><authentication><status>failure</status></authentication>
+                    <errormessage><error><errorno>XL03000006</errorno><description2>Invalid session</description2></error></errormessage>
+                </operation></response>.ToString())
+        Assert.Throws(Of InvalidSessionException)(Sub() Call New APITransactionResponse().Parse(expired, ""))
+    End Sub
+
+    <Fact>
     Public Sub ExpiredSessionAndUnknownControlIdAreRaised()
         Dim func As New GetLocationList()
         Dim expired = XDocument.Parse(
