@@ -42,7 +42,7 @@ Public Class ReadItemsByNameResponse
 				Select Case costMethod
 					Case Item.CostMethods.Standard
 						costElement = xitem.Elements("STANDARD_COST").ElementAtOrDefault(0)
-					Case Item.CostMethods.LIFO
+					Case Item.CostMethods.Average
 						costElement = xitem.Elements("AVERAGE_COST").ElementAtOrDefault(0)
 				End Select
 				' Unparsable cost text leaves cost at 0, since TryParse writes 0 when it fails.

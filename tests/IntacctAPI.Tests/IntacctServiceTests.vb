@@ -149,6 +149,18 @@ Public Class IntacctServiceTests
     End Sub
 
     <Fact>
+    Public Sub ItemsTakeTheCostOfTheirCostMethod()
+        Dim byName As New ReadItemsByName({"A", "L"})
+        Dim byQuery As New ReadObjectByQuery("ITEM", "", "ITEMID")
+        Dim rows = {<ITEM><ITEMID>A</ITEMID><COST_METHOD>Average</COST_METHOD><STANDARD_COST>9</STANDARD_COST><AVERAGE_COST>2.5</AVERAGE_COST></ITEM>,
+                    <ITEM><ITEMID>L</ITEMID><COST_METHOD>LIFO</COST_METHOD><STANDARD_COST>9</STANDARD_COST><AVERAGE_COST>2.5</AVERAGE_COST></ITEM>}
+        Dim reply = GatewayReply(Result(byName, <data count="2"><%= rows %></data>), Result(byQuery, <data count="2"><%= rows %></data>))
+
+        Dim expected = {"A:Average:2.5", "L:LIFO:0"}
+        Assert.Equal(expected, CType(_service.GetResult(Of ReadItemsByNameResponse)(reply, byName), ReadItemsByNameResponse).ItemsList.Select(Function(i) $"{i.ID}:{i.CostMethod}:{i.Cost.ToString(CultureInfo.InvariantCulture)}"))
+    End Sub
+
+    <Fact>
     Public Sub ItemListIsReadWithAPeriodWhateverTheCulture()
         Dim saved = Thread.CurrentThread.CurrentCulture
         Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
