@@ -46,7 +46,7 @@ Public Class ReadItemsByQueryResponse
 				Select Case costMethod
 					Case Item.CostMethods.Standard
 						costElement = xitem.Elements("STANDARD_COST").ElementAtOrDefault(0)
-					Case Item.CostMethods.LIFO
+					Case Item.CostMethods.Average
 						costElement = xitem.Elements("AVERAGE_COST").ElementAtOrDefault(0)
 				End Select
 				If costElement IsNot Nothing Then Decimal.TryParse(costElement.Value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, cost)

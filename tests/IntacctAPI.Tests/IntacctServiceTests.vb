@@ -158,6 +158,7 @@ Public Class IntacctServiceTests
 
         Dim expected = {"A:Average:2.5", "L:LIFO:0"}
         Assert.Equal(expected, CType(_service.GetResult(Of ReadItemsByNameResponse)(reply, byName), ReadItemsByNameResponse).ItemsList.Select(Function(i) $"{i.ID}:{i.CostMethod}:{i.Cost.ToString(CultureInfo.InvariantCulture)}"))
+        Assert.Equal(expected, CType(_service.GetResult(Of ReadItemsByQueryResponse)(reply, byQuery), ReadItemsByQueryResponse).Items.Select(Function(i) $"{i.ID}:{i.CostMethod}:{i.Cost.ToString(CultureInfo.InvariantCulture)}"))
     End Sub
 
     <Fact>
