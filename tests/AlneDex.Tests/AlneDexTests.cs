@@ -13,6 +13,7 @@ using System.Threading;
 using System.Threading.Tasks;
 using System.Xml.Serialization;
 using AlneDex.Models;
+using AlneDex.Models.Query;
 using DordeDex;
 using IxviLor.Globals;
 using Microsoft.Owin.Hosting;
@@ -150,6 +151,23 @@ namespace AlneDex.Tests
                 Assert.Equal(HttpStatusCode.OK, removed.StatusCode);
             }
             printer.Stop();
+        }
+    }
+
+    public class QueryFilterTests
+    {
+        private static string BuildFilter(params SubQuery[] filters)
+        {
+            return (string)typeof(AlneDex.Controllers.BaseMMController).GetMethod("BuildFilter", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { filters });
+        }
+
+        [Fact]
+        public void AnInFilterQuotesEachValueOfTheList()
+        {
+            Assert.Equal("itemId IN ('A100','B200')", BuildFilter(new SubQuery { Field = "itemId", SearchType = SearchType.IN, SearchString = "A100,B200" }));
+            Assert.Equal("descr IN ('O''NEIL','SMITH')", BuildFilter(new SubQuery { Field = "descr", SearchType = SearchType.IN, SearchString = "O'NEIL,SMITH" }));
+            // The list as a quoted, bracketed list still reads as the same values.
+            Assert.Equal("descr IN ('O''NEIL','A, B')", BuildFilter(new SubQuery { Field = "descr", SearchType = SearchType.IN, SearchString = "('O''NEIL', 'A, B')" }));
         }
     }
 

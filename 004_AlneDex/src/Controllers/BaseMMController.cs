@@ -6,6 +6,7 @@ using System.Dynamic;
 using System.Linq;
 using System.Net;
 using System.Net.Http;
+using System.Text.RegularExpressions;
 using System.Web.Http;
 
 using Toolkit;
@@ -1071,7 +1072,7 @@ namespace AlneDex.Controllers {
                             filter = filter + "<='" + EscapeFilterValue(f.SearchString) + "'";
                             break;
                         case SearchType.IN:
-                            filter = filter + " IN " + f.SearchString;
+                            filter = filter + " IN ('" + string.Join("','", InFilterValues(f.SearchString).Select(EscapeFilterValue)) + "')";
                             break;
                     }
                 }
@@ -1081,6 +1082,19 @@ namespace AlneDex.Controllers {
 
         private static string EscapeFilterValue(string value) {
             return value?.Replace("'", "''");
+        }
+
+        /// <summary>
+        /// The values of an IN list, written bare (A,B) or as a quoted, bracketed list ('A', 'B'),
+        /// where a quoted value reads as its literal.
+        /// </summary>
+        private static IEnumerable<string> InFilterValues(string list) {
+            list = list?.Trim() ?? "";
+            if (list.Length > 1 && list.StartsWith("(") && list.EndsWith(")")) list = list.Substring(1, list.Length - 2);
+            foreach (Match m in Regex.Matches(list, @"\s*'(?:[^']|'')*'\s*|[^,]+")) {
+                var value = m.Value.Trim();
+                yield return value.Length > 1 && value.StartsWith("'") && value.EndsWith("'") ? value.Substring(1, value.Length - 2).Replace("''", "'") : value;
+            }
         }
 
         private List<DomainErrorModel> CreateErrorList(DataTable errorTable) {
