@@ -75,13 +75,13 @@ namespace AlneDex.Controllers
 
 			if (session_ != null)
 			{
-				// WoID and BinNo are uppercased, and null values pass through unchanged. The
+				// WoID, ItemNo and BinNo are uppercased, and null values pass through unchanged. The
 				// serial/lot list is forwarded as received.
 				APISession.APIResult result = session_.ScrapWorkOrderComponent(
 					data.WoID?.ToUpper(),
 					data.WoLine,
 					data.OperationName,
-					data.ItemNo,
+					data.ItemNo?.ToUpper(),
 					data.Reverse ? -data.Quantity : data.Quantity,
 					data.TransactionDate,
 					data.Comment,
