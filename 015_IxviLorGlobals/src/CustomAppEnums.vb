@@ -69,8 +69,8 @@ Public Enum gAcctModules
     acctMSNavision = 13 ' no counterpart: 006 MiAccountingItemFinder (display conversion)
     acctNetSuite = 14 ' no counterpart: 006 MiAccountingItemFinder (display conversion)
     SO_Cloud = 15 ' no counterpart: 018 MI_IAPI (licence list, integration module)
-    ' No counterpart: 004 StartMOControllers (dtcc*), TransferItemToSalesController (AX7),
-    ' TransferWorkOrderToSalesController (WMS, WCS).
+    ' No counterpart: 004 StartMOControllers (dtcc*), TransferItemToSalesController and
+    ' TransferWorkOrderToSalesController (AX7); WMS and WCS are read nowhere.
     dtccSoftware = 16
     dtccSageCRE = 17
     AX7Integration = 18

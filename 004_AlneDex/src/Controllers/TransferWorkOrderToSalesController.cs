@@ -2,7 +2,7 @@
  * Validates and performs the transfer of a work order line's production to sales. Transfer first
  * confirms, through two one-row queries, that the work order exists and is not in status "2"
  * (rejected as closed) and that the requested line exists; otherwise it returns BadRequest at
- * once. It then routes the transaction by the session's accounting interface. For WMS or WCS,
+ * once. It then routes the transaction by the session's accounting interface. For AX7,
  * TransferToSales receives a message definition and sets status, message and bin details through
  * out parameters. Otherwise the session is called directly. Unlike the other endpoints, both here
  * treat any result other than Invalid as success.
@@ -128,7 +128,7 @@ namespace AlneDex.Controllers
                 }
 
                 // The interfaces are listed in an array and tested with Enumerable.Contains.
-                if (System.Linq.Enumerable.Contains(new gAcctModules[] { gAcctModules.WMS, gAcctModules.WCS }, api.AccountingInterface()))
+                if (System.Linq.Enumerable.Contains(new gAcctModules[] { gAcctModules.AX7Integration, gAcctModules.DynamicsAX7 }, api.AccountingInterface()))
                 {
                     // The out parameters replace status, message and bin list outright, so
                     // BuildBinSLTResponse is not called on this path.
