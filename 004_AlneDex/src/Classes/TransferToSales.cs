@@ -27,10 +27,10 @@ namespace AlneDex.Classes
                 System.Threading.Monitor.Enter(transferLock, ref lockTaken);
 
                 string queueLabelTemplate = "IxviLor {0} Queue for integration between desktop accounting and IxviLor Manufacturing EXT";
-                requestQueue = getMessageQueue(@".\Private$\IxviLorRequest" ,string.Format(queueLabelTemplate, "Request"));
+                requestQueue = getMessageQueue(@".\Private$\IxviLorRequest" ,string.Format(queueLabelTemplate, "Request"), MessageQueueAccessRights.ReceiveMessage);
                 requestQueue.Formatter = new XmlMessageFormatter(new Type[] { typeof(SalesTransferTransactionDefinitionMSMQ) });
 
-                responseQueue = getMessageQueue(@".\Private$\IxviLorResponse" ,string.Format(queueLabelTemplate, "Response"));
+                responseQueue = getMessageQueue(@".\Private$\IxviLorResponse" ,string.Format(queueLabelTemplate, "Response"), MessageQueueAccessRights.WriteMessage);
                 responseQueue.Formatter = new XmlMessageFormatter(new Type[] { typeof(MMResponse) });
 
                 TimeSpan waitTime = new TimeSpan(0, 0, 90);
@@ -71,7 +71,12 @@ namespace AlneDex.Classes
 
         }
 
-        private static MessageQueue getMessageQueue(string messagePath, string queueLabel)
+        /// <summary>
+        /// A queue created here stays its creator's; every other account, the connector's
+        /// (MMWebAppConnector) among them, may only look it up and, as connectorRights say, take
+        /// requests from it or put replies on it.
+        /// </summary>
+        private static MessageQueue getMessageQueue(string messagePath, string queueLabel, MessageQueueAccessRights connectorRights)
         {
             MessageQueue queue;
             if (MessageQueue.Exists(messagePath))
@@ -82,7 +87,7 @@ namespace AlneDex.Classes
             else
             {
                 queue = MessageQueue.Create(messagePath);
-                queue.SetPermissions("Everyone", MessageQueueAccessRights.FullControl, AccessControlEntryType.Set);
+                queue.SetPermissions("Everyone", MessageQueueAccessRights.GetQueueProperties | connectorRights, AccessControlEntryType.Set);
                 queue.Label = queueLabel;
             }
 
