@@ -260,11 +260,13 @@ Public Class WebBrowserCtl
     Private Sub WebBrowser1_NewWindow(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles WebBrowser1.NewWindow
         ' Prevent window from opening
         e.Cancel = True
+        Me.bCancel = False
     End Sub
 
     Private Sub WebBrowser2_NewWindow(ByVal sender As System.Object, ByVal e As CancelEventArgs) Handles WebBrowser2.NewWindow
         ' Prevent window from opening
         e.Cancel = True
+        Me.bCancel = False
     End Sub
 
     Private Sub UltraButton1_Click(sender As System.Object, e As System.EventArgs) Handles UltraButton1.Click
