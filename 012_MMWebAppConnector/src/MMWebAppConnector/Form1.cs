@@ -546,9 +546,9 @@ namespace MMWebAppConnector
                     {
                         // Ignore optional ("-autoStart") parameter - located at the end of the key's value
                         int optionalParamLocation = keyvalue.LastIndexOf("-autoStart");
-                        // The stored value is the executable path followed by " -autoStart", so
-                        // cutting at that suffix and the space before it leaves the path to check.
-                        keyvalue = keyvalue.Substring(0, optionalParamLocation).Trim();
+                        // The stored value is the quoted executable path followed by " -autoStart",
+                        // so cutting at that suffix, the space and the quotes leaves the path to check.
+                        keyvalue = keyvalue.Substring(0, optionalParamLocation).Trim().Trim('"');
                         // Reported as enabled only if the registered executable still exists, so a
                         // moved or removed install shows as off; any error also leaves it false.
                         enabled = File.Exists(keyvalue);    // Check if the application still exists in the same location as the registry key
@@ -574,8 +574,9 @@ namespace MMWebAppConnector
                 {
                     if (checkbox.Checked)   // Choose to launch at login
                     {
-                        // Appended so a launch at login can be told apart from a manual start.
-                        thisApp += " -autoStart"; // Add optional param to tell the app that it's an automated startup at login
+                        // Quoted, so a path with spaces names one program; -autoStart is appended
+                        // so a launch at login can be told apart from a manual start.
+                        thisApp = "\"" + thisApp + "\" -autoStart"; // Add optional param to tell the app that it's an automated startup at login
                         Registry.SetValue(@"HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run", "MMWebAppConnector", thisApp); // This key is for the current user
                     }
                     else    // Choose not to launch at login
