@@ -351,8 +351,20 @@ namespace MMWebAppConnector
                                         {
                                         }
                                     }
-                                    catch (Exception)
+                                    catch (Exception ex)
                                     {
+                                        // A transfer or reply-building step that throws is logged and answered
+                                        // with the status and result reached so far, so the caller is not
+                                        // left waiting.
+                                        appendLineToLog(ex.Message);
+                                        if (MessageQueue.Exists(@".\Private$\IxviLorResponse"))
+                                        {
+                                            using (MessageQueue oMq = new MessageQueue(@".\Private$\IxviLorResponse"))
+                                            {
+                                                oMq.Send(new System.Messaging.Message(new AlneDex.Models.MMResponse(httpStatus, jobResult, new List<AlneDex.Models.SerializableExpandoObject>()))
+                                                    { Label = "Sales Transfer Response", TimeToBeReceived = new TimeSpan(0, 0, 90) });
+                                            }
+                                        }
                                     }
                                     finally
                                     {
