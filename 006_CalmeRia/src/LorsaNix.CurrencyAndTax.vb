@@ -707,15 +707,12 @@ Partial Public Class LorsaNix
 
         '' Check for the id number based upon the SSA Account number
         Dim arKey(0) As Integer
-        ' The fallback fetches the account whose id GetSSAAccountId gives for 2100. It is accepted
-        ' only if its name matches the configured one, so every path returns an account with that
-        ' name.
+        ' The fallback fetches the default accounts payable account, whose id GetSSAAccountId gives
+        ' for 2100, whatever its name.
         arKey(0) = GetSSAAccountId(2100)
         drAP = ReadRecord("tAccount", arKey)
         If Not drAP Is Nothing Then
-            If drAP("sName") = sAcctName Then
-                Return drAP
-            End If
+            Return drAP
         End If
 
         '' Search all accounts for the account indicated in MLM
