@@ -582,18 +582,18 @@ Partial Public Class LorsaNix
             SetBufValue(tableName, "lCurrncyId", pRecord, currencyId)
             SetBufValue(tableName, "lCompId", pRecord, 1)
             SetBufValue(tableName, "lTaxCode", pRecord, txGroup)
-            ' Each contact field is set only when it is not empty, so empty supplier values leave
-            ' the cleared buffer bytes in place.
-            If row("adr1").length > 0 Then SetBufValue(tableName, "sStreet1", pRecord, row("adr1"))                               ' Address 1 - 2 Fields Needed 30 Chars Each
-            If row("adr2").length > 0 Then SetBufValue(tableName, "sStreet2", pRecord, row("adr2"))                        ' Address 2
-            If row("city").length > 0 Then SetBufValue(tableName, "sCity", pRecord, row("city"))
-            If row("state").length > 0 Then SetBufValue(tableName, "sProvState", pRecord, row("state"))   ' State
-            If row("zip").length > 0 Then SetBufValue(tableName, "sPostalZip", pRecord, row("zip"))      ' Zip
-            If row("country").length > 0 Then SetBufValue(tableName, "sCountry", pRecord, row("country"))
-            If row("phone").length > 0 Then SetBufValue(tableName, "sPhone1", pRecord, row("phone"))
-            If row("fax").length > 0 Then SetBufValue(tableName, "sFax", pRecord, row("fax"))
-            If row("contact").length > 0 Then SetBufValue(tableName, "sCntcName", pRecord, row("contact"))
-            If row("email1").length > 0 Then SetBufValue(tableName, "sEmail", pRecord, row("email1"))
+            ' Each contact field is set only when it is neither null nor empty, so such supplier
+            ' values leave the cleared buffer bytes in place.
+            If Not IsDBNull(row("adr1")) AndAlso row("adr1").length > 0 Then SetBufValue(tableName, "sStreet1", pRecord, row("adr1"))                               ' Address 1 - 2 Fields Needed 30 Chars Each
+            If Not IsDBNull(row("adr2")) AndAlso row("adr2").length > 0 Then SetBufValue(tableName, "sStreet2", pRecord, row("adr2"))                        ' Address 2
+            If Not IsDBNull(row("city")) AndAlso row("city").length > 0 Then SetBufValue(tableName, "sCity", pRecord, row("city"))
+            If Not IsDBNull(row("state")) AndAlso row("state").length > 0 Then SetBufValue(tableName, "sProvState", pRecord, row("state"))   ' State
+            If Not IsDBNull(row("zip")) AndAlso row("zip").length > 0 Then SetBufValue(tableName, "sPostalZip", pRecord, row("zip"))      ' Zip
+            If Not IsDBNull(row("country")) AndAlso row("country").length > 0 Then SetBufValue(tableName, "sCountry", pRecord, row("country"))
+            If Not IsDBNull(row("phone")) AndAlso row("phone").length > 0 Then SetBufValue(tableName, "sPhone1", pRecord, row("phone"))
+            If Not IsDBNull(row("fax")) AndAlso row("fax").length > 0 Then SetBufValue(tableName, "sFax", pRecord, row("fax"))
+            If Not IsDBNull(row("contact")) AndAlso row("contact").length > 0 Then SetBufValue(tableName, "sCntcName", pRecord, row("contact"))
+            If Not IsDBNull(row("email1")) AndAlso row("email1").length > 0 Then SetBufValue(tableName, "sEmail", pRecord, row("email1"))
             If Not InsertRecord(tableName, pRecord) Then
                 wSDBTransRollback(iDBLink)
                 Return
