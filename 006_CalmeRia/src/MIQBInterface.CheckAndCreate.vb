@@ -431,54 +431,54 @@ Partial Public Class MIQBInterface
                 vendorAddRq.CompanyName.SetValue(row.Item("name"))
             End If
 
-            ' Each field is set only when it is non-empty and is cut to its own length: 40 for
-            ' address lines and contact, 30 for city and country, 20 for state, phone and fax, and
-            ' 13 for the postal code. Email is sent uncut.
-            If row("adr1").length > 0 Then
+            ' Each field is set only when it is neither null nor empty and is cut to its own length:
+            ' 40 for address lines and contact, 30 for city and country, 20 for state, phone and fax,
+            ' and 13 for the postal code. Email is sent uncut.
+            If Not IsDBNull(row("adr1")) AndAlso row("adr1").length > 0 Then
                 vendorAddRq.VendorAddress.Addr1.SetValue(Truncate(row("adr1"), 40))
             End If
 
-            If row("adr2").length > 0 Then
+            If Not IsDBNull(row("adr2")) AndAlso row("adr2").length > 0 Then
                 vendorAddRq.VendorAddress.Addr2.SetValue(Truncate(row("adr2"), 40))
             End If
 
-            If row("adr3").length > 0 Then
+            If Not IsDBNull(row("adr3")) AndAlso row("adr3").length > 0 Then
                 vendorAddRq.VendorAddress.Addr3.SetValue(Truncate(row("adr3"), 40))
             End If
 
-            If row("adr4").length > 0 Then
+            If Not IsDBNull(row("adr4")) AndAlso row("adr4").length > 0 Then
                 vendorAddRq.VendorAddress.Addr4.SetValue(Truncate(row("adr4"), 40))
             End If
 
-            If row("city").length > 0 Then
+            If Not IsDBNull(row("city")) AndAlso row("city").length > 0 Then
                 vendorAddRq.VendorAddress.City.SetValue(Truncate(row("city"), 30))
             End If
 
-            If row("state").length > 0 Then
+            If Not IsDBNull(row("state")) AndAlso row("state").length > 0 Then
                 vendorAddRq.VendorAddress.State.SetValue(Truncate(row("state"), 20))
             End If
 
-            If row("zip").length > 0 Then
+            If Not IsDBNull(row("zip")) AndAlso row("zip").length > 0 Then
                 vendorAddRq.VendorAddress.PostalCode.SetValue(Truncate(row("zip"), 13))
             End If
 
-            If row("country").length > 0 Then
+            If Not IsDBNull(row("country")) AndAlso row("country").length > 0 Then
                 vendorAddRq.VendorAddress.Country.SetValue(Truncate(row("country"), 30))
             End If
 
-            If row("phone").length > 0 Then
+            If Not IsDBNull(row("phone")) AndAlso row("phone").length > 0 Then
                 vendorAddRq.Phone.SetValue(Truncate(row("phone"), 20))
             End If
 
-            If row("fax").length > 0 Then
+            If Not IsDBNull(row("fax")) AndAlso row("fax").length > 0 Then
                 vendorAddRq.Fax.SetValue(Truncate(row("fax"), 20))
             End If
 
-            If row("contact").length > 0 Then
+            If Not IsDBNull(row("contact")) AndAlso row("contact").length > 0 Then
                 vendorAddRq.Contact.SetValue(Truncate(row("contact"), 40))
             End If
 
-            If row("email1").length > 0 Then
+            If Not IsDBNull(row("email1")) AndAlso row("email1").length > 0 Then
                 vendorAddRq.Email.SetValue(row("email1"))
             End If
 
