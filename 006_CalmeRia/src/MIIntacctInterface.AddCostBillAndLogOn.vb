@@ -26,7 +26,7 @@ Partial Public Class MIIntacctInterface
             If amount > 0 Then
                 RaiseEvent ConnectionStatusChange(MIUtils.MessageReplace(rmLocal, "creatingPOAddCostBill", billRefId), 0)
 
-                If POBillCanBeCreated(billRefId, vendorName) Then
+                If POBillCanBeCreated(billRefId, GetVendor(vendorName)?.Id) Then
                     Dim vendor As Vendor = GetVendor(vendorName)
                     If vendor IsNot Nothing Then
                         ' A missing supplier terms value becomes an empty name. The service is

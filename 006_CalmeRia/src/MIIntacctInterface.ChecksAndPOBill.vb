@@ -305,7 +305,7 @@ Partial Public Class MIIntacctInterface
             ' bill and adds no error row.
             If Not IsLoggedOn Then LogOn(False, False)
 
-            If POBillCanBeCreated(billRefId, vendorName) Then
+            If POBillCanBeCreated(billRefId, GetVendor(vendorName)?.Id) Then
                 If IsLoggedOn Then
                     If billRefId.Length > 0 Then
                         Dim vendor As IntacctAPI.Vendor = GetVendor(vendorName)
