@@ -181,19 +181,19 @@ Partial Public Class MIIntacctInterface
             Dim vendor As New Vendor With {
                 .Id = suplId,
                 .Name = suplRow("name"),
-                .Address1 = suplRow("adr1"),
-                .Address2 = suplRow("adr2"),
-                .City = suplRow("city"),
-                .State = suplRow("state"),
-                .Zip = suplRow("zip"),
-                .Country = suplRow("country"),
-                .Phone = suplRow("phone"),
-                .Email1 = suplRow("email1"),
-                .Email2 = suplRow("email2"),
-                .Website = suplRow("website"),
-                .Fax = suplRow("fax"),
+                .Address1 = If(IsDBNull(suplRow("adr1")), "", suplRow("adr1")),
+                .Address2 = If(IsDBNull(suplRow("adr2")), "", suplRow("adr2")),
+                .City = If(IsDBNull(suplRow("city")), "", suplRow("city")),
+                .State = If(IsDBNull(suplRow("state")), "", suplRow("state")),
+                .Zip = If(IsDBNull(suplRow("zip")), "", suplRow("zip")),
+                .Country = If(IsDBNull(suplRow("country")), "", suplRow("country")),
+                .Phone = If(IsDBNull(suplRow("phone")), "", suplRow("phone")),
+                .Email1 = If(IsDBNull(suplRow("email1")), "", suplRow("email1")),
+                .Email2 = If(IsDBNull(suplRow("email2")), "", suplRow("email2")),
+                .Website = If(IsDBNull(suplRow("website")), "", suplRow("website")),
+                .Fax = If(IsDBNull(suplRow("fax")), "", suplRow("fax")),
                 .Contact = suplRow("contact"),
-                .Currency = suplRow("cur")
+                .Currency = If(IsDBNull(suplRow("cur")), "", suplRow("cur"))
             }
             ' Terms are copied to the vendor only after the service confirms a term with that
             ' exact name exists. An unknown term records an error and leaves without creating
