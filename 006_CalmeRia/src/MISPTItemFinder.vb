@@ -424,6 +424,8 @@ Public Class MISPTItemFinder
       iPercent = 25
 
       For Each row As DataRow In Me.salesItemTable.Rows
+        ' Assemblies are left to the assembly pass below.
+        If row("AsAssembly") Then Continue For
         ' A False result from AddSBMItem ends the whole import at that item. Rows already added
         ' stay imported and no summary is shown.
         If Not AddSBMItem(CStr(row("Name")), CStr(row("FullName")),
@@ -455,10 +457,12 @@ Public Class MISPTItemFinder
         iMaxPercent = CInt(25 / Me.salesItemTable.Rows.Count)
       End If
       For Each row As DataRow In Me.salesItemTable.Rows
-        ' This pass passes no tracking, unlike the first loop, which used each row's track value.
+        ' The same export holds the stock items that the first pass imported: only assemblies are
+        ' imported here, with their track value as in the first pass.
+        If Not row("AsAssembly") Then Continue For
         If Not AddSBMItem(CStr(row("Name")), CStr(row("FullName")),
                           IxviLor.Globals.gItemType.gItemType_INV, CStr(row("Descr")),
-                          CDbl(row("ReorderPoint")), isAssembly, IxviLor.Globals.gItemTrack.gItemTrack_None) Then
+                          CDbl(row("ReorderPoint")), isAssembly, row("track")) Then
           Exit Sub
         Else
           iPercent += iMaxPercent

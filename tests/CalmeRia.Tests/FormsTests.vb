@@ -1,4 +1,5 @@
 Imports System.Globalization
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports CalmeRia
 Imports IxviLor.Client.MIEditControl
@@ -57,6 +58,74 @@ Public Class FormsTests
             IxviLor.ClientGlobals.MIConfigManager.Options = Nothing
             MISession.setCurrentSession(Nothing)
         End Try
+    End Sub
+
+    ''' <summary>Peachtree's application and item exporter, late-bound by the finder: Export writes one stock item and one assembly.</summary>
+    Public Class PeachtreeItemExporter
+        Private _file As String
+        Public Function CreateExporter(type As Short) As Object
+            Return Me
+        End Function
+        Public Sub ClearExportFieldList()
+        End Sub
+        Public Sub AddToExportFieldList(field As Integer)
+        End Sub
+        Public Sub SetFileType(type As Integer)
+        End Sub
+        Public Sub SetFilename(file As String)
+            _file = file
+        End Sub
+        Public Sub SetFilterValue(field As Integer, kind As Integer, fromValue As String, toValue As String)
+        End Sub
+        Public Sub Export()
+            IO.File.WriteAllText(_file, "<PAW_Items><PAW_Item><ID>BOLT</ID><Class_Description>Stock item</Class_Description></PAW_Item>" &
+                                        "<PAW_Item><ID>FRAME</ID><Class_Description>Assembly</Class_Description></PAW_Item></PAW_Items>")
+        End Sub
+    End Class
+
+    ''' <summary>The Peachtree finder in pick mode, noting the items it would add instead of adding them.</summary>
+    Private Class PeachtreeImportFinder
+        Inherits MISPTItemFinder
+        Public ReadOnly Added As New List(Of String)
+        Public Sub New()
+            MyBase.New(MIAccountingItemFinder.FinderMODE.fmPickItems)
+            ' The connector's own constructor needs the key service: only its base part is built, and it exports through the stand-in.
+            Dim peachtree = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MISPTInterface)), MISPTInterface)
+            GetType(MIAccountingInterface).GetConstructor(Type.EmptyTypes).Invoke(peachtree, Nothing)
+            GetType(MISPTInterface).GetField("PeachtreeInstance", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(peachtree, New PeachtreeItemExporter())
+            acctXfc = peachtree
+            ' The finder's texts are found by its own assembly, not by this one.
+            rmLocal = New Resources.ResourceManager("CalmeRia.SPTResENG", GetType(MISPTItemFinder).Assembly)
+        End Sub
+        Protected Overrides Function AddSBMItem(itemName As String, fullName As String, itemType As gItemType, descr As String, reorderLevel As Double, ByRef ignoreErrors As Boolean, Optional track As gItemTrack = gItemTrack.NONE) As Boolean
+            Added.Add(itemName)
+            Return True
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub PeachtreeImportRangeAddsEachItemOnce()
+        Dim options As DataTable = CType(NewOptionsRow(gAcctModules.None, "").List, DataView).Table
+        options.Columns.Add("lotTrackSw", GetType(Boolean), "false")
+        IxviLor.ClientGlobals.MIConfigManager.Options = options.Rows(0)
+        ' The finder's data components have no server here and say so in message boxes, which the timer closes.
+        Using closer As New System.Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
+            AddHandler closer.Tick, Sub()
+                                        For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                            box.Close()
+                                        Next
+                                    End Sub
+            Try
+                Using finder As New PeachtreeImportFinder
+                    GetType(MISPTItemFinder).GetMethod("ImportRange", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(finder, Nothing)
+                    ' The stock pass and the assembly pass read the same export: each item is added by one of them.
+                    Assert.Equal({"BOLT", "FRAME"}, finder.Added)
+                End Using
+            Finally
+                IxviLor.ClientGlobals.MIConfigManager.Options = Nothing
+                MISession.setCurrentSession(Nothing)
+            End Try
+        End Using
     End Sub
 
 End Class
