@@ -276,10 +276,10 @@ Public MustInherit Class MIAccountingInterface
             If colonPtr > 0 Then
                 interfaceUserName = userNamePwd.Substring(0, colonPtr)
                 ' A colon as the last character means an empty password, which stays "". The
-                ' stored text is decrypted first and XML-decoded second, the reverse of the order
-                ' used in CombineCompanyFileAndCredentials.
+                ' stored text is XML-decoded first and decrypted second, undoing
+                ' CombineCompanyFileAndCredentials in reverse order.
                 If (colonPtr < (userNamePwd.Length - 1)) Then
-                    interfacePassword = IxviLor.SharedGlobals.MIEncoding.XMLDecode(IxviLor.Globals.EncDec.PWDecrypt(userNamePwd.Substring(colonPtr + 1), Nothing))
+                    interfacePassword = IxviLor.Globals.EncDec.PWDecrypt(IxviLor.SharedGlobals.MIEncoding.XMLDecode(userNamePwd.Substring(colonPtr + 1)), Nothing)
                 End If
             End If
         Else
