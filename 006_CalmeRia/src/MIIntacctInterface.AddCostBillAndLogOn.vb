@@ -192,7 +192,7 @@ Partial Public Class MIIntacctInterface
                 .Email2 = If(IsDBNull(suplRow("email2")), "", suplRow("email2")),
                 .Website = If(IsDBNull(suplRow("website")), "", suplRow("website")),
                 .Fax = If(IsDBNull(suplRow("fax")), "", suplRow("fax")),
-                .Contact = suplRow("contact"),
+                .Contact = If(IsDBNull(suplRow("contact")), "", suplRow("contact")),
                 .Currency = If(IsDBNull(suplRow("cur")), "", suplRow("cur"))
             }
             ' Terms are copied to the vendor only after the service confirms a term with that

@@ -439,27 +439,27 @@ Partial Public Class MIQBOInterface
         ' existence test.
         If Not CheckVendorExists(vendorName) Then
 
-            ' Address, phone, email, fax, contact and currency are copied straight from supplier
-            ' columns. The website is kept only when it passes IsValidWebsiteURL; otherwise it
-            ' becomes an empty string.
+            ' Address, phone, email, fax, contact and currency are copied from supplier columns, a
+            ' null one as an empty string. The website is kept only when it passes
+            ' IsValidWebsiteURL; otherwise it becomes an empty string.
             Dim newVendor As QBOVendor = New QBOVendor With {
               .DisplayName = vendorName,
               .BillAddr = New QBOPhysicalAddress With {
-                .Line1 = misuplDR("adr1"),
-                .Line2 = misuplDR("adr2"),
-                .Line3 = misuplDR("adr3"),
-                .Line4 = misuplDR("adr4"),
-                .City = misuplDR("city"),
-                .CountrySubDivisionCode = misuplDR("state"),
-                .PostalCode = misuplDR("zip"),
-                .Country = misuplDR("country")
+                .Line1 = If(IsDBNull(misuplDR("adr1")), "", misuplDR("adr1")),
+                .Line2 = If(IsDBNull(misuplDR("adr2")), "", misuplDR("adr2")),
+                .Line3 = If(IsDBNull(misuplDR("adr3")), "", misuplDR("adr3")),
+                .Line4 = If(IsDBNull(misuplDR("adr4")), "", misuplDR("adr4")),
+                .City = If(IsDBNull(misuplDR("city")), "", misuplDR("city")),
+                .CountrySubDivisionCode = If(IsDBNull(misuplDR("state")), "", misuplDR("state")),
+                .PostalCode = If(IsDBNull(misuplDR("zip")), "", misuplDR("zip")),
+                .Country = If(IsDBNull(misuplDR("country")), "", misuplDR("country"))
               },
-              .PrimaryPhone = misuplDR("phone"),
-              .PrimaryEmailAddr = misuplDR("email1"),
+              .PrimaryPhone = If(IsDBNull(misuplDR("phone")), "", misuplDR("phone")),
+              .PrimaryEmailAddr = If(IsDBNull(misuplDR("email1")), "", misuplDR("email1")),
               .WebAddr = If(misuplDR("website").ToString.IsValidWebsiteURL, misuplDR("website"), ""),
-              .Fax = misuplDR("fax"),
-              .ContactName = misuplDR("contact"),
-              .CurrencyRef = New QBOReferenceType With {.Value = misuplDR("cur")}
+              .Fax = If(IsDBNull(misuplDR("fax")), "", misuplDR("fax")),
+              .ContactName = If(IsDBNull(misuplDR("contact")), "", misuplDR("contact")),
+              .CurrencyRef = New QBOReferenceType With {.Value = If(IsDBNull(misuplDR("cur")), "", misuplDR("cur"))}
             }
 
             createQBOVendor(newVendor)

@@ -491,18 +491,18 @@ Public Class MISBAInterface
             iVend.Name = Truncate(vendorName, 40)
 
             Dim iCvd As ICustomerVendorAddress = iVend.CustomerVendorAddresses.GetByType(CustomerVendorAddressType.Mailing)
-            iCvd.Address1 = CStr(suplRow("adr1"))
-            iCvd.Address2 = CStr(suplRow("adr2"))
-            iCvd.City = CStr(suplRow("city"))
-            iCvd.State = CStr(suplRow("state"))
-            iCvd.ZipCode = CStr(suplRow("zip"))
-            iVend.CustomerVendorPhones.GetByType(CustomerVendorPhoneType.Business).PhoneNumber = CStr(suplRow("phone"))
-            iVend.CustomerVendorFaxes.GetByType(CustomerVendorFaxType.Primary).FaxNumber = CStr(suplRow("fax"))
-            iVend.CustomerVendorEmails.GetByType(CustomerVendorEmailType.Primary).EmailAddress = CStr(suplRow("email1"))
+            iCvd.Address1 = If(IsDBNull(suplRow("adr1")), "", CStr(suplRow("adr1")))
+            iCvd.Address2 = If(IsDBNull(suplRow("adr2")), "", CStr(suplRow("adr2")))
+            iCvd.City = If(IsDBNull(suplRow("city")), "", CStr(suplRow("city")))
+            iCvd.State = If(IsDBNull(suplRow("state")), "", CStr(suplRow("state")))
+            iCvd.ZipCode = If(IsDBNull(suplRow("zip")), "", CStr(suplRow("zip")))
+            iVend.CustomerVendorPhones.GetByType(CustomerVendorPhoneType.Business).PhoneNumber = If(IsDBNull(suplRow("phone")), "", CStr(suplRow("phone")))
+            iVend.CustomerVendorFaxes.GetByType(CustomerVendorFaxType.Primary).FaxNumber = If(IsDBNull(suplRow("fax")), "", CStr(suplRow("fax")))
+            iVend.CustomerVendorEmails.GetByType(CustomerVendorEmailType.Primary).EmailAddress = If(IsDBNull(suplRow("email1")), "", CStr(suplRow("email1")))
 
 
             Dim ctact As IContact = iVend.CreateContact
-            Dim wkName As String = CStr(suplRow("contact"))
+            Dim wkName As String = If(IsDBNull(suplRow("contact")), "", CStr(suplRow("contact")))
             Dim title As String = ""
             ' A leading courtesy title is split off case-insensitively together with its trailing
             ' space. Mr. A. Buyer gives title Mr. and name A. Buyer; MRS. A. Buyer gives Mrs. and
