@@ -286,7 +286,7 @@ Partial Public Class LorsaNix
 					accountName(0) = acctName
 					MessageBox.Show(IxviLor.ClientGlobals.MIUtils.MessageReplace(rObj.rmLocal, "sbmAccountNameTooLong", accountName), "", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 				Else
-					CreateAccount(CStr(row.Cells("acctId").Value), acctName, CType(row.Cells("type").Value, IxviLor.Globals.gGLAcctTypes))
+					rObj.CreateAccount(CStr(row.Cells("acctId").Value), acctName, CType(row.Cells("type").Value, IxviLor.Globals.gGLAcctTypes))
 				End If
 			End If
 		Next
