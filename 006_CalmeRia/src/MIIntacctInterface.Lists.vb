@@ -146,6 +146,8 @@ Partial Public Class MIIntacctInterface
                 ' find all visible transaction definitions that could be PO documents.  let's get the 'PO documents' for the specified classes
                 Dim tds = (From def In GetTransactionDefs(IA.TransactionDef.Types.PO)
                            Where classes.Any(Function(c) c.GetStringValue() = def.[Class])).ToList()
+                ' No definition for these classes means no transaction of them.
+                If tds.Count = 0 Then Return New List(Of IA.POTransaction)
                 Dim filter As New IA.ListFilter
                 ' With two or more matching definitions, for example IDs A and B, the filter
                 ' becomes (transactiontype = A OR transactiontype = B). With one, it is a single
