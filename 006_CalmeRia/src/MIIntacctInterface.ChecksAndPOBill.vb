@@ -209,8 +209,8 @@ Partial Public Class MIIntacctInterface
 
     ''' <summary>
     ''' Creates the account only if errTable holds no errors yet and, when checkExists is True,
-    ''' no account with the same number and title exists. Every account is created with a debit
-    ''' normal balance.
+    ''' no account with the same number and title exists. Liability, payable, equity and income
+    ''' accounts are created with a credit normal balance, all others with a debit one.
     ''' </summary>
     Protected Overloads Sub CreateAccount(ByVal acctNum As String, ByVal acctName As String, ByVal sbmAcctType As IxviLor.Globals.gGLAcctTypes, checkExists As Boolean)
         Dim exists As Object = False
@@ -220,7 +220,8 @@ Partial Public Class MIIntacctInterface
             ' creation of this account.
             If Not ClientGlobals.MIShowErrors.CheckForErrors(errTable, rmLocal.GetString("errorCreatingAccount"), True, False, "") AndAlso Not exists Then
                 Dim cat = ConvertToIntacctCategory(sbmAcctType)
-                Dim newAccount As New IntacctAPI.CreateGLAccount(acctNum, acctName, cat, IntacctAPI.NormalBalanceType.Debit)
+                Dim balance = If({IntacctAPI.AccountType.Liability, IntacctAPI.AccountType.AccountsPayable, IntacctAPI.AccountType.Equity, IntacctAPI.AccountType.Income, IntacctAPI.AccountType.OtherIncome}.Contains(cat), IntacctAPI.NormalBalanceType.Credit, IntacctAPI.NormalBalanceType.Debit)
+                Dim newAccount As New IntacctAPI.CreateGLAccount(acctNum, acctName, cat, balance)
                 ' The category from ConvertToIntacctCategory decides the account type. Only
                 ' income statement accounts need a close-to account.
                 If newAccount.Account = IntacctAPI.AccountType.IncomeStatement Then
