@@ -148,12 +148,17 @@ Partial Public Class MIQBOInterface
                     paymentDetail.LinkedTxn = New List(Of QBOLinkedTxn)({linkedTxn})
                     paymentHeader.Line = New List(Of QBOLine)({paymentDetail})
 
-                    ChangeConnectionStatus(rmLocal.GetString("creatingBillPayment"))
-                    _service.CreateBillPayment(paymentHeader)
+                    _newlyCreatedBillPayment = Nothing
+                    If RefreshService(_service, _callback) Then
+                        _billPaymentCreationInProgress = True
+                        ChangeConnectionStatus(rmLocal.GetString("creatingBillPayment"))
+                        _service.CreateBillPayment(paymentHeader)
+                        waitForServiceResults(Function() Not _billPaymentCreationInProgress)
+                    End If
 
-                    ' Offsets the transfer account against the bank account that the payment
-                    ' was drawn from.
-                    createOffsetJournalEntry(transDate, totalAmount, vendorRef, getAccountRef(transAcctName), bankRef)
+                    ' Once the payment is created, offsets the transfer account against the bank
+                    ' account that the payment was drawn from.
+                    If _newlyCreatedBillPayment IsNot Nothing Then createOffsetJournalEntry(transDate, totalAmount, vendorRef, getAccountRef(transAcctName), bankRef)
                 End If
             End If
 

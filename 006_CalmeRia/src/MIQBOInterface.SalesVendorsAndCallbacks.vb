@@ -442,6 +442,12 @@ Partial Public Class MIQBOInterface
         CloseConnectionStatus()
     End Sub
 
+    Private Sub _callback_BillPaymentCreated()
+        Me._newlyCreatedBillPayment = Me._callback.NewlyCreatedBillPayment
+        Me._billPaymentCreationInProgress = False
+        CloseConnectionStatus()
+    End Sub
+
     Private Sub _callback_ClassesRetrieved()
         Me._classesList = Me._callback.Classes
         Me._classesRetrievalInProgress = False

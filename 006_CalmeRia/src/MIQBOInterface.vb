@@ -195,6 +195,10 @@ Partial Public Class MIQBOInterface
 
   Private _billCreationInProgress As Boolean
 
+  Private _newlyCreatedBillPayment As QBOBillPayment
+
+  Private _billPaymentCreationInProgress As Boolean
+
   Private _billsRetrievalInProgress As Boolean
 
   Private _billsList As List(Of QBOBill)
@@ -462,6 +466,7 @@ Partial Public Class MIQBOInterface
         AddHandler .AccountsRetrieved, AddressOf _callback_AccountsRetrieved
         AddHandler .BatchItemExecuted, AddressOf _callback_BatchItemExecuted
         AddHandler .BillCreated, AddressOf _callback_BillCreated
+        AddHandler .BillPaymentCreated, AddressOf _callback_BillPaymentCreated
         AddHandler .BillsRetrieved, AddressOf _callback_BillsRetrieved
         AddHandler .ClassCreated, AddressOf _callback_ClassCreated
         AddHandler .ClassesRetrieved, AddressOf _callback_ClassesRetrieved
