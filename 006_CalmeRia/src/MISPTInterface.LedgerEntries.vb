@@ -7,15 +7,16 @@ Imports IxviLor.NetControlLibrary
 Partial Public Class MISPTInterface
     Inherits MIAccountingInterface
     ''' <summary>
-    ''' Returns the company names reported for the instance's data path, in list order.
+    ''' Returns the company names reported for the given data path, or for the instance's own when
+    ''' none is given, in list order.
     ''' </summary>
-    Private Function CompanyArrayFromFileLocation() As ArrayList
+    Private Function CompanyArrayFromFileLocation(Optional ByVal dataPath As String = Nothing) As ArrayList
         Dim ary As New ArrayList
         ' With no instance, the caller gets an empty list rather than an error.
         If PeachtreeInstance Is Nothing Then Return ary
         Dim compArry
         Try
-            compArry = PeachtreeInstance.GetCompanyInfoList(PeachtreeInstance.DataPath.ToString)
+            compArry = PeachtreeInstance.GetCompanyInfoList(If(dataPath, PeachtreeInstance.DataPath.ToString))
         Catch ex As Exception
             ' Any failure while listing companies also yields an empty list, so callers cannot
             ' tell "no companies" from "lookup failed".

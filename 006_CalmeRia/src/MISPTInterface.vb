@@ -747,7 +747,7 @@ Partial Public Class MISPTInterface
         Dim companies As ArrayList = New ArrayList
         If (Directory.Exists(browseDlg.SelectedPath)) Then
             Try
-                companies = CompanyArrayFromFileLocation()
+                companies = CompanyArrayFromFileLocation(browseDlg.SelectedPath)
             Catch ex As Exception
 
             End Try

@@ -128,4 +128,44 @@ Public Class FormsTests
         End Using
     End Sub
 
+    ''' <summary>Peachtree's application as the company list sees it: the companies under a data folder are its subfolders.</summary>
+    Public Class PeachtreeCompanyList
+        Public Property DataPath As String
+        Public Function GetCompanyInfoList(path As String) As List(Of IO.DirectoryInfo)
+            Return New IO.DirectoryInfo(path).GetDirectories().ToList()
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub PeachtreeBrowseCompaniesListsTheChosenFolder()
+        NewOptionsRow(gAcctModules.None, "")
+        Dim root As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        Dim dataFolder As String = IO.Directory.CreateDirectory(IO.Path.Combine(root, "Data", "Other Co")).Parent.FullName
+        Dim chosen As String = IO.Directory.CreateDirectory(IO.Path.Combine(root, "Chosen", "Bolt Works")).Parent.FullName
+        Dim peachtree = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MISPTInterface)), MISPTInterface)
+        GetType(MIAccountingInterface).GetConstructor(Type.EmptyTypes).Invoke(peachtree, Nothing)
+        GetType(MISPTInterface).GetField("PeachtreeInstance", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(peachtree, New PeachtreeCompanyList With {.DataPath = dataFolder})
+        peachtree.rmLocal = New Resources.ResourceManager("CalmeRia.SPTResENG", GetType(MISPTInterface).Assembly)
+        ' The timer closes the not-found message and, in the folder dialog, picks the chosen folder and presses OK.
+        Using picker As New System.Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
+            AddHandler picker.Tick, Sub()
+                                        For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                                            Dim tree As Control = box.Controls.Cast(Of Control)().FirstOrDefault(Function(c) TypeOf c Is TreeView)
+                                            If tree Is Nothing Then
+                                                box.Close()
+                                            Else
+                                                CType(tree.GetType().GetField("parentDialog", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(tree), FolderBrowserDialog).SelectedPath = chosen
+                                                box.AcceptButton.PerformClick()
+                                            End If
+                                        Next
+                                    End Sub
+            Try
+                Assert.Equal({"Bolt Works"}, peachtree.BrowseCompanies().Cast(Of String)())
+            Finally
+                MISession.setCurrentSession(Nothing)
+                IO.Directory.Delete(root, True)
+            End Try
+        End Using
+    End Sub
+
 End Class
