@@ -647,12 +647,16 @@ Public Class MIQBOOptions
     ''' </summary>
     Private Sub runQBOInstallHelper(arguments As String)
         Dim result As MIQBOInstallHelper.ReturnCode = _qboXfc.RunQBOInstallHelper(arguments)
-        ' For a non-zero code, if the service is installed, the call blocks until it reports
-        ' Running, with no timeout.
+        ' For a non-zero code, if the service is installed, the call waits for it to report
+        ' Running, for at most the 30 seconds the service control manager itself allows a start;
+        ' a service still not running then is shown as such by the refresh below.
         If result <> 0 Then
             Using service As New ServiceController(_qboXfc.ServiceName)
                 If _qboXfc.IsWindowsServiceInstalled(service) Then
-                    service.WaitForStatus(ServiceControllerStatus.Running)
+                    Try
+                        service.WaitForStatus(ServiceControllerStatus.Running, TimeSpan.FromSeconds(30))
+                    Catch ex As System.ServiceProcess.TimeoutException
+                    End Try
                 End If
             End Using
         End If
