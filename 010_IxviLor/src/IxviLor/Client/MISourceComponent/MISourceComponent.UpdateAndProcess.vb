@@ -397,8 +397,8 @@ Partial Public Class MISourceComponent
 						RemoteProcessname = Tname & op.ToString
 
 						Dim mySource As New IxviLor.Server.Source(Me.GetArray)
-						' AllowEvents stays False until FinalizeProcess sets it back after the
-						' local background job ends.
+						' AllowEvents stays False until the local background job ends: FinalizeProcess
+						' sets it back, or ReturnProcLocalIMPL's Catch when the job failed.
 						AllowEvents = False
 						Dim newDelegate As New MISourceComponent.ProcDelegate(AddressOf mySource.SrcLocalProcess)
 						' The delegate itself is passed as the async state, so ReturnProcLocalIMPL
@@ -460,6 +460,8 @@ Partial Public Class MISourceComponent
 			FinalizeProcess(resultDs, False)
 
 		Catch ex As Exception
+			' FinalizeProcess was skipped, so table events are turned back on here.
+			AllowEvents = True
 			If InStr(ex.Message, "MISYSer" & 700) <> 0 Then
 				'IXVILORErr700 Bad User
 				InsertErrRow(0, "", "", 700, "")
