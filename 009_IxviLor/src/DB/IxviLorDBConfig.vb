@@ -357,8 +357,9 @@ Namespace DB
                     Return MIGlobalUtils.GetDecryptedConnectionString(CStr(alternateConnectionValue))
 
                 Catch
-                    ' Any query or decryption failure is swallowed and treated as "no alternate".
-                    Return Nothing
+                    ' A failure to decrypt the stored string is raised, not read as "no alternate",
+                    ' which would connect the company through the default login.
+                    Throw
                 End Try
             End If
         End Function
