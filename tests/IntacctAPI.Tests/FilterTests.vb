@@ -11,10 +11,11 @@ Public Class FilterTests
     <Fact>
     Public Sub AddFilterKeepsEveryExpressionOfBothFilters()
         Dim filter = New FilterExpression().AddExpression("A", FilterExpression.ExpressionOperators.EQ, "1").AddExpression("B", FilterExpression.ExpressionOperators.NE, "2")
-        filter.AddFilter(New FilterExpression().AddExpression("C", FilterExpression.ExpressionOperators.GT, "3").AddExpression("D", FilterExpression.ExpressionOperators.LT, "4"), FilterExpression.LogicalOperators.Or)
+        filter.AddFilter(New FilterExpression().AddExpression("C", FilterExpression.ExpressionOperators.GT, "3").AddExpression("D", FilterExpression.ExpressionOperators.LT, "4"), FilterExpression.LogicalOperators.Or).AddExpression("E", FilterExpression.ExpressionOperators.EQ, "5")
 
         Assert.Equal("<filter><or><equalto><field>A</field><value>1</value></equalto><notequalto><field>B</field><value>2</value></notequalto>" &
-                     "<greaterthan><field>C</field><value>3</value></greaterthan><lessthan><field>D</field><value>4</value></lessthan></or></filter>",
+                     "<greaterthan><field>C</field><value>3</value></greaterthan><lessthan><field>D</field><value>4</value></lessthan></or>" &
+                     "<equalto><field>E</field><value>5</value></equalto></filter>",
                      filter.Xml.ToString(SaveOptions.DisableFormatting))
     End Sub
 
@@ -33,8 +34,9 @@ Public Class FilterTests
     <Fact>
     Public Sub ListAddFilterKeepsEveryExpressionOfBothFilters()
         Dim filter = New ListFilter().AddExpression("billno", ListFilter.ExpressionOperators.EQ, "B1").AddExpression("vendorid", ListFilter.ExpressionOperators.EQ, "V1")
-        filter.AddFilter(New ListFilter().AddExpression("state", ListFilter.ExpressionOperators.NE, "Closed").AddExpression("total", ListFilter.ExpressionOperators.GT, "0"))
+        filter.AddFilter(New ListFilter().AddExpression("state", ListFilter.ExpressionOperators.NE, "Closed").AddExpression("total", ListFilter.ExpressionOperators.GT, "0")).AddExpression("status", ListFilter.ExpressionOperators.EQ, "active")
 
         Assert.Equal({"billno", "vendorid", "state", "total"}, filter.Xml.<logical>.<expression>.<field>.Select(Function(f) f.Value))
+        Assert.Equal("status", filter.Xml.<expression>.<field>.Single().Value)
     End Sub
 End Class
