@@ -35,8 +35,8 @@ Public Class CreateGLTransaction
 
         With _create.Elements("gltransactionentries")(0)
             For Each _entry As GLEntry In GLEntries
-                ' Each entry's GetFunction also rewrites that entry's Amount and TransactionType
-                ' from the sign of its amount.
+                ' Each entry's GetFunction also sets that entry's TransactionType from the sign
+                ' of its amount.
                 .Add(_entry.GetFunction)
             Next
         End With

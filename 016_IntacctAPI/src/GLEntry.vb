@@ -25,19 +25,18 @@ Public Class GLEntry
 
     Public Overrides Function GetFunction() As XElement
         ' A positive amount is a debit; zero or a negative amount is a credit sent as its absolute
-        ' value. For example, -125.5 becomes credit 125.5 and 0 becomes credit 0. Amount keeps the
-        ' absolute value afterwards, so its sign is lost once this runs.
+        ' value. For example, -125.5 becomes credit 125.5 and 0 becomes credit 0. Amount keeps its
+        ' sign, so a request built again sends the same side.
         If Me.Amount > 0 Then
             Me.TransactionType = TransactionType.DEBIT
         Else
-            Me.Amount = Math.Abs(Me.Amount)
             Me.TransactionType = TransactionType.CREDIT
         End If
         Dim _entry As XElement = New XElement("glentry")
 
         _entry.Add(New XElement("trtype", GetEnumString(Me.TransactionType)))
         ' Double.ToString uses the current culture's number format.
-        _entry.Add(New XElement("amount", Me.Amount.ToString))
+        _entry.Add(New XElement("amount", Math.Abs(Me.Amount).ToString))
         _entry.Add(New XElement("glaccountno", Me.AccountNumber))
         _entry.Add(New XElement("document", Me.Document))
         _entry.Add(New XElement("datecreated", _

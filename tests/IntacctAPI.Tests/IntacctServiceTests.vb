@@ -77,6 +77,16 @@ Public Class IntacctServiceTests
     End Sub
 
     <Fact>
+    Public Sub GLEntriesKeepTheirSideWhenTheRequestIsBuiltAgain()
+        Dim trns As New CreateGLTransaction
+        trns.GLEntries.Add(New GLEntry With {.Amount = -125, .AccountNumber = "4000"})
+        trns.GLEntries.Add(New GLEntry With {.Amount = 125, .AccountNumber = "1200"})
+        For attempt = 1 To 2
+            Assert.Equal({"credit:125", "debit:125"}, trns.GetFunction()...<glentry>.Select(Function(e) $"{e.<trtype>.Value}:{e.<amount>.Value}"))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub LoginWithBothLocationAndClientIsRefused()
         Dim builder As New IntacctRequestBuilder
         builder.AddFunction(New GetAPISession("E1"))
