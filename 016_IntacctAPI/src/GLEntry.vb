@@ -35,8 +35,8 @@ Public Class GLEntry
         Dim _entry As XElement = New XElement("glentry")
 
         _entry.Add(New XElement("trtype", GetEnumString(Me.TransactionType)))
-        ' Double.ToString uses the current culture's number format.
-        _entry.Add(New XElement("amount", Math.Abs(Me.Amount).ToString))
+        ' Written with a period whatever the current culture.
+        _entry.Add(New XElement("amount", Math.Abs(Me.Amount).ToString(Globalization.CultureInfo.InvariantCulture)))
         _entry.Add(New XElement("glaccountno", Me.AccountNumber))
         _entry.Add(New XElement("document", Me.Document))
         _entry.Add(New XElement("datecreated", _

@@ -253,6 +253,7 @@ Public Class IntacctServiceTests
         Try
             Dim create As New CreateItem(New Item("A", "Widget", Item.ItemType.Inventory, 1234.5))
             Assert.Equal("1234.5", create.GetFunction().<standard_cost>.Value)
+            Assert.Equal("125.5", New GLEntry With {.Amount = -125.5}.GetFunction().<amount>.Value)
         Finally
             Thread.CurrentThread.CurrentCulture = saved
         End Try
