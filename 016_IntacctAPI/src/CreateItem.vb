@@ -29,7 +29,7 @@ Public Class CreateItem
         _create.Add(New XElement("standard_cost", _newItem.Cost.FormatCostForIntacct))
         ' average_cost is always sent as an empty element, whatever the item holds.
         _create.Add(New XElement("average_cost", ""))
-        _create.Add(New XElement("base_price", _newItem.BasePrice.ToString))
+        _create.Add(New XElement("base_price", _newItem.BasePrice.ToString(Globalization.CultureInfo.InvariantCulture)))
         _create.Add(New XElement("sales_unit", _newItem.Unit))
         Return _create
     End Function

@@ -42,7 +42,7 @@ Public Class ICTransactionItem
 
         Public Overrides Function GetFunction() As System.Xml.Linq.XElement
             Dim node As XElement = <itemdetail>
-                                       <quantity><%= Me.Quantity.ToString() %></quantity>
+                                       <quantity><%= Me.Quantity.ToString(Globalization.CultureInfo.InvariantCulture) %></quantity>
                                    </itemdetail>
 
             ' Optional children are left out when null or empty; when present they follow quantity
@@ -123,7 +123,7 @@ Public Class ICTransactionItem
 
     ''' <summary>
     ''' Every property is written even when empty; cost goes through FormatCostForIntacct, while
-    ''' quantity uses Double.ToString.
+    ''' quantity uses Double.ToString with the invariant culture.
     ''' </summary>
     Public Overrides Function GetFunction() As System.Xml.Linq.XElement
 
@@ -133,7 +133,7 @@ Public Class ICTransactionItem
                 <itemid><%= Me.ItemID %></itemid>
                 <itemdesc><%= Me.Description %></itemdesc>
                 <warehouseid><%= Me.WarehouseID %></warehouseid>
-                <quantity><%= Me.Quantity.ToString() %></quantity>
+                <quantity><%= Me.Quantity.ToString(Globalization.CultureInfo.InvariantCulture) %></quantity>
                 <unit><%= Me.Unit %></unit>
                 <cost><%= Me.Cost.FormatCostForIntacct() %></cost>
                 <locationid><%= Me.LocationID %></locationid>

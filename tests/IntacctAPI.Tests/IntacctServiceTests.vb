@@ -247,13 +247,16 @@ Public Class IntacctServiceTests
     End Sub
 
     <Fact>
-    Public Sub CostsAreWrittenWithAPeriodWhateverTheCulture()
+    Public Sub NumbersAreWrittenWithAPeriodWhateverTheCulture()
         Dim saved = Thread.CurrentThread.CurrentCulture
         Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
         Try
-            Dim create As New CreateItem(New Item("A", "Widget", Item.ItemType.Inventory, 1234.5))
-            Assert.Equal("1234.5", create.GetFunction().<standard_cost>.Value)
+            Dim create As New CreateItem(New Item("A", "Widget", Item.ItemType.Inventory, 1234.5) With {.BasePrice = 9.75D})
+            Assert.Equal({"1234.5", "9.75"}, {create.GetFunction().<standard_cost>.Value, create.GetFunction().<base_price>.Value})
             Assert.Equal("125.5", New GLEntry With {.Amount = -125.5}.GetFunction().<amount>.Value)
+            Dim line As New ICTransactionItem("A", "W1", 2.5, 1D, "kg")
+            line.AddItemDetails(1.5, "LOT1", Nothing)
+            Assert.Equal({"2.5", "1.5"}, line.GetFunction()...<quantity>.Select(Function(q) q.Value))
         Finally
             Thread.CurrentThread.CurrentCulture = saved
         End Try
