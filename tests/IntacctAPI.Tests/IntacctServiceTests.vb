@@ -120,6 +120,16 @@ Public Class IntacctServiceTests
     End Sub
 
     <Fact>
+    Public Sub DueDatesMissingTheirDayFallOnTheMonthsLastDay()
+        Dim bills As New GetPOBillList()
+        Dim reply = GatewayReply(Result(bills, <data listtype="bill" count="2">
+                                                   <bill><billno>B1</billno><datedue><year>2024</year><month>2</month><day></day></datedue></bill>
+                                                   <bill><billno>B2</billno><datedue><year>2024</year></datedue></bill>
+                                               </data>))
+        Assert.Equal({New Date(2024, 2, 29), New Date(2024, 12, 31)}, CType(_service.GetResult(Of POBillListResponse)(reply, bills), POBillListResponse).Bills.Select(Function(b) b.Due))
+    End Sub
+
+    <Fact>
     Public Sub ReadRepliesFillOrdersAndItems()
         Dim read As New ReadSOTransaction({"7"})
         Dim items As New ReadObjectByQuery("ITEM", "", "ITEMID")
