@@ -43,7 +43,7 @@ Public Class POTransactionListResponse
         ' and a missing child element gives Nothing through the Value extension. Each date
         ' part falls back on its own. A missing or non-numeric created part takes the matching
         ' part of DateTime.MinValue (year 1, month 1, day 1), and a due part takes the
-        ' matching part of DateTime.MaxValue (year 9999, month 12, day 31), so an empty
+        ' matching part of DateTime.MaxValue (9999, 12, the month's last day), so an empty
         ' datedue gives 31 December 9999. Items come only from the potransitem descendants of
         ' that transaction. A quantity such as "2.5", or an empty one, fails Integer.TryParse
         ' and becomes 0.
@@ -56,7 +56,7 @@ Public Class POTransactionListResponse
                                          If(Integer.TryParse(t.Elements("datecreated").Elements("day").Value, ct), ct, DateTime.MinValue.Day)),
                 .Due = New DateTime(If(Integer.TryParse(t.Elements("datedue").Elements("year").Value, ct), ct, DateTime.MaxValue.Year),
                                          If(Integer.TryParse(t.Elements("datedue").Elements("month").Value, ct), ct, DateTime.MaxValue.Month),
-                                         If(Integer.TryParse(t.Elements("datedue").Elements("day").Value, ct), ct, DateTime.MaxValue.Day)),
+                                         If(Integer.TryParse(t.Elements("datedue").Elements("day").Value, ct), ct, DateTime.DaysInMonth(If(Integer.TryParse(t.Elements("datedue").Elements("year").Value, ct), ct, DateTime.MaxValue.Year), If(Integer.TryParse(t.Elements("datedue").Elements("month").Value, ct), ct, DateTime.MaxValue.Month)))),
                  .Items = t.Descendants("potransitem").Select(
                      Function(i) New POTransaction.Item With {
                          .ID = i.Elements("itemid").Value,

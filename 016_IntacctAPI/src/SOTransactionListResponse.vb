@@ -25,7 +25,7 @@ Public Class SOTransactionListResponse
 		Dim dDec As Decimal
 		' Dates are assembled from separate year, month and day children. Each part that fails to
 		' parse falls back on its own: to Date.MinValue's part for Created (1), or to
-		' Date.MaxValue's part for Due (9999, 12, 31). For example, a datedue with month 6 and day
+		' Date.MaxValue's part for Due (9999, 12, month's last day). For example, a datedue with month 6 and day
 		' 15 but no year yields year 9999, month 6, day 15. Items come from sotransitem
 		' descendants with lowercase names. Location is warehouseid, an unparseable quantity
 		' becomes zero, and QuantityConverted is left unset here.
@@ -44,7 +44,7 @@ Public Class SOTransactionListResponse
 											   If(Integer.TryParse(t.Elements("datecreated").Elements("day").Value, iInt), iInt, Date.MinValue.Day)),
 						   .Due = New Date(If(Integer.TryParse(t.Elements("datedue").Elements("year").Value, iInt), iInt, Date.MaxValue.Year),
 										   If(Integer.TryParse(t.Elements("datedue").Elements("month").Value, iInt), iInt, Date.MaxValue.Month),
-										   If(Integer.TryParse(t.Elements("datedue").Elements("day").Value, iInt), iInt, Date.MaxValue.Day)),
+										   If(Integer.TryParse(t.Elements("datedue").Elements("day").Value, iInt), iInt, Date.DaysInMonth(If(Integer.TryParse(t.Elements("datedue").Elements("year").Value, iInt), iInt, Date.MaxValue.Year), If(Integer.TryParse(t.Elements("datedue").Elements("month").Value, iInt), iInt, Date.MaxValue.Month)))),
 						   .Items = (From i In t.Descendants("sotransitem")
 									Select New SOTransaction.Item() With
 									{

@@ -122,11 +122,17 @@ Public Class IntacctServiceTests
     <Fact>
     Public Sub DueDatesMissingTheirDayFallOnTheMonthsLastDay()
         Dim bills As New GetPOBillList()
+        Dim purchases As New GetPOTransactionList()
+        Dim sales As New GetSOTransactionList()
         Dim reply = GatewayReply(Result(bills, <data listtype="bill" count="2">
                                                    <bill><billno>B1</billno><datedue><year>2024</year><month>2</month><day></day></datedue></bill>
                                                    <bill><billno>B2</billno><datedue><year>2024</year></datedue></bill>
-                                               </data>))
+                                               </data>),
+                                 Result(purchases, <data><potransaction><datedue><year>2023</year><month>4</month></datedue></potransaction></data>),
+                                 Result(sales, <data><sotransaction><datedue><year>2023</year><month>6</month></datedue></sotransaction></data>))
         Assert.Equal({New Date(2024, 2, 29), New Date(2024, 12, 31)}, CType(_service.GetResult(Of POBillListResponse)(reply, bills), POBillListResponse).Bills.Select(Function(b) b.Due))
+        Assert.Equal(New Date(2023, 4, 30), CType(_service.GetResult(Of POTransactionListResponse)(reply, purchases), POTransactionListResponse).Transactions.Single().Due)
+        Assert.Equal(New Date(2023, 6, 30), CType(_service.GetResult(Of SOTransactionListResponse)(reply, sales), SOTransactionListResponse).Transactions.Single().Due)
     End Sub
 
     <Fact>
