@@ -116,7 +116,7 @@ namespace AlneDex.Tests
         /// <summary>
         /// The service's own start creates the printer database when it is missing; with a session
         /// placed in Cache behind the login gate (the key service refuses every login here), a
-        /// printer that answers on port 9100 is added, listed and removed.
+        /// printer that answers on port 9100 is added, listed, printed to and removed.
         /// </summary>
         [Fact]
         public void APrinterIsAddedListedAndRemovedInTheDatabaseTheServiceCreates()
@@ -147,8 +147,15 @@ namespace AlneDex.Tests
                 var id = (string)JObject.Parse(added.Content.ReadAsStringAsync().Result)["Data"][0]["ID"];
                 var listed = JObject.Parse(client.GetStringAsync(url + "api/Print/ListPrinters").Result)["Data"];
                 Assert.Contains(listed, p => (string)p["ID"] == id && (string)p["IPAddress"] == "127.0.0.1");
+                // A batch with a label that names no printer is not answered as printed, though the labels around it print.
+                var label = client.PostAsync(url + "api/Print/AddLabel", new StringContent("{\"Name\":\"Bin\",\"Width\":2,\"Height\":1,\"DPI\":203,\"LabelDefinition\":\"^XA^FDBin^FS^XZ\"}", Encoding.UTF8, "application/json")).Result;
+                var labelId = (string)JObject.Parse(label.Content.ReadAsStringAsync().Result)["Data"][0]["ID"];
+                var printed = "{\"PrinterId\":\"" + id + "\",\"LabelId\":\"" + labelId + "\",\"Entities\":[]}";
+                var batch = client.PostAsync(url + "api/Print/PrintLabels", new StringContent("{\"Labels\":[" + printed + ",{\"PrinterId\":\"-1\",\"LabelId\":\"" + labelId + "\",\"Entities\":[]}," + printed + "]}", Encoding.UTF8, "application/json")).Result;
+                client.PostAsync(url + "api/Print/RemoveLabel", new StringContent("{\"ID\":\"" + labelId + "\"}", Encoding.UTF8, "application/json")).Wait();
                 var removed = client.PostAsync(url + "api/Print/RemovePrinter", new StringContent("{\"ID\":\"" + id + "\"}", Encoding.UTF8, "application/json")).Result;
                 Assert.Equal(HttpStatusCode.OK, removed.StatusCode);
+                Assert.Equal(HttpStatusCode.BadRequest, batch.StatusCode);
             }
             printer.Stop();
         }

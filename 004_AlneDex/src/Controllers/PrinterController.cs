@@ -817,6 +817,7 @@ namespace AlneDex.Controllers
         {
             string status = "Failure";
             HttpStatusCode httpCode = HttpStatusCode.BadRequest;
+            HttpResponseMessage firstFailure = null;
             MMConnectionDefinition connexiDef = SetupSession(ref httpCode, ref status);
             if (connexiDef != null)
             {
@@ -824,6 +825,8 @@ namespace AlneDex.Controllers
                 string zpl = "";
                 foreach(var label in data.Labels)
                 {
+                    status = "Failure";
+                    httpCode = HttpStatusCode.BadRequest;
                     using (SQLiteConnection sqConncection = new SQLiteConnection(GetDBConnectionString()))
                     {
                         try
@@ -903,9 +906,10 @@ namespace AlneDex.Controllers
                             finally { printerConn?.Close(); }
                         }
                     }
+                    if (httpCode != HttpStatusCode.OK && firstFailure == null) { firstFailure = Response(httpCode, status); }
                 }
             }
-            return Response(httpCode, status);
+            return firstFailure ?? Response(httpCode, status);
         }
 
 
