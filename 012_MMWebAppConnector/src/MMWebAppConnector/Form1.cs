@@ -382,8 +382,26 @@ namespace MMWebAppConnector
                                     appendLineToLog("Login failed");
                                 }
                             }
-                            catch (Exception)
+                            catch (Exception ex)
                             {
+                                // A request that cannot be read, whose password cannot be decrypted or
+                                // whose logon throws is logged and answered in the same form; a failed
+                                // send is ignored, as on the success path.
+                                appendLineToLog(ex.Message);
+                                try
+                                {
+                                    if (MessageQueue.Exists(@".\Private$\IxviLorResponse"))
+                                    {
+                                        using (MessageQueue oMq = new MessageQueue(@".\Private$\IxviLorResponse"))
+                                        {
+                                            oMq.Send(new System.Messaging.Message(new AlneDex.Models.MMResponse(httpStatus, jobResult, new List<AlneDex.Models.SerializableExpandoObject>()))
+                                                { Label = "Sales Transfer Response", TimeToBeReceived = new TimeSpan(0, 0, 90) });
+                                        }
+                                    }
+                                }
+                                catch (Exception)
+                                {
+                                }
                             }
                             finally
                             {
