@@ -380,6 +380,14 @@ namespace MMWebAppConnector
                                 else
                                 {
                                     appendLineToLog("Login failed");
+                                    if (MessageQueue.Exists(@".\Private$\IxviLorResponse"))
+                                    {
+                                        using (MessageQueue oMq = new MessageQueue(@".\Private$\IxviLorResponse"))
+                                        {
+                                            oMq.Send(new System.Messaging.Message(new AlneDex.Models.MMResponse(httpStatus, jobResult, new List<AlneDex.Models.SerializableExpandoObject>()))
+                                                { Label = "Sales Transfer Response", TimeToBeReceived = new TimeSpan(0, 0, 90) });
+                                        }
+                                    }
                                 }
                             }
                             catch (Exception ex)
