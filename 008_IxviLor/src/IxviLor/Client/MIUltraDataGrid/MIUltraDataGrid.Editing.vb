@@ -304,9 +304,9 @@ Namespace IxviLor.Client.MIUltraDataGrid
                         'we need to make sure that the actual data column stays up to date
                         'assume the data column's name is the same as this column's name minus the postfix
                         Dim colName As String = Me.ActiveCell.Column.Key.Substring(0, Me.ActiveCell.Column.Key.Length - ISODateUnboundPostfix.Length)
-                        ' The row's ListObject is used directly as a DataRow, so this path
-                        ' requires rows whose list objects are DataRow instances.
-                        Dim dr As DataRow = Me.ActiveRow.ListObject 'it better be datarow bound
+                        ' The grid is bound to a data set table, so the row's ListObject is a
+                        ' DataRowView and its Row is the data row.
+                        Dim dr As DataRow = CType(Me.ActiveRow.ListObject, DataRowView).Row
 
                         ' ConvertToISODateString turns the edited date into the string stored in
                         ' the bound column. That column is written only when it is DBNull or holds
