@@ -101,6 +101,29 @@ Public Class ControlsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub MIUltraDataGridStoresTheDatePickedInItsDateStringField()
+        LoadItemDefs()
+        Dim ds As DataSet = Items()
+        Dim t As DataTable = ds.Tables("MIITEM")
+        t.Columns.Add("shipDate", GetType(String))
+        t.Rows(0)("shipDate") = "20240105"
+        Using closer As System.Windows.Forms.Timer = BoxCloser(), f As New Form, grid As New MIUltraDataGrid
+            f.Controls.Add(grid)
+            f.Show()
+            grid.SetContext(ds, "MIITEM", {Col("itemId"), Col("shipDate")})
+            Dim view As DataGridView = grid.Controls.OfType(Of DataGridView)().Single()
+            ' The user shows the date column through the column chooser, picks 3 February 2024 in it
+            ' and leaves the cell.
+            grid.DisplayLayout.Bands(0).Columns("shipDate_dateunbound").Hidden = False
+            grid.ActiveCell = grid.Rows(0).Cells("shipDate_dateunbound")
+            grid.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.EnterEditMode)
+            view.EditingControl.Text = "2/3/2024"
+            grid.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
+            Assert.Equal("20240203", t.Rows(0)("shipDate"))
+        End Using
+    End Sub
+
     Private Shared Function Criteria(field As String, type As String, op As String, text As String) As MIQuery.FilterCriteria
         Return New MIQuery.FilterCriteria With {.fieldName = field, .fieldValue = field, .fieldType = type, .opCompareType = "Value", .opValue = op, .testText = text}
     End Function

@@ -308,12 +308,16 @@ Namespace IxviLor.Client.MIUltraDataGrid
                         ' DataRowView and its Row is the data row.
                         Dim dr As DataRow = CType(Me.ActiveRow.ListObject, DataRowView).Row
 
+                        ' The cell's Value still holds the old date here; the editor holds the one
+                        ' being kept, and text the editor refuses leaves the row alone.
+                        If Not Me.ActiveCell.EditorResolved.IsValid Then Exit Sub
                         ' ConvertToISODateString turns the edited date into the string stored in
-                        ' the bound column. That column is written only when it is DBNull or holds
-                        ' a different string, so an unchanged date leaves the row alone.
-                        Dim newVal As String = IxviLor.Globals.MIGlobalUtils.ConvertToISODateString(CDate(Me.ActiveCell.Value), True)
+                        ' the bound column, and a cleared date stores DBNull. That column is written
+                        ' only when it holds something else, so an unchanged date leaves the row alone.
+                        Dim edited As Object = Me.ActiveCell.EditorResolved.Value
+                        Dim newVal As Object = If(IsDate(edited), IxviLor.Globals.MIGlobalUtils.ConvertToISODateString(CDate(edited), True), DBNull.Value)
 
-                        If IsDBNull(dr(colName)) OrElse dr(colName) <> newVal Then
+                        If Not dr(colName).Equals(newVal) Then
                             'store the underlying data as is if something changed
                             dr(colName) = newVal
                         End If
