@@ -205,9 +205,9 @@ Friend Class IxviLorConnection
             If (ds.ErrorTable.Rows).Count = 0 AndAlso Not IsNothing(arr) Then
                 Dim temp As String
                 For Each temp In arr
-                    ' Entries match by containing both the upper-cased company and the username,
-                    ' not by equality.
-                    If temp.Contains(companyname) AndAlso temp.Contains(username) Then
+                    ' Entries are "company|user"; the upper-cased company and the username must
+                    ' each equal a whole part, so a user whose name only holds this one is another.
+                    If Array.IndexOf(temp.Split("|"c), companyname) >= 0 AndAlso Array.IndexOf(temp.Split("|"c), username) >= 0 Then
                         retbool = True
                     End If
                 Next    'user in company found

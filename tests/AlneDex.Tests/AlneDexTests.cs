@@ -125,7 +125,7 @@ namespace AlneDex.Tests
             new Thread(() => Program.Main(new[] { url })) { IsBackground = true }.Start();
             var printer = new TcpListener(IPAddress.Loopback, 9100);
             printer.Start();
-            using (var server = UserListServer(FreeUrl(), "ACME bob"))
+            using (var server = UserListServer(FreeUrl(), "ACME|bob"))
             using (var client = new HttpClient())
             {
                 var connection = FormatterServices.GetUninitializedObject(typeof(MI_IAPI).Assembly.GetType("DordeDex.IxviLorConnection"));
